@@ -1,9 +1,9 @@
-Imports cadApp = Bricscad.ApplicationServices.Application
-Imports cadDocMgr = Bricscad.ApplicationServices.DocumentCollection
-Imports cadDb = Teigha.DatabaseServices
-Imports cadEd = Bricscad.EditorInput
-Imports cadGe = Teigha.Geometry
-Imports cadGi = Teigha.GraphicsInterface
+Imports cadApp = Autodesk.AutoCAD.ApplicationServices.Application
+Imports cadDocMgr = Autodesk.AutoCAD.ApplicationServices.DocumentCollection
+Imports cadDb = Autodesk.AutoCAD.DatabaseServices
+Imports cadEd = Autodesk.AutoCAD.EditorInput
+Imports cadGe = Autodesk.AutoCAD.Geometry
+Imports cadGi = Autodesk.AutoCAD.GraphicsInterface
 
 Friend Class CircleJig
     Inherits cadEd.EntityJig

@@ -45,7 +45,7 @@ Public Class AliDetReport
 
         Using AliTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             AliInf = GetInfo(AliLst.Text)
-            WrkDat = GetData(GetPolyLine(AliInf.HorOid))
+            WrkDat = GenFigures.GetData(GetPolyLine(AliInf.HorOid))
 
             Dim PntIdx As Integer = -1
 
@@ -161,7 +161,7 @@ Public Class AliDetReport
             WrkPts = Points.GetAll
             EchoString(ActEdt, "DS> Collecting Points ... Done.", True)
 
-            Dim ListAli As List(Of String) = GetList()
+            Dim ListAli As List(Of String) = Alignments.GetList()
             If ListAli.Count > 0 Then AliLst.Items.AddRange(ListAli.ToArray)
         End Using
 
@@ -224,7 +224,7 @@ Public Class AliDetReport
         Dim DocNam As String = ""
         ' When the path is flat, the elevation column, the grade data and the maximum grade line
         ' are all left out.
-        Dim IsFlat As Boolean = SupExtender.SupExtPoint3d.IsFlat(Vertex3dList.Points(WrkDat), -1)
+        Dim IsFlat As Boolean = SupExtPoint3d.IsFlat(Vertex3dList.Points(WrkDat), -1)
         Dim VrtFmt As String = FormatStr(NumDec.Text, UseCom.Checked)
         Dim BrgStr As String = IIf(GenUseAzi, "Azi", "Brg")
 

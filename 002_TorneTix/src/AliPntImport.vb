@@ -100,7 +100,7 @@ Public Class AliPntImport
     ''' columns on.
     ''' </summary>
     Private Sub DoGray()
-        If TorneTix.DotNetSupp.GenStrings.IsInvalid(FldDel.Text) Then
+        If DotNetSupp.GenStrings.IsInvalid(FldDel.Text) Then
             RulTop.Enabled = True
             RulBot.Enabled = True
             RulBar.Enabled = True
@@ -172,23 +172,23 @@ Public Class AliPntImport
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' These key names must match the ones read in MainForm_Load, or the settings will not come
         ' back.
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntFld", PntFld.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntBeg", PntBeg.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntWid", PntWid.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaFld", StaFld.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaBeg", StaBeg.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaWid", StaWid.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsFld", OfsFld.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsBeg", OfsBeg.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsWid", OfsWid.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvFld", ElvFld.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvBeg", ElvBeg.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvWid", ElvWid.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesFld", DesFld.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesBeg", DesBeg.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesWid", DesWid.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "FldDel", FldDel.Text)
-        TorneTix.DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "HdrIgn", HdrIgn.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntFld", PntFld.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntBeg", PntBeg.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntWid", PntWid.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaFld", StaFld.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaBeg", StaBeg.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "StaWid", StaWid.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsFld", OfsFld.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsBeg", OfsBeg.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "OfsWid", OfsWid.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvFld", ElvFld.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvBeg", ElvBeg.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ElvWid", ElvWid.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesFld", DesFld.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesBeg", DesBeg.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DesWid", DesWid.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "FldDel", FldDel.Text)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "HdrIgn", HdrIgn.Text)
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -198,7 +198,7 @@ Public Class AliPntImport
         Dim LayLst As List(Of String)
 
         If TorneTix.SupExtEditor.DarkTheme(TorneTix.SupExtEditor.ActEdt) Then
-            TorneTix.DotNetSupp.GenForms.SetDark(Me, TorneTix.AppSupport.AppUseBlu)
+            DotNetSupp.GenForms.SetDark(Me, TorneTix.AppSupport.AppUseBlu)
         End If
 
         If System.Diagnostics.Debugger.IsAttached = False Then
@@ -207,23 +207,23 @@ Public Class AliPntImport
 
         ' The defaults put station, offset and elevation at fields 1, 2 and 3. In fixed-width mode
         ' they sit at columns 1, 20 and 30, each 10 wide.
-        PntFld.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntFld", "")
-        PntBeg.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntBeg", "")
-        PntWid.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntWid", "")
-        StaFld.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaFld", "1")
-        StaBeg.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaBeg", "1")
-        StaWid.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaWid", "10")
-        OfsFld.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsFld", "2")
-        OfsBeg.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsBeg", "20")
-        OfsWid.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsWid", "10")
-        ElvFld.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvFld", "3")
-        ElvBeg.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvBeg", "30")
-        ElvWid.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvWid", "10")
-        DesFld.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesFld", "")
-        DesBeg.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesBeg", "")
-        DesWid.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesWid", "")
-        FldDel.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "FldDel", "")
-        HdrIgn.Text = TorneTix.DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "HdrIgn", "0")
+        PntFld.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntFld", "")
+        PntBeg.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntBeg", "")
+        PntWid.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "PntWid", "")
+        StaFld.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaFld", "1")
+        StaBeg.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaBeg", "1")
+        StaWid.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "StaWid", "10")
+        OfsFld.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsFld", "2")
+        OfsBeg.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsBeg", "20")
+        OfsWid.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "OfsWid", "10")
+        ElvFld.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvFld", "3")
+        ElvBeg.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvBeg", "30")
+        ElvWid.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "ElvWid", "10")
+        DesFld.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesFld", "")
+        DesBeg.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesBeg", "")
+        DesWid.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "DesWid", "")
+        FldDel.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "FldDel", "")
+        HdrIgn.Text = DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "HdrIgn", "0")
 
         TrnAct = TorneTix.SupExtDatabase.ActDbs.TransactionManager.StartTransaction
         Try
@@ -276,12 +276,12 @@ Public Class AliPntImport
         ' the start.
         MkrLin = StrDup(99, " ")
         ' In delimited mode the marker line stays blank.
-        If TorneTix.DotNetSupp.GenStrings.IsInvalid(FldDel.Text) Then
-            If IsNumeric(PntFld.Text) = True Then TorneTix.DotNetSupp.GenStrings.SetMiddle(MkrLin, TorneTix.DotNetSupp.GenStrings.ToInteger(PntBeg.Text), TorneTix.DotNetSupp.GenStrings.ToInteger(PntWid.Text), StrDup(TorneTix.DotNetSupp.GenStrings.ToInteger(PntWid.Text), "P"))
-            If IsNumeric(StaFld.Text) = True Then TorneTix.DotNetSupp.GenStrings.SetMiddle(MkrLin, TorneTix.DotNetSupp.GenStrings.ToInteger(StaBeg.Text), TorneTix.DotNetSupp.GenStrings.ToInteger(StaWid.Text), StrDup(TorneTix.DotNetSupp.GenStrings.ToInteger(StaWid.Text), "S"))
-            If IsNumeric(OfsFld.Text) = True Then TorneTix.DotNetSupp.GenStrings.SetMiddle(MkrLin, TorneTix.DotNetSupp.GenStrings.ToInteger(OfsBeg.Text), TorneTix.DotNetSupp.GenStrings.ToInteger(OfsWid.Text), StrDup(TorneTix.DotNetSupp.GenStrings.ToInteger(OfsWid.Text), "O"))
-            If IsNumeric(ElvFld.Text) = True Then TorneTix.DotNetSupp.GenStrings.SetMiddle(MkrLin, TorneTix.DotNetSupp.GenStrings.ToInteger(ElvBeg.Text), TorneTix.DotNetSupp.GenStrings.ToInteger(ElvWid.Text), StrDup(TorneTix.DotNetSupp.GenStrings.ToInteger(ElvWid.Text), "E"))
-            If IsNumeric(DesFld.Text) = True Then TorneTix.DotNetSupp.GenStrings.SetMiddle(MkrLin, TorneTix.DotNetSupp.GenStrings.ToInteger(DesBeg.Text), TorneTix.DotNetSupp.GenStrings.ToInteger(DesWid.Text), StrDup(TorneTix.DotNetSupp.GenStrings.ToInteger(DesWid.Text), "D"))
+        If DotNetSupp.GenStrings.IsInvalid(FldDel.Text) Then
+            If IsNumeric(PntFld.Text) = True Then DotNetSupp.GenStrings.SetMiddle(MkrLin, DotNetSupp.GenStrings.ToInteger(PntBeg.Text), DotNetSupp.GenStrings.ToInteger(PntWid.Text), StrDup(DotNetSupp.GenStrings.ToInteger(PntWid.Text), "P"))
+            If IsNumeric(StaFld.Text) = True Then DotNetSupp.GenStrings.SetMiddle(MkrLin, DotNetSupp.GenStrings.ToInteger(StaBeg.Text), DotNetSupp.GenStrings.ToInteger(StaWid.Text), StrDup(DotNetSupp.GenStrings.ToInteger(StaWid.Text), "S"))
+            If IsNumeric(OfsFld.Text) = True Then DotNetSupp.GenStrings.SetMiddle(MkrLin, DotNetSupp.GenStrings.ToInteger(OfsBeg.Text), DotNetSupp.GenStrings.ToInteger(OfsWid.Text), StrDup(DotNetSupp.GenStrings.ToInteger(OfsWid.Text), "O"))
+            If IsNumeric(ElvFld.Text) = True Then DotNetSupp.GenStrings.SetMiddle(MkrLin, DotNetSupp.GenStrings.ToInteger(ElvBeg.Text), DotNetSupp.GenStrings.ToInteger(ElvWid.Text), StrDup(DotNetSupp.GenStrings.ToInteger(ElvWid.Text), "E"))
+            If IsNumeric(DesFld.Text) = True Then DotNetSupp.GenStrings.SetMiddle(MkrLin, DotNetSupp.GenStrings.ToInteger(DesBeg.Text), DotNetSupp.GenStrings.ToInteger(DesWid.Text), StrDup(DotNetSupp.GenStrings.ToInteger(DesWid.Text), "D"))
         End If
         RulBar.Text = MkrLin
     End Sub
@@ -308,7 +308,7 @@ Public Class AliPntImport
         Dim WrkNor As Double
         Dim WrkEas As Double
         Dim ElvNum As Double
-        If TorneTix.DotNetSupp.GenStrings.IsValid(RawTxt.Text) Then
+        If DotNetSupp.GenStrings.IsValid(RawTxt.Text) Then
             Using CalTrn As Autodesk.AutoCAD.DatabaseServices.Transaction = TorneTix.SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 WrkGrd.Rows.Clear()
                 WrkGrd.SuspendLayout()
@@ -317,7 +317,7 @@ Public Class AliPntImport
                 AliInf = TorneTix.Alignments.GetInfo(AliLst.Text)
                 Me.Cursor = Cursors.WaitCursor
                 ' This lets the wait cursor and the cleared grid paint before the loop runs.
-                TorneTix.DotNetSupp.GenSystem.DoEvents()
+                DotNetSupp.GenSystem.DoEvents()
                 LinBeg = 0
                 LinSta = ""
                 TmpSta = ""
@@ -325,11 +325,11 @@ Public Class AliPntImport
                 PrsLst = New List(Of String)(RawTxt.Lines)
                 TorneTix.SupExtEditor.ProgressInit(TorneTix.SupExtEditor.ActEdt, "Evaluating: ", PrsLst.Count)
                 For Each SrcPrd In PrsLst
-                    If TorneTix.DotNetSupp.GenStrings.IsValid(SrcPrd) Then
+                    If DotNetSupp.GenStrings.IsValid(SrcPrd) Then
                         LinBeg = LinBeg + 1
                         ' LinBeg counts only non-blank lines. A header setting of 2 skips the
                         ' first two non-blank lines, however many blank lines come before them.
-                        If LinBeg > TorneTix.DotNetSupp.GenStrings.ToInteger(HdrIgn.Text) Then
+                        If LinBeg > DotNetSupp.GenStrings.ToInteger(HdrIgn.Text) Then
                             ' These are the values for each line when a field is switched off: an
                             ' automatic point number, zero offset and elevation, and no
                             ' description.
@@ -337,17 +337,17 @@ Public Class AliPntImport
                             LinOfs = "0.00"
                             LinElv = "0.00"
                             LinDes = ""
-                            If TorneTix.DotNetSupp.GenStrings.IsValid(FldDel.Text) Then
+                            If DotNetSupp.GenStrings.IsValid(FldDel.Text) Then
                                 ' Only the first character of the delimiter text is used. Field
                                 ' numbers are 1-based. Every line must have at least as many
                                 ' fields as the highest field number entered, or the index is out
                                 ' of range.
                                 PrsLin = New List(Of String)(SrcPrd.Split(CChar(FldDel.Text)))
-                                If IsNumeric(PntFld.Text) = True Then LinPnt = PrsLin(TorneTix.DotNetSupp.GenStrings.ToInteger(PntFld.Text) - 1).Trim
-                                If IsNumeric(StaFld.Text) = True Then LinSta = PrsLin(TorneTix.DotNetSupp.GenStrings.ToInteger(StaFld.Text) - 1).Trim
-                                If IsNumeric(OfsFld.Text) = True Then LinOfs = PrsLin(TorneTix.DotNetSupp.GenStrings.ToInteger(OfsFld.Text) - 1).Trim
-                                If IsNumeric(ElvFld.Text) = True Then LinElv = PrsLin(TorneTix.DotNetSupp.GenStrings.ToInteger(ElvFld.Text) - 1).Trim
-                                If IsNumeric(DesFld.Text) = True Then LinDes = PrsLin(TorneTix.DotNetSupp.GenStrings.ToInteger(DesFld.Text) - 1).Trim
+                                If IsNumeric(PntFld.Text) = True Then LinPnt = PrsLin(DotNetSupp.GenStrings.ToInteger(PntFld.Text) - 1).Trim
+                                If IsNumeric(StaFld.Text) = True Then LinSta = PrsLin(DotNetSupp.GenStrings.ToInteger(StaFld.Text) - 1).Trim
+                                If IsNumeric(OfsFld.Text) = True Then LinOfs = PrsLin(DotNetSupp.GenStrings.ToInteger(OfsFld.Text) - 1).Trim
+                                If IsNumeric(ElvFld.Text) = True Then LinElv = PrsLin(DotNetSupp.GenStrings.ToInteger(ElvFld.Text) - 1).Trim
+                                If IsNumeric(DesFld.Text) = True Then LinDes = PrsLin(DotNetSupp.GenStrings.ToInteger(DesFld.Text) - 1).Trim
                             Else
                                 ' The line is padded to 99 columns with spaces so that start and
                                 ' width positions past the end of a short line read as blanks.
@@ -373,10 +373,10 @@ Public Class AliPntImport
                             If LinSta.Length > 0 Then
                                 If LinOfs.Length > 0 Then
                                     ' A blank point number becomes "<Auto>".
-                                    PrsAli = CStr(IIf(TorneTix.DotNetSupp.GenStrings.IsInvalid(LinPnt) = True, "<Auto>", LinPnt))
-                                    StaDis = TorneTix.DotNetSupp.GenStrings.ToDouble(LinSta)
-                                    OfsDis = TorneTix.DotNetSupp.GenStrings.ToDouble(LinOfs)
-                                    ElvNum = TorneTix.DotNetSupp.GenStrings.ToDouble(LinElv)
+                                    PrsAli = CStr(IIf(DotNetSupp.GenStrings.IsInvalid(LinPnt) = True, "<Auto>", LinPnt))
+                                    StaDis = DotNetSupp.GenStrings.ToDouble(LinSta)
+                                    OfsDis = DotNetSupp.GenStrings.ToDouble(LinOfs)
+                                    ElvNum = DotNetSupp.GenStrings.ToDouble(LinElv)
                                     ' These are preset to NaN so that a row never shows the
                                     ' coordinates computed for an earlier line if PointLocation
                                     ' leaves them unset.
@@ -400,7 +400,7 @@ Public Class AliPntImport
                 WrkGrd.CurrentCell = Nothing
                 WrkGrd.ResumeLayout()
                 Me.Cursor = Cursors.Default
-                TorneTix.DotNetSupp.GenSystem.DoEvents()
+                DotNetSupp.GenSystem.DoEvents()
             End Using
         Else
             MsgBox("Nothing to Process", MsgBoxStyle.Exclamation, Me.Text)
@@ -408,11 +408,11 @@ Public Class AliPntImport
     End Sub
 
     Private Sub TbrCpy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrCpy.Click
-        TorneTix.DotNetSupp.GenDataGrid.Copy(WrkGrd)
+        DotNetSupp.GenDataGrid.Copy(WrkGrd)
     End Sub
 
     Private Sub TbrExl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrExl.Click
-        TorneTix.DotNetSupp.GenDataGrid.SendToExcel(WrkGrd, False)
+        DotNetSupp.GenDataGrid.SendToExcel(WrkGrd, False)
     End Sub
 
     Private Sub TbrPrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrPrt.Click
@@ -420,7 +420,7 @@ Public Class AliPntImport
     End Sub
 
     Private Sub TbrSav_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrSav.Click
-        TorneTix.DotNetSupp.GenDataGrid.SendToFile(WrkGrd)
+        DotNetSupp.GenDataGrid.SendToFile(WrkGrd)
     End Sub
 
     Private Sub TbrTbl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrTbl.Click
@@ -428,7 +428,7 @@ Public Class AliPntImport
     End Sub
 
     Private Sub TbrWrd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrWrd.Click
-        TorneTix.DotNetSupp.GenDataGrid.SendToWord(WrkGrd, False)
+        DotNetSupp.GenDataGrid.SendToWord(WrkGrd, False)
     End Sub
 #End Region
 

@@ -34,7 +34,7 @@ Public Class AliProperties
         BLkTbl = ModelSpace(ActDbs, OpenMode.ForWrite)
         ValMsg = ""
         ' Check for Unique Name
-        ObjLst = GetList()
+        ObjLst = Alignments.GetList()
 
         ' A name for a new alignment must not match any existing one.
         If Not AliInf.ValAli Then

@@ -95,7 +95,7 @@ Public Class AliStation
 
             Dim GeoOid As New List(Of ObjectId)
             AliCrv = AliInf.HorOid.GetObject(OpenMode.ForRead)
-            BrkInf = GetData(AliCrv)
+            BrkInf = GenFigures.GetData(AliCrv)
 
 
             ' And, not AndAlso, so both marker blocks are loaded even when the first load fails.

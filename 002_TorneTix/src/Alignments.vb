@@ -34,7 +34,7 @@ Module Alignments
             Dim acBlkTblRec As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
             Dim AliPol As New Polyline(VtxLst.Count)
             For i As Integer = 0 To VtxLst.Count - 1
-                AliPol.AddVertexAt(i, To2D(VtxLst(i).Point), VtxLst(i).Bulge, 0.0, 0.0)
+                AliPol.AddVertexAt(i, SupExtPoint3d.To2D(VtxLst(i).Point), VtxLst(i).Bulge, 0.0, 0.0)
             Next
             acBlkTblRec.AppendEntity(AliPol)
             actTrans.AddNewlyCreatedDBObject(AliPol, True)
@@ -357,7 +357,7 @@ Module Alignments
                     Else
                         ' The arc is rebuilt from the chord and bulge. Its direction sets rot to
                         ' "cw" or "ccw".
-                        Using ArcObj As CircularArc3d = CircularArcBy.ChordBulge(To3D(To2D(StaPnt)), To3D(To2D(EndPnt)), Bulge, ArcDirFromBulge(Bulge))
+                        Using ArcObj As CircularArc3d = CircularArcBy.ChordBulge(To3D(SupExtPoint3d.To2D(StaPnt)), To3D(SupExtPoint3d.To2D(EndPnt)), Bulge, ArcDirFromBulge(Bulge))
                             ' -left-
                             '        <Curve  rot="ccw" radius="1028.57742" crvType="arc">
                             '            <Start>2899387.1456  596674.1724</Start>

@@ -9,11 +9,11 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Windows
 Imports DotNetSupp
 Imports DotNetSupp.AcadSup
-Imports Surfaces = DotNetSupp.Surfaces
-Imports SupExtEditor = DotNetSupp.AcadSup.EditorSupExt
-Imports SupExtDatabase = DotNetSupp.AcadSup.DatabaseSupExt
-Imports SupExtMath = DotNetSupp.AcadSup.MathSupExt
-Imports SupExtPoint3d = DotNetSupp.AcadSup.Point3dSupExt
+Imports Surfaces = TorneTix.Surfaces
+Imports SupExtEditor = TorneTix.SupExtEditor
+Imports SupExtDatabase = TorneTix.SupExtDatabase
+Imports SupExtMath = TorneTix.SupExtMath
+Imports SupExtPoint3d = TorneTix.SupExtPoint3d
 
 ''' <summary>
 ''' Add-in entry point. Initialize runs once when the assembly loads and sets up autoload
@@ -222,7 +222,7 @@ Public Class AppStartup
             Using AcTrans As Transaction = ActDbs.TransactionManager.StartTransaction()           'Free with using
                 Dim Dhov As Double = Surfaces.ElevAtPoint(Pntfrom, AppHovSur)        'surface elevation @ picked point
                 AnnoStr = "SimpleTin: " & Dhov.ToString("0.00")
-                Dim TinTri As Surfaces.Triangle = Surfaces.GetTriangleAt(Pntfrom, AppHovSur)
+                Dim TinTri As Triangle = Surfaces.GetTriangleAt(Pntfrom, AppHovSur)
                 If TinTri Is Nothing = False Then
                     '----- Is this triangle already processed
                     Dim TriCen As Point3d = TinTri.Item(2)
@@ -237,7 +237,7 @@ Public Class AppStartup
                         ' The contour interval is 2.0. A level that is an exact multiple of 10 is
                         ' drawn in colour 5 with a label; for example Z = 20 gives the label "20",
                         ' while Z = 22 is drawn in colour 9 with no label.
-                        For Each ConLin As Surfaces.Segment In TinTri.Contours(2.0)
+                        For Each ConLin As Segment In TinTri.Contours(2.0)
                             Dim Moda As Double = ConLin.BegPnt.Z Mod 10
                             If Moda.Equals(0) Then
                                 Dim Bazi As Double = Azimuth(ConLin.BegPnt, ConLin.EndPnt)
@@ -309,7 +309,7 @@ Public Class AppStartup
             '----- update community points if allowed
             If PntSizUpd = True Then
                 Dim AllPnts As List(Of SurveyPoint) = Points.GetAll
-                If AllPnts.Count > 0 Then AllPnts.SetScale(TxtSiz)
+                If AllPnts.Count > 0 Then Points.SetScale(AllPnts, TxtSiz)
             End If
             '----- update labels numbers and curve annotations
             If LblSizUpd = True Then

@@ -18,7 +18,7 @@ Friend Module ComPipes
     Public Function NetworkAdd(NetNam As String) As AcDb.ObjectId
         Dim NetObj As AcDb.Group
         ' New groups get the NetPre prefix, which is what NetworkDictionary filters on.
-        If Not GroupList().Contains(NetNam) Then NetObj = GroupAdd(NetPre & NetNam, "Added " & Now.ToString) Else NetObj = GroupByName(NetNam)
+        If Not GroupList().Contains(NetNam) Then NetObj = SupExtGroup.GroupAdd(NetPre & NetNam, "Added " & Now.ToString) Else NetObj = GroupByName(NetNam)
         Return NetObj.ObjectId
     End Function
 
@@ -200,7 +200,7 @@ Friend Module ComPipes
         ExtDat.Add("PIPMAT", PipDat.PipMat)
         ExtDat.Add("PIPTHK", PipDat.PipThk)
         ExtDat.Add("TYPNAM", PipDat.TypNam)
-        SetExtended(PipoMl, ExtDat, "DSMW_XDATA")
+        SupExtEntity.SetExtended(PipoMl, ExtDat, "DSMW_XDATA")
         'Adds pipe to the network group
         Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForRead)
         NetGrp.Append(PipoMl.ObjectId)
@@ -370,7 +370,7 @@ Friend Module ComPipes
         ExtDat.Add("RIMELV", StrDat.RimElv)
         ExtDat.Add("SMPELV", StrDat.SmpElv)
         ExtDat.Add("TYPNAM", StrDat.TypNam)
-        SetExtended(StrBlkRef, ExtDat, "DSMW_XDATA")
+        SupExtEntity.SetExtended(StrBlkRef, ExtDat, "DSMW_XDATA")
 
         'Add structure to the network group
         Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForRead)

@@ -68,7 +68,7 @@ Module ComSections
         If SelRes.Value IsNot Nothing Then
             Dim AliInf As AlignInfo = GetInfo(AliOid)
             Dim AliPol As Polyline = AliInf.HorOid.GetObject(OpenMode.ForRead)
-            Dim FltCrv As Curve = Flattened(AliPol)
+            Dim FltCrv As Curve = SupExtCurve.Flattened(AliPol)
             For Each CurOid As ObjectId In SelRes.Value.GetObjectIds
                 'check if sample belongs to alignment
                 Dim CurPol As Polyline = CurOid.GetObject(OpenMode.ForRead)
@@ -125,7 +125,7 @@ Module ComSections
         Dim RtnLst As List(Of Point3d)
         RtnLst = New List(Of Point3d)
         Dim SmpPol As Polyline = SmpOid.GetObject(OpenMode.ForRead)
-        RtnLst.AddRange(Points(SmpPol))
+        RtnLst.AddRange(SupExtCurve.Points(SmpPol))
         'return value
         Return RtnLst
     End Function
@@ -152,8 +152,8 @@ Module ComSections
         Dim SmpPol As Polyline = SmpOid.GetObject(OpenMode.ForWrite)
         ' Only the end vertices 0 and 2 are replaced, so PntLst needs at least three entries.
         ' PntLst(1) is ignored.
-        SmpPol.SetPointAt(0, To2D(PntLst(0)))
-        SmpPol.SetPointAt(2, To2D(PntLst(2)))
+        SmpPol.SetPointAt(0, SupExtPoint3d.To2D(PntLst(0)))
+        SmpPol.SetPointAt(2, SupExtPoint3d.To2D(PntLst(2)))
     End Sub
 
     'section

@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Colors
 
 Imports TorneTix.SupExtensions
-Imports TorneTix.DotNetSupp
+Imports DotNetSupp
 Imports TorneTix.SupNampsArx
 
 Partial Public Class MapFile

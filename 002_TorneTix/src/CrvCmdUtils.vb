@@ -145,7 +145,7 @@ Public Module CrvCmdUtils
               pntBegP = arcOld.StartPoint
               pntCenP = arcOld.Center
               pntEndP = arcOld.EndPoint
-              pntMidP = MidPoint(arcOld)
+              pntMidP = SupExtArc.MidPoint(arcOld)
             Case "Line"
               Dim linOld As Line = CType(entOld, Line)
               pntBegP = linOld.StartPoint
@@ -356,7 +356,7 @@ Public Module CrvCmdUtils
             ' Swapping the two segments fixes the winding of intersection, first end and second
             ' end. The bisector can then always be built by adding half the angle to the azimuth
             ' toward pMax1.
-            If Not Clockwise(lstPnts) Then
+            If Not SupExtPoint3d.Clockwise(lstPnts) Then
               SwapWith(pMax1, pMax2)
               SwapWith(Pnt1_1, Pnt2_1)
               SwapWith(pMin1, pMin2)
@@ -470,7 +470,7 @@ Public Module CrvCmdUtils
                 Dim lstPnts As List(Of Point3d) = New List(Of Point3d)({pntB90, pntE90, pntMID})
                 ' The turn of begin, end and centre decides which end becomes StartAngle, since
                 ' the arc runs counterclockwise.
-                If Not Clockwise(lstPnts) Then
+                If Not SupExtPoint3d.Clockwise(lstPnts) Then
                   curArc.StartAngle = AngleMath(pntMID, pntB90)
                   curArc.EndAngle = AngleMath(pntMID, pntE90)
                 Else

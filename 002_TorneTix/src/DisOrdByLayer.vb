@@ -441,14 +441,14 @@ Public Class DisOrdByLayer
         Dim WrkDwg  as Database = SupExtDatabase.ActDbs ()
         Dim WrkLst  as New List(Of ObjectId)
         Using WrkTrn As Transaction = WrkDwg.TransactionManager.StartTransaction
-            Dim WrkBtr  as BlockTableRecord = WrkTrn.GetObject(WrkDwg.BlockTableId, OpenMode.ForRead).
+            Dim WrkBtr  as BlockTableRecord = CType(WrkTrn.GetObject(WrkDwg.BlockTableId, OpenMode.ForRead), BlockTable).
                                               Item(BlockTableRecord.ModelSpace).
                                               GetObject(OpenMode.ForWrite)
             ' Objects are gathered layer by layer in checked-list order. Each entity has one
             ' layer, so none is listed twice. Every checked layer walks all of model space again.
             For Each ObjChk as String in LayLst.CheckedItems
                 For Each ObjId as ObjectId in WrkBtr
-                    If WrkTrn.GetObject(ObjId, OpenMode.ForRead).Layer = ObjChk Then WrkLst.Add (objId)
+                    If CType(WrkTrn.GetObject(ObjId, OpenMode.ForRead), Entity).Layer = ObjChk Then WrkLst.Add (objId)
                 Next
             Next
 

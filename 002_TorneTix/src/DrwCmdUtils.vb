@@ -111,8 +111,8 @@ Module DrwCmdUtils
           Dim pPln As New acDbl.Polyline(2)
 
           pPln.SetDatabaseDefaults()
-          pPln.AddVertexAt(0, To2D(p3dBasePnt1), 0, 0, 0)
-          pPln.AddVertexAt(1, To2D(p3dBasePnt2), 0, 0, 0)
+          pPln.AddVertexAt(0, SupExtPoint3d.To2D(p3dBasePnt1), 0, 0, 0)
+          pPln.AddVertexAt(1, SupExtPoint3d.To2D(p3dBasePnt2), 0, 0, 0)
 
           pBtr.AppendEntity(pPln)
           pTrn.AddNewlyCreatedDBObject(pPln, True)
@@ -199,10 +199,10 @@ Module DrwCmdUtils
                 ' The four corners are offset ±90° from the segment azimuth, in order around the
                 ' rectangle, so it does not self-intersect. With the end circles it gives a
                 ' round-ended band of width 2×distance.
-                pSegm.AddVertexAt(0, To2D(PntPolar(p3dPreVer2D, dAzimuth + 270, pPdr1.Value, Double.MinValue)), 0, 0, 0)
-                pSegm.AddVertexAt(1, To2D(PntPolar(p3dAtVerLoc, dAzimuth + 270, pPdr1.Value, Double.MinValue)), 0, 0, 0)
-                pSegm.AddVertexAt(2, To2D(PntPolar(p3dAtVerLoc, dAzimuth + 90, pPdr1.Value, Double.MinValue)), 0, 0, 0)
-                pSegm.AddVertexAt(3, To2D(PntPolar(p3dPreVer2D, dAzimuth + 90, pPdr1.Value, Double.MinValue)), 0, 0, 0)
+                pSegm.AddVertexAt(0, SupExtPoint3d.To2D(PntPolar(p3dPreVer2D, dAzimuth + 270, pPdr1.Value, Double.MinValue)), 0, 0, 0)
+                pSegm.AddVertexAt(1, SupExtPoint3d.To2D(PntPolar(p3dAtVerLoc, dAzimuth + 270, pPdr1.Value, Double.MinValue)), 0, 0, 0)
+                pSegm.AddVertexAt(2, SupExtPoint3d.To2D(PntPolar(p3dAtVerLoc, dAzimuth + 90, pPdr1.Value, Double.MinValue)), 0, 0, 0)
+                pSegm.AddVertexAt(3, SupExtPoint3d.To2D(PntPolar(p3dPreVer2D, dAzimuth + 90, pPdr1.Value, Double.MinValue)), 0, 0, 0)
 
                 pSegm.Closed = True
 
@@ -250,7 +250,7 @@ Module DrwCmdUtils
           ' after being converted to outline polylines.
           ObjectErase(ActDbs, oidCircleLst)
 
-          Dim pPlnCs As acDbl.DBObjectCollection = ToPolylines(pFinalRg)
+          Dim pPlnCs As acDbl.DBObjectCollection = SupExtRegion.ToPolylines(pFinalRg)
           For Each pPlnEnt As acDbl.Entity In pPlnCs
             pBtr.AppendEntity(pPlnEnt)
             pTrn.AddNewlyCreatedDBObject(pPlnEnt, True)
@@ -354,9 +354,9 @@ Module DrwCmdUtils
                             ' Matching compares 2D coordinates rounded to 4 decimals, so elevation
                             ' is ignored. A point matched to the start is not tested against the
                             ' end.
-                            If To2D(Rounded(pSPt.Location, 4)).Equals(To2D(Rounded(p3dBegPnt, 4))) Then
+                            If SupExtPoint3d.To2D(Rounded(pSPt.Location, 4)).Equals(SupExtPoint3d.To2D(Rounded(p3dBegPnt, 4))) Then
                               oidSP1 = pSPt.ObjectId
-                            ElseIf To2D(Rounded(pSPt.Location, 4)).Equals(To2D(Rounded(p3dEndPnt, 4))) Then
+                            ElseIf SupExtPoint3d.To2D(Rounded(pSPt.Location, 4)).Equals(SupExtPoint3d.To2D(Rounded(p3dEndPnt, 4))) Then
                               oidSP2 = pSPt.ObjectId
                             ElseIf oidSP3.IsNull Then
                               p3dArcPnt = pArcSeg.GetClosestPointTo(pSPt.Location, False)
@@ -397,9 +397,9 @@ Module DrwCmdUtils
                           Dim p3dEndPnt As acGeo.Point3d = pLineSeg.EndPoint
 
                           For Each pSPt In lstSPs
-                            If To2D(Rounded(pSPt.Location, 4)).Equals(To2D(Rounded(p3dStaPnt, 4))) Then
+                            If SupExtPoint3d.To2D(Rounded(pSPt.Location, 4)).Equals(SupExtPoint3d.To2D(Rounded(p3dStaPnt, 4))) Then
                               oidSP1 = pSPt.ObjectId
-                            ElseIf To2D(Rounded(pSPt.Location, 4)).Equals(To2D(Rounded(p3dEndPnt, 4))) Then
+                            ElseIf SupExtPoint3d.To2D(Rounded(pSPt.Location, 4)).Equals(SupExtPoint3d.To2D(Rounded(p3dEndPnt, 4))) Then
                               oidSP2 = pSPt.ObjectId
                             End If
                           Next
@@ -675,7 +675,7 @@ Module DrwCmdUtils
                   pPlnMid.SetDatabaseDefaults()
 
                   For Each p3dAtVerLoc As acGeo.Point3d In plstMidPnts
-                    pPlnMid.AddVertexAt(pPlnMid.NumberOfVertices, To2D(p3dAtVerLoc), 0, 0, 0)
+                    pPlnMid.AddVertexAt(pPlnMid.NumberOfVertices, SupExtPoint3d.To2D(p3dAtVerLoc), 0, 0, 0)
                   Next
 
                   pBtr.AppendEntity(pPlnMid)
@@ -732,7 +732,7 @@ Module DrwCmdUtils
                   pPlnRes = New acDbl.Polyline(plstInd.Count)
                   pPlnRes.SetDatabaseDefaults()
                   For Each p3dAtVerLoc As acGeo.Point3d In plstInd
-                    pPlnRes.AddVertexAt(pPlnRes.NumberOfVertices, To2D(p3dAtVerLoc), 0, 0, 0)
+                    pPlnRes.AddVertexAt(pPlnRes.NumberOfVertices, SupExtPoint3d.To2D(p3dAtVerLoc), 0, 0, 0)
                   Next
                   pBtr.AppendEntity(pPlnRes)
                   pTrn.AddNewlyCreatedDBObject(pPlnRes, True)
@@ -854,7 +854,7 @@ Module DrwCmdUtils
           Dim pOriPol As acDbl.Polyline = oidBound.GetObject(acDbl.OpenMode.ForRead)
           dOriPolAre = pOriPol.Area
 
-          Using pCrv As acDbl.Curve = Flattened(pOriPol)
+          Using pCrv As acDbl.Curve = SupExtCurve.Flattened(pOriPol)
 
             lstBndVerLoc = SupExtCurve.Points(pCrv)
             lstTriangles = Triangulation.Triangulate(p3dPntLst, False)
@@ -975,7 +975,7 @@ Module DrwCmdUtils
               Dim pPlyIn As acDbl.Polyline = oidBound.GetObject(acDbl.OpenMode.ForRead)
 
               Dim dOffset As Double
-              If Clockwise(lstBndVerLoc) Then
+              If SupExtPoint3d.Clockwise(lstBndVerLoc) Then
                 dOffset = dTan2pi
               Else
                 dOffset = GenDouble.Inverted(dTan2pi)
@@ -1013,7 +1013,7 @@ Module DrwCmdUtils
 
           End If
 
-          Dim pExtBnd As acDbl.Extents3d = Extents(lstBndVerLoc)
+          Dim pExtBnd As acDbl.Extents3d = SupExtPoint3d.Extents(lstBndVerLoc)
 
           ' BOUNDARY traces only what is visible in the current view, so the drawing is zoomed to
           ' the boundary with a 5% margin first. It is restored at ZoomPrevious.
@@ -1157,7 +1157,7 @@ Module DrwCmdUtils
                   pDta.Add(de.Key, de.Value)
                 Next
 
-                SetExtended(pPoly, pDta, "DSMW_XDATA")
+                SupExtEntity.SetExtended(pPoly, pDta, "DSMW_XDATA")
 
                 plstPolyIds.Add(oidEdgePlysInd)
                 ' Once a point owns a polygon it is removed, so it cannot be matched to a second
@@ -1200,7 +1200,7 @@ Module DrwCmdUtils
 
                   Dim pPllyInd As acDbl.Polyline = oidpolInd.GetObject(acDbl.OpenMode.ForRead)
 
-                  Dim pDatSpn As Dictionary(Of String, String) = GetExtended(pPllyInd, "DSMW_XDATA")
+                  Dim pDatSpn As Dictionary(Of String, String) = SupExtEntity.GetExtended(pPllyInd, "DSMW_XDATA")
 
                   Dim irow As Integer = pDtgRep.Rows.Add()
 

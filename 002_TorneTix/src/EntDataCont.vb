@@ -41,8 +41,8 @@ Public Class EntDataCont
                     Dim SupLst As New List(Of Double)
                     Dim ModLst As New List(Of Double)
 
-                    Dim Contour As Entity = EntId.GetObject(OpenMode.ForWrite)
-                    Dim Boundrys As List(Of Point3d) = Points(Contour, 0)
+                    Dim Contour As Entity = EntId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+                    Dim Boundrys As List(Of Point3d) = SupExtEntity.Points(Contour, 0)
                     Dim ConName As String = GetNameDesc(Contour).Item1
                     ' At least three vertices are needed for a polygon. Objects with fewer are
                     ' skipped, and they only advance the progress bar.
@@ -65,7 +65,7 @@ Public Class EntDataCont
                         Dim SelfltObj As New SelectionFilter(SelfltLst.ToArray)
                         ' The window polygon is matched against the current view. The prompts in
                         ' ObjSel_Click ask the user to zoom to full extents first.
-                        Dim FltRes As PromptSelectionResult = ActEdt.SelectWindowPolygon(ToCollection(Boundrys), SelfltObj)
+                        Dim FltRes As PromptSelectionResult = ActEdt.SelectWindowPolygon(SupExtPntCollection.ToCollection(Boundrys), SelfltObj)
 
                         Select Case FltRes.Status
                             Case PromptStatus.OK
@@ -74,7 +74,7 @@ Public Class EntDataCont
                                 For Each ObjId As ObjectId In EntIdAry
                                     Select Case ObjId.ObjectClass.Name
                                         Case "AcDbBlockReference"
-                                            Dim AcBrfObj As BlockReference = ObjId.GetObject(OpenMode.ForRead)
+                                            Dim AcBrfObj As BlockReference = ObjId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                             Dim AttDatDct As Dictionary(Of String, String) = GetAttributes(AcBrfObj)
 
                                             If AttDatDct.ContainsKey("LABEL") Then
@@ -92,13 +92,13 @@ Public Class EntDataCont
                                             Next KeyDat
 
                                         Case "AcDbMtext"
-                                            Dim MtxObj As MText = ObjId.GetObject(OpenMode.ForRead)
+                                            Dim MtxObj As MText = ObjId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                             DatRec.VerPos = MtxObj.Location.Y
                                             If OptLay.Checked Then DatRec.FldNam = MtxObj.Layer
                                             DatRec.FldVal = MtxObj.Text
                                             DatLst.Add(DatRec)
                                         Case "AcDbText"
-                                            Dim TxtObj As DBText = ObjId.GetObject(OpenMode.ForRead)
+                                            Dim TxtObj As DBText = ObjId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                             DatRec.VerPos = TxtObj.Position.Y.ToString
                                             If OptLay.Checked Then DatRec.FldNam = TxtObj.Layer
                                             DatRec.FldVal = TxtObj.TextString
@@ -160,7 +160,7 @@ Public Class EntDataCont
                         Dim TblLst As List(Of String) = TableList(ObjectId.Null)
                         For Each TblStr As String In TblLst
                             Dim DatUpd As Boolean = False
-                            Initialize(EntId, TblStr)
+                            EntityData.Initialize(EntId, TblStr)
                             Dim EntDatDct As Dictionary(Of String, String) = GetDataDict(EntId, TblStr)
                             For Each DatItm As TxtRec In DatLst
                                 If EntDatDct.ContainsKey(DatItm.FldNam) Then
@@ -319,7 +319,7 @@ Public Class EntDataCont
             Dim NamLst As List(Of String)
             ' The field list is rebuilt from the newly chosen table, so earlier checks and
             ' ordering are lost.
-            NamLst = GenDataTable.Names(FieldList(TblNam.Text))
+            NamLst = GenDataTable.Names(EntityData.FieldList(TblNam.Text))
             FldLst.Items.AddRange(NamLst.ToArray)
             FldLst.Enabled = True
             acTrans.Commit()

@@ -157,13 +157,13 @@ Public Class EntDataDraw
                                 Dim DrwCol As String = PrcGrd.Item(7, I).Value
                                 Dim DrwLtp As String = PrcGrd.Item(8, I).Value
 
-                                Dim AppPts As List(Of Point3d) = Points(AppEnt, 0.0)
+                                Dim AppPts As List(Of Point3d) = SupExtEntity.Points(AppEnt, 0.0)
 
                                 If DrwNam.IsValid Then
                                     Select Case DrwTyp.ToUpper
                                         Case "HATCH"
                                             ' Outlines whose points enclose no area get no hatch.
-                                            If Area(AppPts) > 0.0 Then
+                                            If SupExtPoint3d.Area(AppPts) > 0.0 Then
                                                 ' Only one hatch is made per outline, even when
                                                 ' several rows match it. The outline's id goes into
                                                 ' OpeIds; for text, the new text's id is added
@@ -286,7 +286,7 @@ Public Class EntDataDraw
                 'START FLOAT SECTION
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("SORTENTS", 127)
                 ' Duplicate ids are removed before the collected objects are passed on.
-                PurgeDups(OpeIds)
+                SupExtObjectId.PurgeDups(OpeIds)
                 ModelFloat(ActDbs, OpeIds)
                 'END FLOAT SECTION
                 Call EchoString(ActEdt, "DS> Floating Appropriate Objects ... " & (Now.Subtract(FlaFlt).TotalSeconds.ToString("0.0000 Seconds")), True) : GenSystem.DoEvents()

@@ -722,7 +722,7 @@ Public Module EntityData
 
     End Sub
 
-    Public Function TableList(EntOid As ObjectId) As List(Of String)
+    Public Function TableList(Optional EntOid As ObjectId = Nothing) As List(Of String)
         Dim TblLst As New List(Of String)
 
         Dim ActDwg = SupExtDatabase.ActDbs

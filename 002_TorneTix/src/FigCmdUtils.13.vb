@@ -58,7 +58,7 @@ Partial Friend Module FigCmdUtils
 
         ' Get the entity
         Ent = CType(Tr1.GetObject(EntOid, OpenMode.ForRead), Entity)
-        LstVtx = GetData(Ent)
+        LstVtx = GenFigures.GetData(Ent)
 
         ' Loop through all points
         Dim Point As Point3d, sng1 As Double, sng0 As Double, sng2 As Double, ptsLast As New Point3d
@@ -73,7 +73,7 @@ Partial Friend Module FigCmdUtils
             ' azimuth to the next vertex. With the previous vertex due west and the next due east,
             ' the two agree and the vertex is flagged.
             sng0 = SupExtMath.Azimuth(Point, ptsLast)
-            sng1 = AzimuthNormal(Add(sng0, 180))
+            sng1 = AzimuthNormal(GenDouble.Add(sng0, 180))
             sng2 = SupExtMath.Azimuth(Point, ptsCurr)
             If FuzzEqual(sng1, sng2, pDoubleResult.Value) = True Then
               LstInd.Add(indx)
@@ -171,7 +171,7 @@ Partial Friend Module FigCmdUtils
 
         ' Get the entity
         Ent = CType(Oid.GetObject(OpenMode.ForRead), Entity)
-        LstVtx = Vertex3dList.Points(GetData(Ent))
+        LstVtx = Vertex3dList.Points(GenFigures.GetData(Ent))
 
         ' Loop through every vertex and display the elevation
         Dim Indx As Integer
@@ -246,7 +246,7 @@ Partial Friend Module FigCmdUtils
           ' Evaluate the elevation point to be modified
           Dim PntOid As ObjectId = ObjMix2Oid(DxfVal(1))
           Dim Ent As Entity = CType(PntOid.GetObject(OpenMode.ForRead), Entity)
-          Dim LstZ As List(Of Double) = Vertex3dList.Elevations(GetData(Ent))
+          Dim LstZ As List(Of Double) = Vertex3dList.Elevations(GenFigures.GetData(Ent))
           ' Index must still fall within the figure's current elevation list. It is the vertex
           ' position recorded when the tag was made.
           Dim Index As Integer = CInt(DxfVal(2))
@@ -472,7 +472,7 @@ Partial Friend Module FigCmdUtils
 
         ' Get the entity
         Ent = CType(Tr1.GetObject(Oid, OpenMode.ForWrite), Entity)
-        Pnts = Vertex3dList.Points(GetData(Ent))
+        Pnts = Vertex3dList.Points(GenFigures.GetData(Ent))
         ' OldLen counts every selected figure, but NewLen counts only figures that pass
         ' MultiPoint. Both are UInt32, yet VB's / yields Double, so the later percentage isn't
         ' truncated. For example, 200 to 150 vertices gives 25.0%. With no vertices at all, 0/0

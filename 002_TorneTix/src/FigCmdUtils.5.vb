@@ -89,10 +89,10 @@ Partial Module FigCmdUtils
 
                         Using oDbTrans As Transaction = ActDbs.TransactionManager.StartTransaction
                             Dim oEntity As Entity = CType(oItem.Key.GetObject(OpenMode.ForRead), Entity)
-                            Dim oPntsLst As List(Of Point3d) = Points(oEntity, 0.0)
+                            Dim oPntsLst As List(Of Point3d) = SupExtEntity.Points(oEntity, 0.0)
                             ' For a closed figure, the first point is appended so the closing
                             ' segment also becomes a line and its corner is filleted.
-                            If IsClosed(oEntity) Then oPntsLst.Add(oPntsLst(0))
+                            If SupExtEntity.IsClosed(oEntity) Then oPntsLst.Add(oPntsLst(0))
                             ' N points give N-1 temporary lines, one per segment.
                             For nIdx As Integer = 0 To oPntsLst.Count - 2
                                 Dim oLine3d As Line

@@ -89,7 +89,7 @@ Public Class FigContentCount
 
             ConFld.Items.Clear()
 
-            Dim FldLst As List(Of System.Data.DataColumn) = FieldList(ConLst.Text)
+            Dim FldLst As List(Of System.Data.DataColumn) = EntityData.FieldList(ConLst.Text)
 
             For Each ObjCol As System.Data.DataColumn In FldLst
 
@@ -171,7 +171,7 @@ Public Class FigContentCount
 
             FigFld.Items.Clear()
 
-            Dim FldLst As List(Of System.Data.DataColumn) = FieldList(FigLst.Text)
+            Dim FldLst As List(Of System.Data.DataColumn) = EntityData.FieldList(FigLst.Text)
 
             For Each ObjCol As System.Data.DataColumn In FldLst
 
@@ -230,7 +230,7 @@ Public Class FigContentCount
                     Dim FigEnt As Entity = FigObj.GetObject(OpenMode.ForRead)
 
                     ' The figure's point list is built once and reused for every content object.
-                    Dim FigLop As List(Of Point3d) = Points(FigEnt, -1)
+                    Dim FigLop As List(Of Point3d) = SupExtEntity.Points(FigEnt, -1)
                     Dim FigLrw() As DataRow = FigTbl.Select("Handle = '" & FigHnd & "'")
                     ' Figures that share a field value share one grid row, so their counts are
                     ' added together.
@@ -243,7 +243,7 @@ Public Class FigContentCount
                         Dim ConEnt As Entity = ConObj.GetObject(OpenMode.ForRead)
                         ' Only the object's first point is tested, so an object crossing the
                         ' figure's edge is placed by that point alone.
-                        Dim ConPt3 As Point3d = Points(ConEnt, 0)(0)
+                        Dim ConPt3 As Point3d = SupExtEntity.Points(ConEnt, 0)(0)
 
                         If Encloses(FigLop, ConPt3, True) Then
 

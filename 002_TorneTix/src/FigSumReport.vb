@@ -190,7 +190,7 @@ Public Class FigSumReport
                     GenSystem.DoEvents()
                     Dim Oid As ObjectId = NamDic(Key)
                     Dim Ent As Entity = Oid.GetObject(OpenMode.ForRead)
-                    Dim Dic As Dictionary(Of String, Object) = GetProperties(Ent)
+                    Dim Dic As Dictionary(Of String, Object) = GenFigures.GetProperties(Ent)
                     Dim Row As DataRow = RepTbl.Rows.Add()
                     Row.Item("Name") = GetNameDesc(Ent).Item1
                     For J As Integer = 0 To FldGrd.RowCount - 1

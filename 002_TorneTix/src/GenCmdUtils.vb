@@ -538,7 +538,7 @@ Public Module GenCmdUtils
 
                 ' Average XY scale
                 '
-                Dim SlpElv As Double = DivideBy(Add(ScaXRes.Value, ScaYRes.Value), 2.0#)
+                Dim SlpElv As Double = DivideBy(GenDouble.Add(ScaXRes.Value, ScaYRes.Value), 2.0#)
 
                 '   Get the Scale
                 '
@@ -749,7 +749,7 @@ Public Module GenCmdUtils
           ' The report adds 1 to ScaleX and ScaleY to show each axis scale, so the same 1 is
           ' added back after averaging. For example, ScaleX 0.002 and ScaleY 0.004 give 1.003.
           ' SetPoints receives this average as its third argument.
-          Dim PntAvgScl As Double = Add(MultiplyBy(Add(CvtTfm.ScaleX, CvtTfm.ScaleY), 0.5), 1.0#)
+          Dim PntAvgScl As Double = GenDoubleExt.Add(MultiplyBy(GenDoubleExt.Add(CvtTfm.ScaleX, CvtTfm.ScaleY), 0.5), 1.0#)
 
           '   Select objects and get points
           '
@@ -797,9 +797,9 @@ Public Module GenCmdUtils
               ObjTbl.Rows.Add(New Object() {"Point1 New System", SupExtPoint3d.ToStringXYZ(CvtTfm.FirstPointSystemB, "")})
               ObjTbl.Rows.Add(New Object() {"Point2 New System", SupExtPoint3d.ToStringXYZ(CvtTfm.SecondPointSystemB, "")})
               ObjTbl.Rows.Add(New Object() {"Point3 New System", SupExtPoint3d.ToStringXYZ(CvtTfm.ThirdPointSystemB, "")})
-              ObjTbl.Rows.Add(New Object() {"Scale X Axis", Add(CvtTfm.ScaleX, 1.0#).ToString})
-              ObjTbl.Rows.Add(New Object() {"Scale Y Axis", Add(CvtTfm.ScaleY, 1.0#).ToString})
-              ObjTbl.Rows.Add(New Object() {"Scale Z Axis", Add(CvtTfm.ScaleZ, 1.0#).ToString})
+              ObjTbl.Rows.Add(New Object() {"Scale X Axis", GenDouble.Add(CvtTfm.ScaleX, 1.0#).ToString})
+              ObjTbl.Rows.Add(New Object() {"Scale Y Axis", GenDouble.Add(CvtTfm.ScaleY, 1.0#).ToString})
+              ObjTbl.Rows.Add(New Object() {"Scale Z Axis", GenDouble.Add(CvtTfm.ScaleZ, 1.0#).ToString})
               ObjTbl.Rows.Add(New Object() {"Average XY Scale", PntAvgScl.ToString})
               ObjTbl.Rows.Add(New Object() {"Rotate X Axis", ToDegrees(CvtTfm.RotationX).ToString})
               ObjTbl.Rows.Add(New Object() {"Rotate Y Axis", ToDegrees(CvtTfm.RotationY).ToString})

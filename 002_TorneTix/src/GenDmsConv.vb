@@ -55,10 +55,10 @@ Public Class GenDmsConv
         Dim Lat As Double, Lon As Double
         ' Minutes and seconds are added to the absolute degrees and the sign is put back
         ' afterwards, so -33° 30' 0" gives -33.5, not -32.5.
-        Lat = Math.Abs(Convert.ToDouble(DmsLad.Value)) + CDbl(DmsLam.Text) / 60 + CDbl(DmsLas.Text) / 3600
-        Lon = Math.Abs(Convert.ToDouble(DmsLod.Value)) + CDbl(DmsLom.Text) / 60 + CDbl(DmsLos.Text) / 3600
-        If Convert.ToDouble(DmsLad.Value) < 0 Then Lat = -Lat
-        If Convert.ToDouble(DmsLod.Value) < 0 Then Lon = -Lon
+        Lat = Math.Abs(System.Convert.ToDouble(DmsLad.Value)) + CDbl(DmsLam.Text) / 60 + CDbl(DmsLas.Text) / 3600
+        Lon = Math.Abs(System.Convert.ToDouble(DmsLod.Value)) + CDbl(DmsLom.Text) / 60 + CDbl(DmsLos.Text) / 3600
+        If System.Convert.ToDouble(DmsLad.Value) < 0 Then Lat = -Lat
+        If System.Convert.ToDouble(DmsLod.Value) < 0 Then Lon = -Lon
         ' n8 gives eight decimals in the current culture's number format.
         DmsLat.Text = Lat.ToString("n8")
         DmsLon.Text = Lon.ToString("n8")

@@ -98,10 +98,10 @@ Module MapCommon
     Public Function TextRadial(ByVal TxtStr As String,
                                ByVal CenPnt As Point3d,
                                ByVal InsPnt As Point3d,
-                               ByVal TxtSty As String,
-                               ByVal TxtSiz As Double,
-                               ByVal LinNum As Int32,
-                               ByVal RevRes As Boolean) As List(Of DBText)
+                               Optional ByVal TxtSty As String = "",
+                               Optional ByVal TxtSiz As Double = 1.0,
+                               Optional ByVal LinNum As Int32 = 1,
+                               Optional ByVal RevRes As Boolean = False) As List(Of DBText)
         Dim CltCrv As New List(Of DBText)
         Dim TxtAdj As Int32 = 0
         Dim DegCar As Double = Val(MapDefault.LblCrvSpc)

@@ -36,7 +36,7 @@ Partial Public Class MapFile
       '-----
       Case ".BLN"
         ProgressInit(ActEdt, "Processing: ", _EntLst.Count)
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           For Each CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity In _EntLst
             Dim TemPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = SupExtEntity.Points(CurEnt, 0)
             ' Each object is a block headed by its point count.
@@ -51,7 +51,7 @@ Partial Public Class MapFile
         End Using
         '-----
       Case ".FLT"
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           Dim CurCen As String
           ProgressInit(ActEdt, "Processing: ", _EntLst.Count)
           OutFil.WriteLine("# Autodesk User Defined Breakline File")
@@ -73,7 +73,7 @@ Partial Public Class MapFile
         Dim DwgCod As String = Project.DwgCodeGet
         ' Without a drawing coordinate system no file is created and Export returns False.
         ' GeoJSON, GPX and OSM all need this for the lat/lon conversion.
-        If IsValid(DwgCod) Then
+        If GenStrings.IsValid(DwgCod) Then
           Dim RecCnt As Integer = 0
           ' The whole document is built in memory and written to the file in one step at the end.
           Dim OutStr As New StringBuilder(100000)
@@ -140,7 +140,7 @@ Partial Public Class MapFile
             ProgressStop(ActEdt)
           End Using
           OutStr.AppendLine("]}")
-          Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
             ' Every literal in this buffer uses single quotes and is turned into double quotes
             ' here, all in one pass. Any single quote inside a text or attribute value is also
             ' written as a double quote.
@@ -209,8 +209,8 @@ Partial Public Class MapFile
         '----- GPX
       Case ".GPX"
         Dim DwgCod As String = Project.DwgCodeGet
-        If IsValid(DwgCod) Then
-          Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        If GenStrings.IsValid(DwgCod) Then
+          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
             Using PrjObj As New ProjectX(DwgCod, "LL84")
               OutFil.WriteLine("<?xml version='1.0' encoding='utf-8'?>")
               OutFil.WriteLine("<gpx version='1.1' creator='AlreMex MapWorks http://www.alremex.example " & My.Application.Info.Version.ToString & "'>")
@@ -262,7 +262,7 @@ Partial Public Class MapFile
         End If
         '-----
       Case ".LF"
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           ProgressInit(ActEdt, "Processing: ", _EntLst.Count)
           For Each CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity In _EntLst
             Dim TemPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = SupExtEntity.Points(CurEnt, 0)
@@ -285,7 +285,7 @@ Partial Public Class MapFile
         ' Bounds come from the editor's extents, not from the selected objects.
         Dim EntExt As Extents3d = SupExtEditor.Extents(ActEdt)
         '-----
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           OutFil.WriteLine("VERSION 300")
           OutFil.WriteLine("Charset " & DotNetSupp.GenStrings.InQuotes("WindowsLatin1", """"))
           OutFil.WriteLine("DELIMITER " & DotNetSupp.GenStrings.InQuotes(",", """"))
@@ -326,7 +326,7 @@ Partial Public Class MapFile
         End Using
         '-----
         Dim AttFil As String = Path.ChangeExtension(FilNam, ".mid")
-        Using OutFil As New StreamWriter(AttFil, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(AttFil, False, System.Text.Encoding.Default)
           If AttDic.Count > 0 Then
             For Each CurLin As String In AttLst
               OutFil.WriteLine(CurLin)
@@ -337,7 +337,7 @@ Partial Public Class MapFile
         '-----
       Case ".MOS"
         Dim RecCnt As Integer = 0
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           OutFil.WriteLine("MOSS")
           OutFil.WriteLine("GENIO," & Path.GetFileNameWithoutExtension(FilNam))
           OutFil.WriteLine("017,NORM")
@@ -381,7 +381,7 @@ Partial Public Class MapFile
         '-----
       Case ".OSM"
         Dim DwgCod As String = Project.DwgCodeGet
-        If IsValid(DwgCod) Then
+        If GenStrings.IsValid(DwgCod) Then
           Dim DwgLev As String = ""
           ' Way ids and node ids count down separately from -1. Each point gets its own node, even
           ' where two objects share a position.
@@ -457,7 +457,7 @@ Partial Public Class MapFile
           If NodStr.Length >= 2 Then NodStr = NodStr.Substring(0, NodStr.Length - 2)
           OutTxt = OutTxt.Replace("NODELIST", NodStr)
           '-----
-          Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
             OutFil.Write(OutTxt)
             OutFil.Close()
             Export = True
@@ -470,7 +470,7 @@ Partial Public Class MapFile
         End If
         '-----
       Case ".PLN"
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           ProgressInit(ActEdt, "Processing: ", _EntLst.Count)
           For Each CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity In _EntLst
             Dim TemPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = SupExtEntity.Points(CurEnt, 0)
@@ -600,7 +600,7 @@ Partial Public Class MapFile
             ProgressStop(ActEdt)
           End Using
           '-----
-          If IsValid(PrjStr) Then
+          If GenStrings.IsValid(PrjStr) Then
             Dim PrjNam As String = Path.ChangeExtension(SavNam, ".prj")
             File.WriteAllText(PrjNam, PrjStr)
           End If
@@ -609,7 +609,7 @@ Partial Public Class MapFile
         SetStatus(ActEdt, "")
         '-----
       Case ".TXT"
-        Using OutFil As New StreamWriter(FilNam, False, Text.Encoding.Default)
+        Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
           ProgressInit(ActEdt, "Exporting: ", _EntLst.Count)
           For Each CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity In _EntLst
             Dim TemPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = SupExtEntity.Points(CurEnt, 0)

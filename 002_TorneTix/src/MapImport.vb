@@ -100,7 +100,7 @@ Public Class MapImport
                                 If TypeOf MapEnt Is DBPoint Then
                                     Dim EntKey As String = ""
                                     Dim EntVal As String = ""
-                                    Dim ExtDat As Dictionary(Of String, String) = GetExtended(MapEnt, "DSMW_XDATA")
+                                    Dim ExtDat As Dictionary(Of String, String) = SupExtEntity.GetExtended(MapEnt, "DSMW_XDATA")
                                     For Each MapKvp As KeyValuePair(Of String, String) In ExtDat
                                         ' The first extended-data key matching NAME or POINT, in
                                         ' any case, supplies the point number. The loop stops

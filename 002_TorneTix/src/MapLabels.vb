@@ -97,7 +97,7 @@ Public Module MapLabels
                 ' winding of mid, end and centre decides the direction of the turn.
                 Dim EndAng As Double = Azimuth(CntPnt, MidPnt) + 360
                 Dim BegAng As Double = Azimuth(CntPnt, BegPnt) + 360
-                If Clockwise(New List(Of Point3d)({MidPnt, BegPnt, CntPnt})) Then
+                If SupExtPoint3d.Clockwise(New List(Of Point3d)({MidPnt, BegPnt, CntPnt})) Then
                     LabPnt = PntPolar(CntPnt, EndAng - IntAng, Distance(CntPnt, MidPnt, False), Double.MinValue)
                 Else
                     LabPnt = PntPolar(CntPnt, EndAng + IntAng, Distance(CntPnt, MidPnt, False), Double.MinValue)
@@ -230,7 +230,7 @@ Public Module MapLabels
                 ' At least two points are needed for one segment. Each consecutive pair gets one
                 ' aligned dimension.
                 Dim EntLis As List(Of Point3d) = DimEnt.Points(-1)
-                DstYes = Clockwise(EntLis)
+                DstYes = SupExtPoint3d.Clockwise(EntLis)
                 If EntLis.Count > 1 Then
                     'LOOP THROUGH POLYLINE SEGMENTS
                     For iInt As Integer = 0 To EntLis.Count - 2

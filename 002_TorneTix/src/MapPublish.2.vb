@@ -16,6 +16,7 @@ Imports Autodesk.AutoCAD.Colors
 Partial Public Class MapPublish
     Inherits System.Windows.Forms.Form
 
+#If False Then ' These controls are declared in MapPublish.vb.
     Friend WithEvents KmlLyo As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents FinLyo As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents BegPan As System.Windows.Forms.Panel
@@ -68,6 +69,7 @@ Partial Public Class MapPublish
     Friend WithEvents GeoFpv As System.Windows.Forms.NumericUpDown
     Friend WithEvents GeoFlb As System.Windows.Forms.Label
     Friend WithEvents GeoEdg As System.Windows.Forms.CheckBox
+#End If
 
 #Region "Form Handlers"
 

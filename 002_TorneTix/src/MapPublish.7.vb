@@ -89,7 +89,7 @@ Partial Public Class MapPublish
                     DotNetSupp.GenSystem.DoEvents()
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Obtaining Survey Points ... ", False)
                     DotNetSupp.GenSystem.DoEvents()
-                    Dim PtsLst As List(Of SurveyPoint) = Me.Points.GetAll
+                    Dim PtsLst As List(Of SurveyPoint) = Points.GetAll
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Obtaining Survey Points ... Done", True)
                     DotNetSupp.GenSystem.DoEvents()
 
@@ -296,11 +296,11 @@ Partial Public Class MapPublish
                                 Case "Hatch"
                                     Dim Hat As Hatch = ent
                                     If Hat.PatternName.ToUpper = "SOLID" Then
-                                        Dim Pls As List(Of KeyValuePair(Of String, Polyline)) = Generic.SupExtHatch.ToPolylines(Hat)
+                                        Dim Pls As List(Of KeyValuePair(Of String, Polyline)) = SupExtHatch.ToPolylines(Hat)
                                     Else
                                         ' Non-solid hatch patterns are emitted as separate line
                                         ' segments in the entity's adjusted colour.
-                                        Dim Segs As List(Of Segment) = Generic.SupExtHatch.ToSegments(Hat)
+                                        Dim Segs As List(Of Segment) = SupExtHatch.ToSegments(Hat)
                                         Dim Colour As Drawing.Color = DotNetSupp.GenColor.Adjust(SupExtEntity.TrueColor(ent), Me.ColAdj.Value)
                                         Buffer.Append(Me.MultiLines(ProLat, CType(ent, DBObject).Handle.ToString, Colour, Segs))
                                     End If

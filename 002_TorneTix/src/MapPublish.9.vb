@@ -34,7 +34,7 @@ Partial Public Class MapPublish
             ByVal UseCol As Drawing.Color, _
             ByVal PlnLst As List(Of Polyline)) As String
 
-        Dim Resp As New Text.StringBuilder
+        Dim Resp As New System.Text.StringBuilder
         If OutKml.Checked = True Then
             Resp.AppendLine(StrDup(3, vbTab) & "<Placemark>")
             Resp.AppendLine(StrDup(4, vbTab) & "<name>" & EntNam & "</name>")

@@ -302,9 +302,9 @@ Public Class PadBuilder
 
         'Ground triangle
         Dim NewTri As Triangle = UseTri.Clone
-        NewTri.ElevationA = Surfaces.ElevAtPoint(UseTri.PointA, SurNam)
-        NewTri.ElevationB = Surfaces.ElevAtPoint(UseTri.PointB, SurNam)
-        NewTri.ElevationC = Surfaces.ElevAtPoint(UseTri.PointC, SurNam)
+        NewTri.PointA = New Point3d(NewTri.PointA.X, NewTri.PointA.Y, Surfaces.ElevAtPoint(UseTri.PointA, SurNam))
+        NewTri.PointB = New Point3d(NewTri.PointB.X, NewTri.PointB.Y, Surfaces.ElevAtPoint(UseTri.PointB, SurNam))
+        NewTri.PointC = New Point3d(NewTri.PointC.X, NewTri.PointC.Y, Surfaces.ElevAtPoint(UseTri.PointC, SurNam))
 
         'Add triangle
         GrdLst.Add(NewTri)
@@ -339,7 +339,7 @@ Public Class PadBuilder
           FinLst.Add(OrgTri)
 
           Dim Gnd01 As Triangle = OrgTri.Clone
-          Gnd01.ElevationA = Surfaces.ElevAtPoint(OrgTri.PointA, SurNam)
+          Gnd01.PointA = New Point3d(Gnd01.PointA.X, Gnd01.PointA.Y, Surfaces.ElevAtPoint(OrgTri.PointA, SurNam))
           GrdLst.Add(Gnd01)
         Else
 
@@ -349,14 +349,14 @@ Public Class PadBuilder
                                                 BegSeg.EndPnt,
                                                 CurSeg.EndPnt, 0)
           Dim Gnd00 As Triangle = OrgTr0.Clone
-          Gnd00.ElevationA = Surfaces.ElevAtPoint(BegSeg.BegPnt, SurNam)
+          Gnd00.PointA = New Point3d(Gnd00.PointA.X, Gnd00.PointA.Y, Surfaces.ElevAtPoint(BegSeg.BegPnt, SurNam))
 
           Dim OrgTr1 As Triangle = New Triangle(BegSeg.BegPnt,
                                                 CurSeg.EndPnt,
                                                 CurSeg.BegPnt, 0)
           Dim Gnd01 As Triangle = OrgTr1.Clone
-          Gnd01.ElevationA = Surfaces.ElevAtPoint(BegSeg.BegPnt, SurNam)
-          Gnd01.ElevationC = Surfaces.ElevAtPoint(CurSeg.BegPnt, SurNam)
+          Gnd01.PointA = New Point3d(Gnd01.PointA.X, Gnd01.PointA.Y, Surfaces.ElevAtPoint(BegSeg.BegPnt, SurNam))
+          Gnd01.PointC = New Point3d(Gnd01.PointC.X, Gnd01.PointC.Y, Surfaces.ElevAtPoint(CurSeg.BegPnt, SurNam))
 
           'Add triangles
           FinLst.Add(OrgTr0)

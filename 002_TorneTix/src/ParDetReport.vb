@@ -162,7 +162,7 @@ Public Class ParDetReport
                         ' the point lies within the tolerance on either side of the alignment.
                         ' Otherwise the station, offset and alignment cells stay empty.
                         If Alignments.StationOffset(parAli.HorOid, parPnt.Y, parPnt.X, staPos, offDis) Then
-                            If Math.Abs(offDis) <= Convert.ToDouble(TolVal.Value) Then
+                            If Math.Abs(offDis) <= System.Convert.ToDouble(TolVal.Value) Then
                                 aliPnt = True
                             End If
                         End If

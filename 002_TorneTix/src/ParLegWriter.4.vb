@@ -104,7 +104,7 @@ Partial Public Class ParLegWriter
             If Alignments.StationOffset(TopAli, PntOr1.Y, PntOr1.X, Station, OffSet) Then
                 ' A tolerance of zero or less accepts any offset. A positive tolerance drops the
                 ' station wording when the offset exceeds it.
-                Dim CanUse = CBool(IIf(Convert.ToDouble(TolVal.Value) > 0 AndAlso OffSet > Convert.ToDouble(TolVal.Value), False, True))
+                Dim CanUse = CBool(IIf(System.Convert.ToDouble(TolVal.Value) > 0 AndAlso OffSet > System.Convert.ToDouble(TolVal.Value), False, True))
                 If CanUse Then
                     ' The alignment name is the text two characters past "|". For example, "Site |
                     ' Main" gives "Main".
@@ -441,7 +441,7 @@ Partial Public Class ParLegWriter
                     Dim Station As Double
                     Dim OffSet As Double
                     If Alignments.StationOffset(TopAli, PntNow3d.Y, PntNow3d.X, Station, OffSet) Then
-                        Dim CanUse = CBool(IIf(Convert.ToDouble(TolVal.Value) > 0 AndAlso OffSet > Convert.ToDouble(TolVal.Value), False, True))
+                        Dim CanUse = CBool(IIf(System.Convert.ToDouble(TolVal.Value) > 0 AndAlso OffSet > System.Convert.ToDouble(TolVal.Value), False, True))
                         If CanUse Then
                             work = work.Replace("[AliName]", CStr(IIf(AliLst.Text.Contains("|"), AliLst.Text.Substring(AliLst.Text.IndexOf("|") + 2), AliLst.Text)))
                             work = work.Replace("[AliSide]", CStr(IIf(OffSet < 0, "left", "right")))

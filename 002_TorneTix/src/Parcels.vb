@@ -149,7 +149,7 @@ Public Module Parcels 'Manage parcel groups
                         ' Always overwritten by one of the two branches below.
                         Dim LabStr = "???"
                         If BlkTb.IsDynamicBlock Then
-                            Dim BlkPro = GetProperties(BlkTb)
+                            Dim BlkPro = SupExtBlockRef.GetProperties(BlkTb)
                             If BlkPro.ContainsKey("Angle") AndAlso _
                                BlkPro.ContainsKey("Distance") Then
                                 Dim LabDir = Math2Azimuth(GenStrings.ToDouble(BlkPro("Angle")))
@@ -250,11 +250,11 @@ Public Module Parcels 'Manage parcel groups
             ' polyline is reversed.
             If SupExtPoint3d.IsValid(ObjPnt) Then
                 If Not SupExtPoint3d.FuzzEquals(BndPln.StartPoint, ObjPnt, True) Then
-                    SetOrigin(BndPln, ObjPnt)
+                    SupExtPolyline.SetOrigin(BndPln, ObjPnt)
                 End If
                 If ObjRot > -1 Then
                     If Not GenDouble.FuzzEqual(AngleMath(BndPln.StartPoint, BndPln.GetPoint3dAt(1)), _
-                        ObjRot, 0.00000001) Then Reverse(BndPln)
+                        ObjRot, 0.00000001) Then SupExtPolyline.Reverse(BndPln)
                 End If
             End If
             '###########################################################################################
@@ -263,7 +263,7 @@ Public Module Parcels 'Manage parcel groups
             RetGrp.PlnObj = BndPln
             RetGrp.AreVal = BndPln.Area
             RetGrp.CenPnt = Centroid(SupExtEntity.Points(BndPln, -1), CentroidMethod.AlwaysInside)
-            RetGrp.ClkWis = ClockWise(SupExtCurve.Points(BndPln))
+            RetGrp.ClkWis = SupExtPoint3d.ClockWise(SupExtCurve.Points(BndPln))
             ' Overwrites the polyline id set earlier, so whenever a boundary exists ObjOid ends as
             ' the group's id.
             RetGrp.ObjOid = RetGrf.ObjectId

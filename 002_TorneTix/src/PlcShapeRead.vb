@@ -73,7 +73,7 @@ Public Class PlcShapeRead
 									' minor. With an interval of 0, Double Mod yields NaN, so
 									' every line goes to the minor layer.
 									Dbl = Math.Round(PlL.Elevation, 3)
-									Dim Chk As Double = Dbl Mod Convert.ToDouble(ConInt.Value)
+									Dim Chk As Double = Dbl Mod System.Convert.ToDouble(ConInt.Value)
 									If Chk = 0 Then
 										Fnt = MajLst.Text
 										' A layer entry wrapped in angle brackets names a DBF

@@ -112,7 +112,7 @@ Public Class PntAddDialog
         NewPnt.FullDescription = PntDes.Text
 
         Dim NewPnts As New List(Of SurveyPoint)({NewPnt})
-        Dim AddPnts As List(Of SurveyPoint) = Points.Add(NewPnts, True, PntGrp.Text)
+        Dim AddPnts As List(Of ObjectId) = Points.Add(NewPnts, True, PntGrp.Text)
 
         ' Success means every submitted point came back. Here that is one point.
         If AddPnts.Count = NewPnts.Count Then

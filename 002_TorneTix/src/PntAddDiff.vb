@@ -55,7 +55,7 @@ Public Class PntAddDiff
 
                         Dim PntEnt As Entity = PntOid.GetObject(OpenMode.ForWrite)
 
-                        Call SetExtended(PntEnt, PntDat, "DSMW_XDATA")
+                        Call SupExtEntity.SetExtended(PntEnt, PntDat, "DSMW_XDATA")
 
                     Next
 

@@ -181,7 +181,7 @@ Partial Public Class PntAddTraverse
     End Sub
 
     Private Sub TbrCpy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrCpy.Click
-        Copy(WrkGrd)
+        GenDataGrid.Copy(WrkGrd)
     End Sub
 
     Private Sub TbrExl_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrExl.Click

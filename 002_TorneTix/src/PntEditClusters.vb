@@ -29,9 +29,9 @@ Public Class PntEditClusters
                             .FullDescription = WrkGrd.Item(11, I).Value
                         End With
                         Dim TmpLst As New List(Of SurveyPoint)({CrtPnt})
-                        ' Points.Add returns the points it created. A shorter list means this
+                        ' Points.Add returns the ids of the points it created. A shorter list means this
                         ' point failed; the error is echoed and the loop goes on.
-                        Dim CrtLst As List(Of SurveyPoint) = Points.Add(TmpLst, True, "")
+                        Dim CrtLst As List(Of ObjectId) = Points.Add(TmpLst, True, "")
                         If CrtLst.Count < TmpLst.Count Then
                             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Adding Point [" & CrtPnt.Point & "]", True)
                         End If

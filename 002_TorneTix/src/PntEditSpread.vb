@@ -43,7 +43,7 @@ Public Class PntEditSpread
     ''' Points are read and the grid filled inside a transaction that is disposed without Commit.
     ''' </summary>
     Private Sub MainForm_Load(ByVal sender As Object, e As System.EventArgs) Handles MyBase.Load
-        If ActEdt.DarkTheme Then Me.SetDark(AppUseBlu)
+        If ActEdt.DarkTheme Then SetDark(Me, AppUseBlu)
         ' The product name prefixes the title only when no debugger is attached.
         If (Not Debugger.IsAttached) Then Me.Text = "MapWorks " & Me.Text
         Using Tctn As Transaction = ActDbs.TransactionManager.StartTransaction                           'begin transaction

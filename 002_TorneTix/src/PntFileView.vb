@@ -99,7 +99,7 @@ Public Class PntFileView
 
     'Hanlde Tool Bar Copy Click Event 
     Private Sub TbrCpy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrCpy.Click
-        Copy(ResGrd)
+        GenDataGrid.Copy(ResGrd)
     End Sub
 
     'Handle Tool Bar Send to Excel Click Event

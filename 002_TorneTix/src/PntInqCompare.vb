@@ -362,7 +362,7 @@ Public Class PntInqCompare
             ' ====================================
             ' Get Alignments
             ' ====================================
-            Dim AliNam As List(Of String) = GetList()
+            Dim AliNam As List(Of String) = Alignments.GetList()
             If (AliNam.Count > 0) Then
                 AliLst.Items.AddRange(AliNam.ToArray())
             Else

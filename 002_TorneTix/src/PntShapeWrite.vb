@@ -503,7 +503,7 @@ Public Class PntShapeWrite
             '
             Dim ShpFil As String
             '
-            If ShpDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If ShpDlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 ShpFil = IO.Path.GetFileNameWithoutExtension(ShpDlg.FileName)
                 ' Only the base name is checked against the 8-character limit. A failing name
                 ' disables OK until a valid one is chosen.

@@ -289,7 +289,7 @@ Public Class PointFile
             Case ".CGO"
 
                 Dim FilNum As Integer = FreeFile()
-                FileOpen(FilNum, FilNam, OpenMode.Binary)
+                FileOpen(FilNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 Dim SigStr As String = InputString(FilNum, 12)
                 If SigStr = "CTCOGO 1.00D" Then
                     Seek(FilNum, 28)
@@ -357,7 +357,7 @@ Public Class PointFile
                 Dim TDSHed As New TripodDataHeader
                 Dim TDSPnt As New TripodDataRecord
                 Dim FilNum As Integer = FreeFile()
-                FileOpen(FilNum, FilNam, OpenMode.Binary)
+                FileOpen(FilNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 FileGet(FilNum, TDSHed)
                 ' The header is 38 bytes (10 + 20 + 4 + 4) and each record is 45 bytes (4 + 3×8 +
                 ' 17), per the structures below. A 938-byte file holds (938 − 38) / 45 = 20
@@ -384,7 +384,7 @@ Public Class PointFile
                 Dim CrdNum As Integer = FreeFile()
                 Dim HedCrd As New SurvCADDAlphaHeader
                 Dim HedAph As New SurvCADDAlphaRecord
-                FileOpen(CrdNum, FilNam, OpenMode.Binary)
+                FileOpen(CrdNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 Dim LofLen As Integer = LOF(CrdNum)
                 Dim PntCnt As Integer
                 'See if alpha point file
@@ -875,7 +875,7 @@ Public Class PointFile
             Case ".TDS"
 
                 Dim TDSNum As Integer = FreeFile()
-                FileOpen(TDSNum, FilNam, OpenMode.Binary)
+                FileOpen(TDSNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 Dim SigStr As String = InputString(TDSNum, 25)
                 If SigStr = "TDS Construction Job File" Then
                     ' Each record is 152 bytes (35 + 50 + 3×8 + 43), starting at position 3300.
@@ -1086,7 +1086,7 @@ Public Class PointFile
                 ' Binary mode opens an existing file without truncating it, so without the delete,
                 ' bytes past the new end would survive from the old file.
                 If File.Exists(FilNam) Then File.Delete(FilNam)
-                FileOpen(FilNum, FilNam, OpenMode.Binary)
+                FileOpen(FilNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 FilePut(FilNum, TDSHed)
                 Dim TDSPnt As New TripodDataRecord
                 For Each ExtPnt As SurveyPoint In _PntLst
@@ -1114,7 +1114,7 @@ Public Class PointFile
                     .Id = 0.0#
                 End With
                 If File.Exists(FilNam) Then File.Delete(FilNam)
-                FileOpen(FilNum, FilNam, OpenMode.Binary)
+                FileOpen(FilNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary)
                 FilePut(FilNum, HedCrd)
                 For Each ExtPnt As SurveyPoint In _PntLst
                     With HedAph
@@ -1362,7 +1362,7 @@ Public Class PointFile
                 Export = True
             Case ".PRO"
                 Dim NorFmt As String = "0.00000000"
-                FileOpen(FilNum, FilNam, OpenMode.Output)
+                FileOpen(FilNum, FilNam, Microsoft.VisualBasic.OpenMode.Output)
                 For Each PntEnt As SurveyPoint In _PntLst
                     Print(FilNum, " STORE ")
                     ' Fields are right-justified to fixed widths of 6, 24, 24 and 15, with eight

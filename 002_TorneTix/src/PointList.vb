@@ -193,6 +193,7 @@ Public Module PointList
     ''' <summary>
     ''' Returns the index of the first point within 0.00000001 of FndLoc, or -1 when none is found.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()> _
     Public Function IndexOf(ByVal PntLst As List(Of SurveyPoint), _
                               ByVal FndLoc As Point3d) _
                               As Integer
@@ -244,6 +245,7 @@ Public Module PointList
     ''' <summary>
     ''' Matches the name exactly, with case sensitivity. Returns the first index found, or -1.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()> _
     Public Function IndexOf(ByVal PntLst As List(Of SurveyPoint), _
                             ByVal FndPnt As String) _
                             As Integer
@@ -268,6 +270,7 @@ Public Module PointList
     ''' <summary>
     ''' When no point has this name, the result is the default Point3d, (0, 0, 0).
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()> _
     Public Function LocationOf(ByVal PntLst As List(Of SurveyPoint), _
                                ByVal FndPnt As String) As Point3d
 

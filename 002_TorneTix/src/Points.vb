@@ -962,7 +962,7 @@ End Function
     ''' ValPik stays False when the prompt is cancelled or typed text matches no point. Callers must
     ''' test it before using PntLoc or PntOid.
     ''' </summary>
-    Public Function SelectPoint(ByVal PmtStr As String, ByVal BasPnt As Point3d) As PickPoint
+    Public Function SelectPoint(ByVal PmtStr As String, Optional ByVal BasPnt As Point3d = Nothing) As PickPoint
 
         ' GET POINTS TO WORK WITH...
         Dim PntPmt As PromptPointOptions

@@ -130,7 +130,7 @@ Public Module PrjCmdUtils
                                 CmsEnt.XData = Xbuff
                             End Using
                             ' Runs after the XData is assigned, inside the same transaction.
-                            ObjectUpdate(ResVal)
+                            AppCommand.ObjectUpdate(ResVal)
                         End If
                         '
                         ' Complete Transaction
@@ -166,7 +166,7 @@ Public Module PrjCmdUtils
                                     ' relabels every selected marker.
                                     CmsEnt.XData = Xbuff
                                 End Using
-                                ObjectUpdate(ObjId)
+                                AppCommand.ObjectUpdate(ObjId)
                             Next
                             TrXact.Commit()
                         End Using
@@ -277,7 +277,7 @@ Public Module PrjCmdUtils
                     End Using
                     '
                     ' Odd thing, but update has to be done after the XData is attached for some reason
-                    Call ObjectUpdate(EntIds)
+                    Call AppCommand.ObjectUpdate(EntIds)
                 End If
                 '
             Else
@@ -409,7 +409,7 @@ NoGo:
                             Client.Headers.Add("user-agent", "Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.2; .NET CLR 1.0.3705;)")
                             Client.Headers.Add("Referer", "http://www.microsoft.com")
                             Dim Ary() As Byte = Client.DownloadData(AdrStr)
-                            Dim Result As String = Text.Encoding.Default.GetString(Ary)
+                            Dim Result As String = System.Text.Encoding.Default.GetString(Ary)
                             Dim XmlDoc As New XmlDocument
                             ' No resolver means DTDs and external entities in the response are not
                             ' fetched.
@@ -481,7 +481,7 @@ NoGo:
                             Client.Headers.Add("user-agent", "Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.2; .NET CLR 1.0.3705;)")
                             Client.Headers.Add("Referer", "http://www.microsoft.com")
                             Dim Ary() As Byte = Client.DownloadData(RevStr)
-                            Dim Result As String = Text.Encoding.Default.GetString(Ary)
+                            Dim Result As String = System.Text.Encoding.Default.GetString(Ary)
                             Dim XmlDoc As New XmlDocument
                             XmlDoc.XmlResolver = Nothing
                             XmlDoc.LoadXml(Result)
@@ -969,11 +969,11 @@ NoGo:
                             ' returned them.
                             StpLst.Reverse()
                             Call BackupFile(StpFil, False)
-                            Using StpTxt As New StreamWriter(StpFil, False, Text.Encoding.Default)
+                            Using StpTxt As New StreamWriter(StpFil, False, System.Text.Encoding.Default)
                                 StpTxt.WriteLine("stop_id,stop_code,stop_name,stop_lat,stop_lon,stop_url")
                                 For Each MrkId As ObjectId In StpLst
                                     Dim MrkEnt As Entity = MrkId.GetObject(OpenMode.ForRead)
-                                    Dim StpXdt As Dictionary(Of String, String) = GetExtended(MrkEnt, "DSMW_XDATA")
+                                    Dim StpXdt As Dictionary(Of String, String) = SupExtEntity.GetExtended(MrkEnt, "DSMW_XDATA")
                                     Dim MrkDat As GeoMarker.MarkerData = GeoMarker.GetData(MrkId)
                                     Dim LatLon As Point3d = ToLatLon(MrkDat.InsPnt, False)
                                     ' The default stop_id is the handle in hex, for example handle
@@ -1007,13 +1007,13 @@ NoGo:
                         If ShpLst.Count > 0 Then
                             ShpLst.Reverse()
                             Call BackupFile(ShpFil, False)
-                            Using StpTxt As New StreamWriter(ShpFil, False, Text.Encoding.Default)
+                            Using StpTxt As New StreamWriter(ShpFil, False, System.Text.Encoding.Default)
                                 ' The header lists longitude before latitude, and each row writes
                                 ' X (longitude) before Y (latitude) to match.
                                 StpTxt.WriteLine("shape_id,shape_pt_lon,shape_pt_lat,shape_pt_sequence")
                                 For Each ShpId As ObjectId In ShpLst
                                     Dim ShpEnt As Polyline = ShpId.GetObject(OpenMode.ForRead)
-                                    Dim ShpXdt As Dictionary(Of String, String) = GetExtended(ShpEnt, "DSMW_XDATA")
+                                    Dim ShpXdt As Dictionary(Of String, String) = SupExtEntity.GetExtended(ShpEnt, "DSMW_XDATA")
                                     Dim ShpName As String = ShpId.Handle.Value.ToString("X").ToUpper
                                     If ShpXdt.ContainsKey("SHAPE_ID") Then ShpName = ShpXdt("SHAPE_ID")
                                     Dim PntLst As New List(Of Point3d)
@@ -1069,7 +1069,7 @@ NoGo:
                     '
                     ' Process stops
                     If IO.File.Exists(StpFil) Then
-                        Using StpTxt As IO.StreamReader = New IO.StreamReader(StpFil, Text.Encoding.Default)
+                        Using StpTxt As IO.StreamReader = New IO.StreamReader(StpFil, System.Text.Encoding.Default)
                             Dim StpFld As List(Of String)
                             Dim StrVal As String
                             ' One MarkerData is reused for every row; all three fields are
@@ -1114,7 +1114,7 @@ NoGo:
                                     ' ArgumentOutOfRangeException.
                                     CmsDic.Add(StpFld(StpSeq).ToUpper, UnQuote(StpDat(StpSeq)))
                                 Next
-                                SetExtended(CmsEnt, CmsDic, "DSMW_XDATA")
+                                SupExtEntity.SetExtended(CmsEnt, CmsDic, "DSMW_XDATA")
                             Loop
                             StpTxt.Close()
                         End Using
@@ -1123,7 +1123,7 @@ NoGo:
                     ' Process Shapes
                     If IO.File.Exists(ShpFil) Then
                         Dim ShpLst As Dictionary(Of String, List(Of Point3d)) = New Dictionary(Of String, List(Of Point3d))
-                        Using StpTxt As IO.StreamReader = New IO.StreamReader(ShpFil, Text.Encoding.Default)
+                        Using StpTxt As IO.StreamReader = New IO.StreamReader(ShpFil, System.Text.Encoding.Default)
                             Dim StpFld As List(Of String)
                             Dim StrVal As String
                             '
@@ -1169,7 +1169,7 @@ NoGo:
                             ' Storing SHAPE_ID makes a later export reuse this id instead of the
                             ' polyline handle.
                             ShpXdt.Add("SHAPE_ID", ShpNam)
-                            Call SetExtended(ShpPly, ShpXdt, "DSMW_XDATA")
+                            Call SupExtEntity.SetExtended(ShpPly, ShpXdt, "DSMW_XDATA")
                         Next
                     End If
                     TrXact.Commit()
@@ -1251,7 +1251,7 @@ NoGo:
                         ' The temp file name is fixed, so each run overwrites the previous
                         ' download.
                         Dim OsmFil As String = Path.GetTempPath & "tempfile.osm"
-                        Using SwrTxt As New IO.StreamWriter(OsmFil, False, Text.Encoding.UTF8)
+                        Using SwrTxt As New IO.StreamWriter(OsmFil, False, System.Text.Encoding.UTF8)
                             SwrTxt.Write(ResTxt)
                             SwrTxt.Close()
                         End Using
@@ -1328,7 +1328,7 @@ NoGo:
                                 '
                                 ' Add to drawing
                                 WayPly.Plinegen = True
-                                Call SetExtended(WayPly, WayDic, "DSMW_XDATA")
+                                Call SupExtEntity.SetExtended(WayPly, WayDic, "DSMW_XDATA")
                                 MdlSpc.AppendEntity(WayPly)
                                 TrXact.AddNewlyCreatedDBObject(WayPly, True)
                             End Using
@@ -1588,7 +1588,7 @@ NoGo:
                     Dim CmsPly As New Polyline(4)
                     CmsPly.SetDatabaseDefaults()
                     For Seg As Integer = 0 To GooPnt.Count - 1
-                        CmsPly.AddVertexAt(Seg, To2D(GooPnt(Seg)), 0, 0, 0)
+                        CmsPly.AddVertexAt(Seg, SupExtPoint3d.To2D(GooPnt(Seg)), 0, 0, 0)
                     Next
                     CmsPly.Closed = True
                     MdlSpc.AppendEntity(CmsPly)

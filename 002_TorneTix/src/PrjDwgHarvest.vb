@@ -595,7 +595,7 @@ Partial Public Class PrjDwgHarvest
 
             SetDlg.Title = "Designate Output File"
 
-            If SetDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If SetDlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 TarFil.Text = SetDlg.FileName
             End If
 
@@ -615,7 +615,7 @@ Partial Public Class PrjDwgHarvest
                 FbsDlg.SelectedPath = FolNam.Text & "\"
             End If
 
-            If FbsDlg.ShowDialog = Windows.Forms.DialogResult.OK Then FolNam.Text = FbsDlg.SelectedPath
+            If FbsDlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then FolNam.Text = FbsDlg.SelectedPath
         End Using
 
     End Sub

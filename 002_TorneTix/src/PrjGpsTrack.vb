@@ -639,7 +639,7 @@ Public Class PrjGpsTrack
 
                     Dim BTR As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
 
-                    Using TrkPln As New Polyline3d(Poly3dType.SimplePoly, ToCollection(TrkLst), False)
+                    Using TrkPln As New Polyline3d(Poly3dType.SimplePoly, SupExtPntCollection.ToCollection(TrkLst), False)
                         TrkPln.SetDatabaseDefaults()
                         BTR.AppendEntity(TrkPln)
                         ACT.AddNewlyCreatedDBObject(TrkPln, True)
@@ -662,7 +662,7 @@ Public Class PrjGpsTrack
                         .Add("DESC", TrkDes.Text)
                     End With
 
-                    SetExtended(TrkEnt, TrkDat, "DSMW_XDATA")
+                    SupExtEntity.SetExtended(TrkEnt, TrkDat, "DSMW_XDATA")
 
                     ACT.Commit()
 

@@ -147,7 +147,7 @@ Module ProCmdUtils
                                                             ' far. The file left after the last object holds all
                                                             ' of them. No separator line marks where one
                                                             ' polyline ends.
-                                                            Using sw As New IO.StreamWriter(oDlgFil.FileName, False, Text.Encoding.Default)
+                                                            Using sw As New IO.StreamWriter(oDlgFil.FileName, False, System.Text.Encoding.Default)
                                                                 sw.WriteLine("Station,Elevation")
                                                                 For Each oLstPnt In oAllPly
                                                                     For Each oVerPnt As Point2d In oLstPnt

@@ -85,7 +85,7 @@ Public Class ProPolyline
 
                     Dim ObjEnt As Entity = ObjId.GetObject(OpenMode.ForWrite)
 
-                    Update(ObjEnt)
+                    SupExtEntity.Update(ObjEnt)
 
                 Next
 
@@ -217,7 +217,7 @@ Public Class ProPolyline
 
             ' Load Alignment List 
             '
-            Dim LabNam As List(Of String) = GetList()
+            Dim LabNam As List(Of String) = Alignments.GetList()
             If LabNam.Count > 0 Then
                 AliLst.Items.AddRange(LabNam.ToArray)
                 ' Selecting an index raises SelectedIndexChanged, which loads AliInf. So AliInf is
@@ -264,7 +264,7 @@ Public Class ProPolyline
                 '
                 Dim MyPln As Polyline3d = PsrOid.ObjectId.GetObject(OpenMode.ForRead)
 
-                Dim MyLst As List(Of Vertex3d) = GetData(MyPln)
+                Dim MyLst As List(Of Vertex3d) = GenFigures.GetData(MyPln)
 
                 ObjCol = ColorShown(MyPln)
 
@@ -276,7 +276,7 @@ Public Class ProPolyline
 
                     Dim Lgt As Double
 
-                    For Each pnt As Point3d In Points(MyPln)
+                    For Each pnt As Point3d In SupExtCurve.Points(MyPln)
 
                         Lgt = MyPln.GetDistAtPoint(pnt)
 
@@ -290,7 +290,7 @@ Public Class ProPolyline
 
                     Dim Sta, Off As Double
 
-                    For Each pnt As Point3d In Points(MyPln)
+                    For Each pnt As Point3d In SupExtCurve.Points(MyPln)
 
                         ' The alignment query takes Y before X. The offset is discarded.
                         StationOffset(AliInf.HorOid, pnt.Y, pnt.X, Sta, Off)

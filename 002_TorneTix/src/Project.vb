@@ -1429,8 +1429,8 @@ Public Module Project
       Dim BegTim As Date = Now
       EchoString(ActEdt, "DS> Initializing Projection Data ... ", False)
       NamTbl.Columns.Add("AutCod", GetType([String]))
-      NamTbl.Columns.Add("EpsCod", GetType([Integer]))
-      NumTbl.Columns.Add("EpsCod", GetType([Integer]))
+      NamTbl.Columns.Add("EpsCod", GetType(Integer))
+      NumTbl.Columns.Add("EpsCod", GetType(Integer))
       NumTbl.Columns.Add("AutCod", GetType(System.String))
       Dim MyDir As String
       Dim DatSet As New DataSet

@@ -73,8 +73,8 @@ Public Class SecConnect
               Dim CurOff As Double = 0.0
               Dim PrvAng As Double = 0.0
               Dim BegSta As Double = 0.0
-              Dim CurPnt As Point3d = Origin
-              Dim PrvPnt As Point3d = Origin
+              Dim CurPnt As Point3d = Point3d.Origin
+              Dim PrvPnt As Point3d = Point3d.Origin
               Dim AngCal As Double = 0.0
               Dim StaLen As Double = 0.0
               Dim LinCur As Polyline = GetPolyLine(AliInf.HorOid)
@@ -252,7 +252,7 @@ Public Class SecConnect
       GrpLst.Items.AddRange(GrpNms.ToArray)
       ' Setting the index raises SelectedIndexChanged, which loads SvyPts for the first group.
       GrpLst.SelectedIndex = 0
-      Dim AliNms As List(Of String) = GetList()
+      Dim AliNms As List(Of String) = Alignments.GetList()
       If AliNms.Count > 0 Then
         AliLst.Items.AddRange(AliNms.ToArray)
         AliLst.SelectedIndex = 0

@@ -89,7 +89,7 @@ Partial Public Class SecGenerate
                             ' Points whose station and offset cannot be evaluated are dropped, so
                             ' SerOff can hold fewer points than the polyline.
                             Dim SerOff As New List(Of Point2d)              'the poly3d should have one point per calculated station, do a check
-                            For Each SerPnt As Point3d In Points(SerPly)    'so go thru the points and find the offset
+                            For Each SerPnt As Point3d In SupExtCurve.Points(SerPly)    'so go thru the points and find the offset
                                 Dim ChkSta As Double                        'we need these but do not need them
                                 Dim ChkOff As Double                        'but reuse these for each point
                                 If Alignments.StationOffset(AliInf.HorOid, SerPnt.Y, SerPnt.X, ChkSta, ChkOff) Then      'evaluate the position

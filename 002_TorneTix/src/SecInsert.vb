@@ -55,7 +55,7 @@ Public Class SecInsert
           Dim SecBtr As BlockTableRecord =
           CType(BtrId.GetObject(OpenMode.ForRead, False), BlockTableRecord)
           Dim SecPnt As New Point3d(InsX, InsY, 0.0)
-          Dim SecExt As Extents3d = Extents(SecBtr)
+          Dim SecExt As Extents3d = SupExtEntity.Extents(SecBtr)
 
           'Block insert
           Using SecRef As New BlockReference(SecPnt, BT(BtrKey))

@@ -129,7 +129,7 @@ Public Class SecSampleLines
         SmpPcs.Checked = RegGetValue("MapWorks", ObjKey, "SmpPcs", True)
         DelOld.Checked = RegGetValue("MapWorks", ObjKey, "DelOld", True)
         Using Tnx As Transaction = ActDbs.TransactionManager.StartTransaction
-            Dim AliLst As List(Of String) = GetList()
+            Dim AliLst As List(Of String) = Alignments.GetList()
             If AliLst.Count > 0 Then
                 Me.AliLst.Items.AddRange(AliLst.ToArray)
                 Me.AliLst.SelectedIndex = 0

@@ -88,7 +88,7 @@ Public Class SecSampleObjects
                                 Dim AppFlt As New List(Of AcDb.TypedValue)
                                 Dim SelFlt As New AcEd.SelectionFilter(AppFlt.ToArray)
                                 Dim Slr As AcEd.PromptSelectionResult = _
-                     ActEdt.SelectFence(ToCollection(SamPts), SelFlt)
+                     ActEdt.SelectFence(SupExtPntCollection.ToCollection(SamPts), SelFlt)
                                 If Slr.Status = AcEd.PromptStatus.OK Then
                                     Dim NewPts As New List(Of AcGe.Point3d)
                                     For Each SO As AcEd.SelectedObject In Slr.Value
@@ -138,7 +138,7 @@ Public Class SecSampleObjects
                                         ' Orders the points by distance from the sample line's
                                         ' first point, so the profile runs along the sample.
                                         SortByDist(NewPts, SamPts(0))
-                                        Dim Pln As New AcDb.Polyline3d(AcDb.Poly3dType.SimplePoly, ToCollection(NewPts), False)
+                                        Dim Pln As New AcDb.Polyline3d(AcDb.Poly3dType.SimplePoly, SupExtPntCollection.ToCollection(NewPts), False)
                                         Pln.SetDatabaseDefaults()
                                         Pln.LayerId = NewLay
                                         ' 256 is ByLayer, so the colour follows NewLay.

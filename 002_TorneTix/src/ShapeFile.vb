@@ -449,7 +449,7 @@ Public Class ShapeFile
             For Each TmpFld As DataField In _FldLst
                 ' Field names are padded with nulls to 11 bytes. A name longer than 11
                 ' characters gives StrDup a negative count.
-                WriteString(_DbfWrt, TmpFld.FldNam & StrDup(11 - TmpFld.FldNam.Length, Convert.ToChar(0)))
+                WriteString(_DbfWrt, TmpFld.FldNam & StrDup(11 - TmpFld.FldNam.Length, System.Convert.ToChar(0)))
                 WriteString(_DbfWrt, TmpFld.FldTyp.Substring(0, 1))
                 WriteByte(_DbfWrt, 0, 4)
                 WriteByte(_DbfWrt, TmpFld.FldLen, 1)

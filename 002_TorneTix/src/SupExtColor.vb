@@ -105,4 +105,12 @@ Public Module SupExtColor
         ' A negative index gives the colour of its absolute value.
         Return ECL2RGB(Autodesk.AutoCAD.Colors.EntityColor.LookUpRgb(CByte(Math.Abs(AciCol))))
     End Function
+
+    ''' <summary>
+    ''' An index colour's red, green and blue as EntityColor gives them (&amp;H00RRGGBB) turned into
+    ''' the OLE order (&amp;H00BBGGRR) that RGB and ColorTranslator.FromOle use.
+    ''' </summary>
+    Public Function ECL2RGB(ByVal EclVal As Integer) As Long
+        Return CLng(EclVal >> 16 And &HFF) Or (CLng(EclVal >> 8 And &HFF) << 8) Or (CLng(EclVal And &HFF) << 16)
+    End Function
 End Module

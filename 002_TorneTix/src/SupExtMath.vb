@@ -466,4 +466,128 @@ Partial Public Module SupExtMath
 
     End Function
 
+    ''' <summary>The lowest and highest coordinates of the points, each axis on its own.</summary>
+    Public Sub PntExtents(ByVal PntLst As IEnumerable(Of Point3d), ByRef MinPnt As Point3d, ByRef MaxPnt As Point3d)
+
+        Dim MinX As Double = Double.MaxValue, MinY As Double = Double.MaxValue, MinZ As Double = Double.MaxValue
+        Dim MaxX As Double = Double.MinValue, MaxY As Double = Double.MinValue, MaxZ As Double = Double.MinValue
+        For Each UsePnt As Point3d In PntLst
+            MinX = Min(MinX, UsePnt.X) : MinY = Min(MinY, UsePnt.Y) : MinZ = Min(MinZ, UsePnt.Z)
+            MaxX = Max(MaxX, UsePnt.X) : MaxY = Max(MaxY, UsePnt.Y) : MaxZ = Max(MaxZ, UsePnt.Z)
+        Next
+        MinPnt = New Point3d(MinX, MinY, MinZ)
+        MaxPnt = New Point3d(MaxX, MaxY, MaxZ)
+
+    End Sub
+
+    ''' <summary>
+    ''' The crossing in plan of the line through BegOne and EndOne with the line through BegTwo and
+    ''' EndTwo (both taken as endless), its elevation along the first line. The result is an
+    ''' IntCodes value: IntTrue when the crossing lies on both segments, IntNone when it lies beyond
+    ''' either, Parallel or Collinear (IntPnt left as it was) when the lines do not cross.
+    ''' </summary>
+    Public Function PntIntDirDir(ByVal BegOne As Point3d, ByVal EndOne As Point3d, ByVal BegTwo As Point3d, ByVal EndTwo As Point3d,
+            ByRef IntPnt As Point3d) As Integer
+
+        Dim DirOneX As Double = EndOne.X - BegOne.X, DirOneY As Double = EndOne.Y - BegOne.Y
+        Dim DirTwoX As Double = EndTwo.X - BegTwo.X, DirTwoY As Double = EndTwo.Y - BegTwo.Y
+        Dim DenVal As Double = DirOneX * DirTwoY - DirOneY * DirTwoX
+        If Abs(DenVal) < 0.000000000001 Then
+            ' Parallel lines are one line when the second's start lies on the first.
+            Dim OfsCrs As Double = (BegTwo.X - BegOne.X) * DirOneY - (BegTwo.Y - BegOne.Y) * DirOneX
+            Return IIf(Abs(OfsCrs) < 0.000000001, CInt(IntCodes.Collinear), CInt(IntCodes.Parallel))
+        End If
+        Dim ParOne As Double = ((BegTwo.X - BegOne.X) * DirTwoY - (BegTwo.Y - BegOne.Y) * DirTwoX) / DenVal
+        Dim ParTwo As Double = ((BegTwo.X - BegOne.X) * DirOneY - (BegTwo.Y - BegOne.Y) * DirOneX) / DenVal
+        IntPnt = New Point3d(BegOne.X + DirOneX * ParOne, BegOne.Y + DirOneY * ParOne, BegOne.Z + (EndOne.Z - BegOne.Z) * ParOne)
+        Const EdgTol As Double = 0.000000001
+        If ParOne >= -EdgTol AndAlso ParOne <= 1 + EdgTol AndAlso ParTwo >= -EdgTol AndAlso ParTwo <= 1 + EdgTol Then Return CInt(IntCodes.IntTrue)
+        Return CInt(IntCodes.IntNone)
+
+    End Function
+
+    ''' <summary>
+    ''' Where the line through RayBeg and RayEnd (endless both ways) meets the triangle Tri1-Tri2-Tri3:
+    ''' 1 when it passes through the triangle (edges included), IntPnt then the point; 0 when it
+    ''' misses or runs parallel to its plane; 2 when it lies in that plane; -1 for a triangle
+    ''' without area or a line without length.
+    ''' </summary>
+    Public Function RayPlaneIntersect(ByVal RayBeg As Point3d, ByVal RayEnd As Point3d, ByVal Tri1 As Point3d, ByVal Tri2 As Point3d,
+            ByVal Tri3 As Point3d, ByRef IntPnt As Point3d) As Integer
+
+        Const SmlVal As Double = 0.00000001
+        Dim EdgU As Vector3d = Tri2 - Tri1
+        Dim EdgV As Vector3d = Tri3 - Tri1
+        Dim NrmVec As Vector3d = EdgU.CrossProduct(EdgV)
+        Dim RayDir As Vector3d = RayEnd - RayBeg
+        If NrmVec.Length < SmlVal OrElse RayDir.Length < SmlVal Then Return -1
+        Dim NumVal As Double = -NrmVec.DotProduct(RayBeg - Tri1)
+        Dim DenVal As Double = NrmVec.DotProduct(RayDir)
+        If Abs(DenVal) < SmlVal Then Return IIf(Abs(NumVal) < SmlVal, 2, 0)
+        Dim HitPnt As Point3d = RayBeg + RayDir * (NumVal / DenVal)
+        ' Barycentric test of the hit against the triangle.
+        Dim UU As Double = EdgU.DotProduct(EdgU), UV As Double = EdgU.DotProduct(EdgV), VV As Double = EdgV.DotProduct(EdgV)
+        Dim HitVec As Vector3d = HitPnt - Tri1
+        Dim WU As Double = HitVec.DotProduct(EdgU), WV As Double = HitVec.DotProduct(EdgV)
+        Dim DetVal As Double = UV * UV - UU * VV
+        Dim ParS As Double = (UV * WV - VV * WU) / DetVal
+        Dim ParT As Double = (UV * WU - UU * WV) / DetVal
+        If ParS < -SmlVal OrElse ParT < -SmlVal OrElse ParS + ParT > 1 + SmlVal Then Return 0
+        IntPnt = HitPnt
+        Return 1
+
+    End Function
+
+    ''' <summary>
+    ''' The crossings in plan of the circle about CenOne of radius RadOne with the circle about
+    ''' CenTwo of radius RadTwo (elevation of CenOne). False, and both left as they were, when the
+    ''' circles do not meet or share their centre.
+    ''' </summary>
+    Public Function PntIntDisDis(ByVal CenOne As Point3d, ByVal RadOne As Double, ByVal CenTwo As Point3d, ByVal RadTwo As Double,
+            ByRef IntOne As Point3d, ByRef IntTwo As Point3d) As Boolean
+
+        Dim CenDst As Double = SupExtMath.Distance(CenOne, CenTwo, False)
+        If CenDst = 0 OrElse CenDst > RadOne + RadTwo OrElse CenDst < Abs(RadOne - RadTwo) Then Return False
+        ' Along the centre line to the chord, then half the chord to each side.
+        Dim AloDst As Double = (RadOne ^ 2 - RadTwo ^ 2 + CenDst ^ 2) / (2 * CenDst)
+        Dim HafChd As Double = Sqrt(Max(0, RadOne ^ 2 - AloDst ^ 2))
+        Dim UnX As Double = (CenTwo.X - CenOne.X) / CenDst, UnY As Double = (CenTwo.Y - CenOne.Y) / CenDst
+        Dim MidX As Double = CenOne.X + UnX * AloDst, MidY As Double = CenOne.Y + UnY * AloDst
+        IntOne = New Point3d(MidX - UnY * HafChd, MidY + UnX * HafChd, CenOne.Z)
+        IntTwo = New Point3d(MidX + UnY * HafChd, MidY - UnX * HafChd, CenOne.Z)
+        Return True
+
+    End Function
+
+    ''' <summary>
+    ''' The crossings in plan of the line through BegPnt and EndPnt (endless) with the circle about
+    ''' CenPnt of radius CirRad: their number (0, 1 for a tangent, 2), set in IntOne and IntTwo in
+    ''' the line's direction (elevation of BegPnt).
+    ''' </summary>
+    Public Function PntIntDirDis(ByVal BegPnt As Point3d, ByVal EndPnt As Point3d, ByVal CenPnt As Point3d, ByVal CirRad As Double,
+            ByRef IntOne As Point3d, ByRef IntTwo As Point3d) As Integer
+
+        Dim LinLen As Double = SupExtMath.Distance(BegPnt, EndPnt, False)
+        If LinLen = 0 Then Return 0
+        Dim UnX As Double = (EndPnt.X - BegPnt.X) / LinLen, UnY As Double = (EndPnt.Y - BegPnt.Y) / LinLen
+        ' The foot of the centre on the line, and half the chord the circle cuts from it.
+        Dim FotPar As Double = (CenPnt.X - BegPnt.X) * UnX + (CenPnt.Y - BegPnt.Y) * UnY
+        Dim FotX As Double = BegPnt.X + UnX * FotPar, FotY As Double = BegPnt.Y + UnY * FotPar
+        Dim CenOfs As Double = SupExtMath.Distance(New Point3d(FotX, FotY, 0), New Point3d(CenPnt.X, CenPnt.Y, 0), False)
+        If CenOfs > CirRad + 0.000000001 Then Return 0
+        Dim HafChd As Double = Sqrt(Max(0, CirRad ^ 2 - CenOfs ^ 2))
+        IntOne = New Point3d(FotX - UnX * HafChd, FotY - UnY * HafChd, BegPnt.Z)
+        IntTwo = New Point3d(FotX + UnX * HafChd, FotY + UnY * HafChd, BegPnt.Z)
+        Return IIf(HafChd <= 0.000000001, 1, 2)
+
+    End Function
+
+    ''' <summary>True when the points are equal in plan (each axis within 1e-8); as PntEqual with ConElv False.</summary>
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function PntEqual(ByVal ChkPt1 As Point3d, ByVal ChkPt2 As Point3d) As Boolean
+
+        Return PntEqual(ChkPt1, ChkPt2, False)
+
+    End Function
+
 End Module

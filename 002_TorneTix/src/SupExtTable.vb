@@ -426,4 +426,10 @@ Public Module SupExtTable
         End If
     End Sub
 
+
+    ''' <summary>Puts the text (mtext codes allowed) into the mtext.</summary>
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Sub SetContents(ByVal MtxObj As DatabaseServices.MText, ByVal TxtStr As String)
+        MtxObj.Contents = TxtStr
+    End Sub
 End Module

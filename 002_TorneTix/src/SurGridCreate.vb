@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports GridSupport
 Imports TinSupport
 
-Imports TorneTix.DotNetSupp
+Imports DotNetSupp
 
 ''' <summary>
 ''' Dialog that builds one grid from picked objects or a triangulation file, or one grid per checked
@@ -162,7 +162,7 @@ Public Class SurGridCreate
 
                         For Each AcObjId As ObjectId In AcObjIds
                             Dim AcEnt As Entity = AcObjId.GetObject(OpenMode.ForRead)
-                            Dim PntArr As List(Of Point3d) = Points(AcEnt, -1)
+                            Dim PntArr As List(Of Point3d) = SupExtEntity.Points(AcEnt, -1)
 
                             PntLst.AddRange(PntArr.ToArray)
 
@@ -173,7 +173,7 @@ Public Class SurGridCreate
                     ' A layer needs at least three points to get a grid. A layer with fewer is
                     ' skipped and flagged as an error, and the other layers still run.
                     If PntLst.Count > 2 Then
-                        Dim AcGrd As New GridSurface(DateTimeKey(Nothing), Extents(PntLst), ToDouble(CelSiz.Text))
+                        Dim AcGrd As New GridSurface(DateTimeKey(Nothing), SupExtPoint3d.Extents(PntLst), ToDouble(CelSiz.Text))
 
                         If MthTri.Checked = True Then
                             Dim AcTin As New TinSurface
@@ -421,7 +421,7 @@ Public Class SurGridCreate
                     For Each AcObdId As ObjectId In SelObj.Value.GetObjectIds
                         Dim AcEnt As Entity = AcObdId.GetObject(OpenMode.ForRead)
 
-                        PntLst.AddRange(Points(AcEnt, -1))
+                        PntLst.AddRange(SupExtEntity.Points(AcEnt, -1))
                     Next
 
                     AcTrn.Commit()
@@ -429,7 +429,7 @@ Public Class SurGridCreate
 
                 ' Duplicates and, if IgnZer is on, zero elevations are removed at pick time.
                 ' Changing IgnZer later has no effect until the objects are picked again.
-                PurgeDups(PntLst, False)
+                SupExtPoint3d.PurgeDups(PntLst, False)
 
                 If IgnZer.Checked = True Then PurgeZero(PntLst)
 
@@ -437,7 +437,7 @@ Public Class SurGridCreate
                 Me.PntLst.Clear()
                 Me.PntLst.AddRange(PntLst.ToArray)
 
-                Dim Box As Extents3d = Extents(PntLst)
+                Dim Box As Extents3d = SupExtPoint3d.Extents(PntLst)
 
                 MinPnt = Box.MinPoint
                 MaxPnt = Box.MaxPoint

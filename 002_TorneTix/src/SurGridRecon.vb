@@ -179,9 +179,9 @@ Public Class SurGridRecon
                         CelHgt.Text = SupExtExtents3d.Height(CurObj.GeometricExtents).ToString("F8")
                         CelWid.Text = SupExtExtents3d.Width(CurObj.GeometricExtents).ToString("F8")
                     End If
-                    CurPnt.AddRange(Points(CurObj, -1.0#))
+                    CurPnt.AddRange(SupExtEntity.Points(CurObj, -1.0#))
                 Next CurId
-                PurgeDups(CurPnt, False)
+                SupExtPoint3d.PurgeDups(CurPnt, False)
                 If IgnZer.Checked = True Then Call PurgeZero(CurPnt)
                 WrkPts.Clear()
                 WrkPts.AddRange(CurPnt.ToArray)

@@ -236,7 +236,7 @@ Partial Public Class SurMassPoints
         IntTol.Enabled = IntApp.Checked
     End Sub
 
-    Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Each value name here must match the one read in MainForm_Load.
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "BndApp", BndApp.Checked)
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "BndSeg", BndSeg.Value)
@@ -269,13 +269,13 @@ Partial Public Class SurMassPoints
         ClassGridSave()
     End Sub
 
-    Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Escape Then
             Me.Close()
         End If
     End Sub
 
-    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If SupExtEditor.DarkTheme(SupExtEditor.ActEdt) Then DotNetSupp.GenForms.SetDark(Me, AppSupport.AppUseBlu)
 
         If Not System.Diagnostics.Debugger.IsAttached Then Text = "MapWorks " & Text

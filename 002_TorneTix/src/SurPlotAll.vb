@@ -767,7 +767,7 @@ Partial Public Class SurPlotAll
                     For i As Integer = 0 To SrcPts.Length - 1
                         ' To2D drops Z, so the outline lies flat in the polyline's plane whatever
                         ' the surface elevations are.
-                        WrkObj.AddVertexAt(i, To2D(SrcPts(i)), 0, 0, 0)
+                        WrkObj.AddVertexAt(i, SupExtPoint3d.To2D(SrcPts(i)), 0, 0, 0)
                     Next
 
                     '---Append Entity
@@ -992,7 +992,7 @@ Partial Public Class SurPlotAll
                             Dim CrvEnt As Entity = CrvRes.ObjectId.GetObject(OpenMode.ForRead)
 
                             '---Get Points
-                            Dim TmpPts As List(Of Point3d) = Points(CrvEnt, -1)
+                            Dim TmpPts As List(Of Point3d) = SupExtEntity.Points(CrvEnt, -1)
 
                             '---Ensure Valid Region
                             If TmpPts.Count > 2 Then

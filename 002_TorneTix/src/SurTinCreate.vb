@@ -166,7 +166,7 @@ Public Class SurTinCreate
 
                     Entity = OidTmp.GetObject(OpenMode.ForRead)
 
-                    PntLst.AddRange(Points(Entity, -1))
+                    PntLst.AddRange(SupExtEntity.Points(Entity, -1))
 
                     ProgressBump(ActEdt)
 
@@ -176,7 +176,7 @@ Public Class SurTinCreate
 
             ProgressStop(ActEdt)
 
-            PurgeDups(PntLst, False)
+            SupExtPoint3d.PurgeDups(PntLst, False)
 
             ' Zero elevations are dropped when the points are picked, so changing IgnZer
             ' afterwards has no effect until the next selection.
@@ -187,7 +187,7 @@ Public Class SurTinCreate
             Me.PntLst = New List(Of Point3d)(PntLst)
             SrcRes.Text = "(" + Me.PntLst.Count.ToString + ") Points Extracted"
 
-            SrcExt = Extents(PntLst)
+            SrcExt = SupExtPoint3d.Extents(PntLst)
 
             MinPnt = SrcExt.MinPoint
             MaxPnt = SrcExt.MaxPoint

@@ -211,7 +211,7 @@ Public Class SurTinRecon
             ' An existing file is chosen without asking; it is written over when OK is pressed.
             .OverwritePrompt = False
             .DefaultExt = "mst"
-            If .ShowDialog = Windows.Forms.DialogResult.OK Then
+            If .ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 ExtFil.Text = .FileName
                 TinOpt = 0
             End If

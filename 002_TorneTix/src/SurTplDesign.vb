@@ -96,7 +96,7 @@ Public Class SurTplDesign
                             ' The allowed classes are all curves, so this cast holds for any
                             ' accepted pick.
                             Dim MyCrv As Curve = PathObj
-                            Dim FltCrv As Curve = Flattened(MyCrv)
+                            Dim FltCrv As Curve = SupExtCurve.Flattened(MyCrv)
                             Dim SrcLen As Double = Length2d(FltCrv)
                             ' The spacing is rounded to a whole count of stations over the
                             ' flattened length. For example, length 103 and interval 10 give 10
@@ -241,7 +241,7 @@ Public Class SurTplDesign
                                 Next
 
                                 'Purge Duplicate Points
-                                PurgeDups(ModIntPnts, False)
+                                SupExtPoint3d.PurgeDups(ModIntPnts, False)
 
                                 ' A 3D polyline needs at least two points. Stations with fewer
                                 ' points produce no cut line.

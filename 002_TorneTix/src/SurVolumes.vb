@@ -64,8 +64,8 @@ Public Class SurVolumes
                     ' If objects were picked, only those that also lie on the checked layers give
                     ' points.
                     BasPts = SurPtsLayers(BasLayStr, IgnZer.Checked, BasLst)
-                    Ext3d.AddExtents(Extents(BasPts))
-                    PurgeDups(BasPts, False)
+                    Ext3d.AddExtents(SupExtPoint3d.Extents(BasPts))
+                    SupExtPoint3d.PurgeDups(BasPts, False)
                     BasSur.SetPoints(BasPts)
                     BasSur.Build(True)
                 Case "BasPg3"
@@ -106,8 +106,8 @@ Public Class SurVolumes
                 Case "CmpPg2"
                     CmpLayStr = ListBoxChecked(CmpLay)
                     CmpPts = SurPtsLayers(CmpLayStr, IgnZer.Checked, CmpLst)
-                    Ext3d.AddExtents(Extents(CmpPts))
-                    PurgeDups(CmpPts, False)
+                    Ext3d.AddExtents(SupExtPoint3d.Extents(CmpPts))
+                    SupExtPoint3d.PurgeDups(CmpPts, False)
                     CmpSur.SetPoints(CmpPts)
                     CmpSur.Build(True)
                 Case "CmpPg3"
@@ -454,19 +454,19 @@ Public Class SurVolumes
                 For Each Obi As ObjectId In Psr.Value.GetObjectIds
                     If UseLst.Contains(Obi) Then
                         Dim ObjEnt As Entity = CType(Obi.GetObject(OpenMode.ForRead), Entity)
-                        SelPts.AddRange(Points(ObjEnt, -1))
+                        SelPts.AddRange(SupExtEntity.Points(ObjEnt, -1))
                     End If
                 Next
             Else
                 For Each Obi As ObjectId In Psr.Value.GetObjectIds
                     Dim ObjEnt As Entity = CType(Obi.GetObject(OpenMode.ForRead), Entity)
-                    SelPts.AddRange(Points(ObjEnt, -1))
+                    SelPts.AddRange(SupExtEntity.Points(ObjEnt, -1))
                 Next
             End If
             ' Zero elevations are removed before duplicates, so a zero point never stands in for a
             ' duplicate.
             If IgnZer = True Then PurgeZero(SelPts)
-            PurgeDups(SelPts, False)
+            SupExtPoint3d.PurgeDups(SelPts, False)
             ResLst.AddRange(SelPts.ToArray())
         End If
         Return ResLst

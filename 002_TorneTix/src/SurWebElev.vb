@@ -131,7 +131,7 @@ Public Class SurWebElev
                                 Dim IdxAry As New Int32Collection(WebSet.MeshData.ToArray)
                                 ' Fewer than six index entries counts as a failed index build.
                                 If IdxAry.Count > 5 Then
-                                    .SetSubDMesh(ToCollection(ComPts), IdxAry, 0)
+                                    .SetSubDMesh(SupExtPntCollection.ToCollection(ComPts), IdxAry, 0)
                                 Else
                                     MsgBox("Error Building Mesh Index", vbExclamation)
                                 End If
@@ -143,7 +143,7 @@ Public Class SurWebElev
                         GenSystem.DoEvents()
                     ElseIf OutSur.Checked Then
                         If GrdMth.Checked Then
-                            Dim OutExt As Extents3d = Extents(ComPts)
+                            Dim OutExt As Extents3d = SupExtPoint3d.Extents(ComPts)
                             ' The cell size is the same interval used to pick the grid, so picked
                             ' points fall on grid cells.
                             Dim ACGrdSur As GridSurface = New GridSurface(SurNam.Text, OutExt, GrdInt.Value)

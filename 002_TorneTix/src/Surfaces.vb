@@ -144,11 +144,11 @@ Public Module Surfaces
         Dim OidLst As New Dictionary(Of String, ObjectId)
 
         Dim DicOid As ObjectId = ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 
         If DicObj.Contains("MapWorks") Then             ' Is there a [MapWorks] sub-Dictionary?
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             For Each DicEnt As DictionaryEntry In MapObj
                 Dim EntKey As String = DicEnt.Key.ToString
                 If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then ' Is it a valid key name ?
@@ -291,10 +291,10 @@ Public Module Surfaces
         GetObjectId = ObjectId.Null
 
         Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") Then             ' Is there a [MapWorks] sub-Dictionary?
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             For Each DicEnt As DictionaryEntry In MapObj
                 Dim EntKey As String = DicEnt.Key.ToString
                 If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then ' Is it a valid key name ?
@@ -313,12 +313,12 @@ Public Module Surfaces
 
         Dim ChgFlg As Boolean = False
         Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") = True Then
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
             ' Opened for write because a duplicate name may be renamed while the entries are
             ' listed.
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForWrite)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
             For Each DicEnt As DictionaryEntry In MapObj
                 Dim EntKey As String = DicEnt.Key.ToString
                 If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then
@@ -390,10 +390,10 @@ Public Module Surfaces
 
         ' Step down to [MapWorks] Dictionary
         Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") Then             ' Is there a [MapWorks] sub-Dictionary?
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             For Each DicEnt As DictionaryEntry In MapObj
                 ' Entries are matched by ObjectId, not by name; a matching key of neither type
                 ' ends the search with an empty dictionary.
@@ -568,10 +568,10 @@ Public Module Surfaces
 
         ' Step down to [MapWorks] Dictionary
         Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") Then             ' Is there a [MapWorks] sub-Dictionary?
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             For Each DicEnt As DictionaryEntry In MapObj
                 Dim EntKey As String = DicEnt.Key.ToString
                 If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then   ' Is it a valid key name ?
@@ -593,10 +593,10 @@ Public Module Surfaces
 
         ' Step down to [MapWorks] Dictionary
         Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-        Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+        Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") Then             ' Is there a [MapWorks] sub-Dictionary?
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             For Each DicEnt As DictionaryEntry In MapObj
                 If DicEnt.Value.Equals(SurOid) Then        ' Is it the ObjectId we want to select ?
                     Dim EntKey As String = DicEnt.Key.ToString
@@ -632,7 +632,7 @@ Public Module Surfaces
         If FilLst.Count > 0 Then
             For Each FilNam As String In FilLst
                 ' The type is chosen per file by extension, clouds first; files matching no filter
-                ' are skipped. Only Locations(0) is taken from a grid.
+                ' are skipped.
                 If ExtContains(CloudSupport.CldImportFilters, Path.GetExtension(FilNam)) Then
                     Using Cld As New CloudFile
                         Cld.Import(FilNam, False)
@@ -641,7 +641,7 @@ Public Module Surfaces
                 ElseIf ExtContains(GridSupport.GrdImportFilters, Path.GetExtension(FilNam)) Then
                     Dim Grd As New GridFile
                     Grd.Import(FilNam, False)
-                    QuickCollect.AddRange(Grd.Locations(0).ToArray)
+                    QuickCollect.AddRange(Grd.Points.ToArray)
                     Grd = Nothing
                 ElseIf ExtContains(TinSupport.TinImportFilters, Path.GetExtension(FilNam)) Then
                     Dim Tin As New TinFile
@@ -739,9 +739,9 @@ Public Module Surfaces
 
             ' Step down to [MapWorks] Dictionary
             Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-            Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+            Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForWrite)
+            Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
             For Each DicEnt As DictionaryEntry In MapObj
                 If DicEnt.Key.ToString.Equals(SurKey) Then
                     Dim EntKey As String = DicEnt.Key.ToString
@@ -767,10 +767,10 @@ Public Module Surfaces
         Dim SurLst As Dictionary(Of String, String) = GetNameDict()
         If SurLst.ContainsKey(SurNam) Then
             Dim DicOid As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-            Dim DicObj As DBDictionary = DicOid.GetObject(OpenMode.ForRead)
+            Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             If DicObj.Contains("MapWorks") = True Then             ' Is there a [MapWorks] sub-Dictionary?
                 Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-                Dim MapObj As DBDictionary = MapOid.GetObject(OpenMode.ForRead)
+                Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                 For Each DicEnt As DictionaryEntry In MapObj
                     Dim EntKey As String = DicEnt.Key.ToString
                     If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then
@@ -947,7 +947,7 @@ Public Module Surfaces
             For Each CurOid As ObjectId In OidLst
                 Dim XdtTyp() As Short = Nothing
                 Dim XdtVal() As Object = Nothing
-                Dim CurEnt As Entity = CurOid.GetObject(OpenMode.ForRead)
+                Dim CurEnt As Entity = CurOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                 Dim UseEnt As Boolean = True
                 If IsValid(LayNam) Then UseEnt = LayLst.Contains(CurEnt.Layer.ToUpper)
                 If UseEnt Then

@@ -100,7 +100,7 @@ Public Class FigLinkOffsets
                 Dim OfsHlx As Long
                 Dim OfsVlv As Double
 
-                FigPts = Points(CurFig, 0)
+                FigPts = SupExtEntity.Points(CurFig, 0)
 
                 'SHOW SELECTED FIGURE
                 DirPnt = CurFig.GetPointAtDist(1)
@@ -196,7 +196,7 @@ Public Class FigLinkOffsets
                     End If
 
                     'CREATE NEW OFFSET
-                    NewOfs = Offsets(CurFig, FloDir.Text, OffHlv, OffVlv)
+                    NewOfs = SupExtCurve.Offsets(CurFig, FloDir.Text, OffHlv, OffVlv)
                     ' Only a single resulting curve is kept, so any row yielding none or several
                     ' makes the count check below fail.
                     If NewOfs.Count = 1 Then NewOff.Add(NewOfs.Item(0))

@@ -1,17 +1,10 @@
-''' <summary>The host stand-in's runner as the plug-in is started in it.</summary>
+''' <summary>The plug-in started in the host stand-in, as the README's start command does.</summary>
 Public Class HostStartTests
 
     <Fact>
     Public Sub UnknownCommandIsAnsweredNotThrown()
-        Dim Output As New StringWriter()
-        Dim Saved As TextWriter = Console.Out
-        Console.SetOut(Output)
-        Try
-            CadHost.Runner.Execute("NoSuchCommand")
-        Finally
-            Console.SetOut(Saved)
-        End Try
-        Assert.Contains("Unknown command ""NOSUCHCOMMAND""", Output.ToString())
+        Dim Output As String = Run("NoSuchCommand")
+        Assert.Contains("Unknown command ""NOSUCHCOMMAND""", Output)
     End Sub
 
 End Class
