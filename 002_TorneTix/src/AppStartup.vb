@@ -32,7 +32,7 @@ Public Class AppStartup
         ' subkey, so each product or release the add-in runs in gets its own entry.
         Dim Akey As String = ProductKeyFull(ActEdt) & "\Applications\MapWorks"
         '--- check if Autoload registration info has been added, if not do so
-        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\" & Akey, "Description", Nothing) = Nothing Then
+        If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\" & Akey, "DESCRIPTION", Nothing) = Nothing Then
             '--- create to registration key
             Dim AppKey As Microsoft.Win32.RegistryKey = Nothing
             AppKey = Registry.CurrentUser.CreateSubKey(Akey)

@@ -18,7 +18,7 @@ Partial Public Class ParLegWriter
             Catch ex As Exception
                 ' A new instance has no open document, so one is added to give Selection a place
                 ' to paste.
-                Wrd = Activator.CreateInstance(Type.GetTypeFromProgID("Word.Application"))
+                Wrd = CreateObject("Word.Application")
                 With Wrd
                     .Application.Visible = True
                     .Documents.Add

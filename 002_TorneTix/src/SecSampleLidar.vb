@@ -207,7 +207,7 @@ Public Class SecSampleLidar
         Next
 
         StrPnt = NxtOfs
-        SrtLst.Add(StrPnt)
+        SrtLst.Add(StrPnt) : PntPnt.Add(StrPnt.Rounded(2).To2D)
         OfsLoc.Add(StrVal)
 
         Dist = 0.0
@@ -224,11 +224,11 @@ Public Class SecSampleLidar
                     If Dist < StrTmp Then
                         StrVal = I
                         StrTmp = Dist
-                        StrPnt = PntTmp
-                        PntPnt.Add(PntTmp2)
                     End If
                 End If
             Next
+            If StrTmp = Double.MaxValue Then Exit While
+            StrPnt = OfsLst(StrVal).PntLoc : PntPnt.Add(StrPnt.Rounded(2).To2D)
             OfsLoc.Add(StrVal)
             SrtLst.Add(OfsLst(StrVal).PntLoc)
         End While

@@ -25,7 +25,7 @@ Public Module SupExtEditor
     ''' <summary>A label found in the drawing: its text, where it sits and (when known) its object.</summary>
     Public Class PntLabType
         Public PntLoc As Point3d
-        Public LabStr As String = ""
+        Public LabStr As String
         Public LabOid As ObjectId
     End Class
 

@@ -327,6 +327,7 @@ Public NotInheritable Class SupExtEntity
                 XdaBuf.Add(New TypedValue(CInt(XdaTyp(XdaIdx)), XdaVal(XdaIdx)))
             Next
             If Not EntObj.IsWriteEnabled Then EntObj.UpgradeOpen()
+            SupExtDatabase.RegAppAdd(EntObj.Database, CStr(XdaVal(0)))
             EntObj.XData = XdaBuf
         End Using
     End Sub

@@ -236,14 +236,14 @@ Public NotInheritable Class SupExtPoint3d
 
     ''' <summary>
     ''' Reads a point from a text of numbers separated by commas or spaces; the order gives the
-    ''' axis of each number ("XYZ", "YXZ", "XY", ...). Missing numbers are 0.
+    ''' axis of each number ("XYZ", "YXZ", "NEZ", "XY", ...; N is Y, E is X). Missing numbers are 0.
     ''' </summary>
     Public Shared Function Str2P3D(ByVal PntStr As String, ByVal AxsOrd As String) As Point3d
         Dim NumLst() As String = PntStr.Trim.Split(New Char() {","c, " "c, ControlChars.Tab, ";"c}, StringSplitOptions.RemoveEmptyEntries)
         Dim OrdStr As String = AxsOrd.ToUpper.Replace(",", "")
         Dim XyzVal(2) As Double
         For NumIdx As Integer = 0 To Min(NumLst.Length, OrdStr.Length) - 1
-            Dim AxsIdx As Integer = "XYZ".IndexOf(OrdStr(NumIdx))
+            Dim AxsIdx As Integer = "XYZ".IndexOf(OrdStr(NumIdx).ToString.Replace("E", "X").Replace("N", "Y"))
             If AxsIdx < 0 Then Continue For
             Double.TryParse(NumLst(NumIdx), NumberStyles.Float, CultureInfo.InvariantCulture, XyzVal(AxsIdx))
         Next

@@ -21,7 +21,7 @@ Public Class SurWebElev
     ''' </summary>
     Private MrkExi As Boolean
     Private TilExt As Extents3d
-    Private WrkPts As System.Collections.Generic.List(Of Point3d)
+    Private WrkPts As New System.Collections.Generic.List(Of Point3d)
     ''' <summary>
     ''' Registry section key for saved settings, and the help topic key.
     ''' </summary>

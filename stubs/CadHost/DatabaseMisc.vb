@@ -145,11 +145,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Order As New List(Of IdSlot)
         Friend ReadOnly Property BlockSlot As IdSlot
             Get
-                Return OwnerSlot
+                ' The table sits in the block's extension dictionary.
+                Return OwnerSlot.Obj.OwnerSlot
             End Get
         End Property
         Private Sub Sync()
-            Dim Btr As BlockTableRecord = DirectCast(OwnerSlot.Obj, BlockTableRecord)
+            Dim Btr As BlockTableRecord = DirectCast(BlockSlot.Obj, BlockTableRecord)
             Dim Live As List(Of IdSlot) = Btr.Live()
             Order.RemoveAll(Function(s) Not Live.Contains(s))
             For Each S As IdSlot In Live

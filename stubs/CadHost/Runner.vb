@@ -64,6 +64,13 @@ Namespace CadHost
         Public Sub Load(plugin As Assembly)
             ' An assembly loads once; loading it again does nothing, as in the host.
             If Not Loaded.Add(plugin) Then Return
+            ' As the host does, what the plug-in references is found beside it.
+            Dim PluginDir As String = Path.GetDirectoryName(plugin.Location)
+            AddHandler AppDomain.CurrentDomain.AssemblyResolve,
+                Function(sender As Object, e As ResolveEventArgs) As Assembly
+                    Dim Candidate As String = Path.Combine(PluginDir, New AssemblyName(e.Name).Name & ".dll")
+                    Return If(File.Exists(Candidate), Assembly.LoadFrom(Candidate), Nothing)
+                End Function
             Dim Types As Type()
             Try
                 Types = plugin.GetTypes()
@@ -107,7 +114,7 @@ Namespace CadHost
                 While Pending.Count > 0
                     Dim Next1 As String = Pending.First.Value
                     Pending.RemoveFirst()
-                    Write("Command: " & Next1 & vbLf)
+                    Write(If(AtLineStart, "", vbLf) & "Command: " & Next1 & vbLf)
                     If Next1.Trim().Length > 0 Then RunLine(Next1.Trim())
                 End While
             End While
@@ -142,13 +149,14 @@ Namespace CadHost
         End Sub
 
         ' Runs a command between its start and end events; an error ends it as the host reports one.
-        Private Sub RunGuarded(name As String, body As Action, Optional isCommand As Boolean = True)
+        Private Function RunGuarded(name As String, body As Action, Optional isCommand As Boolean = True) As Boolean
             Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
             _CurrentCommand = If(isCommand, name.ToUpperInvariant(), "")
             If isCommand Then Doc.OnCommandWillStart(_CurrentCommand)
             Try
                 body()
                 If isCommand Then Doc.OnCommandEnded(_CurrentCommand)
+                Return True
             Catch ex As System.Exception
                 Dim Inner As System.Exception = ex
                 While TypeOf Inner Is TargetInvocationException AndAlso Inner.InnerException IsNot Nothing
@@ -158,7 +166,8 @@ Namespace CadHost
             Finally
                 _CurrentCommand = ""
             End Try
-        End Sub
+            Return False
+        End Function
 
         Private Function Target(method As MethodInfo) As Object
             If method.IsStatic Then Return Nothing
@@ -292,8 +301,9 @@ Namespace CadHost
                 AddArgument(Args, Items(I))
             Next
             Dim Returned As Object = Nothing
-            RunGuarded(Name, Sub() Returned = Method.Invoke(Target(Method), If(Method.GetParameters().Length = 0, Nothing, New Object() {Args})), isCommand:=False)
-            Write(LispText(Returned) & vbLf)
+            If RunGuarded(Name, Sub() Returned = Method.Invoke(Target(Method), If(Method.GetParameters().Length = 0, Nothing, New Object() {Args})), isCommand:=False) Then
+                Write(LispText(Returned) & vbLf)
+            End If
         End Sub
 
         Private Class LispSymbol
