@@ -2,9 +2,16 @@
 Public Class HostStartTests
 
     <Fact>
-    Public Sub UnknownCommandIsAnsweredNotThrown()
-        Dim Output As String = Run("NoSuchCommand")
-        Assert.Contains("Unknown command ""NOSUCHCOMMAND""", Output)
+    Public Sub StartPrintsLoadMessageAndAnswersUnknownCommands()
+        Start()
+        Assert.Contains("MapWorks 1.0 (64bit) for AutoCAD Loaded.", LoadOutput)
+        Assert.Contains("Unknown command ""NOSUCHCOMMAND""", Run("NoSuchCommand"))
+    End Sub
+
+    <Fact>
+    Public Sub GatedCommandIsRefusedByTheLicenceCheck()
+        Dim Output As String = Run("AliCnvEnt")
+        Assert.Contains("MapWorks is not licensed", Output)
     End Sub
 
 End Class

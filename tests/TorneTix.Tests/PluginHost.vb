@@ -11,12 +11,15 @@ Public Module PluginHost
 
     Private Started As Boolean
 
+    ''' <summary>What the plug-in printed when it was loaded.</summary>
+    Public LoadOutput As String = ""
+
     ''' <summary>Loads TorneTix.dll into the host once: its AppStartup.Initialize runs.</summary>
-    Public Function Start() As String
-        If Started Then Return ""
+    Public Sub Start()
+        If Started Then Return
         Started = True
-        Return Capture(Sub() CadHost.Runner.Load(GetType(TorneTix.AppStartup).Assembly))
-    End Function
+        LoadOutput = Capture(Sub() CadHost.Runner.Load(GetType(TorneTix.AppStartup).Assembly))
+    End Sub
 
     ''' <summary>Types a command line at "Command:" with the answers that follow it.</summary>
     Public Function Run(command As String, ParamArray answers As String()) As String
@@ -46,25 +49,41 @@ Public Module PluginHost
     End Function
 
     ''' <summary>
-    ''' Runs a job that opens a modal dialog; the dialog is closed as soon as it shows. Returns the
-    ''' type of the form that was shown (Nothing when none).
+    ''' Runs a job that opens a modal dialog. When the dialog shows, drive gets it (to fill its
+    ''' controls and press its buttons, as a user would); a dialog still open after that is
+    ''' closed. Returns the type of the first dialog shown (Nothing when none).
     ''' </summary>
-    Public Function ShownDialog(job As Action) As Type
+    Public Function ShownDialog(job As Action, Optional drive As Action(Of Form) = Nothing, Optional answers As String() = Nothing) As Type
         Dim Shown As Type = Nothing
-        Using Closer As New Timer With {.Interval = 200}
+        Dim Driven As New HashSet(Of Form)
+        Using Closer As New Timer With {.Interval = 100}
             AddHandler Closer.Tick, Sub()
-                                        For Each Frm As Form In Application.OpenForms
-                                            If Frm.Modal Then
-                                                Shown = Frm.GetType()
+                                        For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If Not Frm.Modal OrElse Not Frm.Visible Then Continue For
+                                            If Shown Is Nothing Then Shown = Frm.GetType()
+                                            If Driven.Add(Frm) AndAlso drive IsNot Nothing Then
+                                                drive(Frm)
+                                            Else
                                                 Frm.Close()
-                                                Exit For
                                             End If
+                                            Exit For
                                         Next
                                     End Sub
             Closer.Start()
-            Behind(job)
+            Behind(job, If(answers, New String() {}))
         End Using
         Return Shown
+    End Function
+
+    ''' <summary>A control of the form by its designer name, at any depth.</summary>
+    Public Function Find(Of T As Control)(form As Control, name As String) As T
+        Return CType(form.Controls.Find(name, True).First(), T)
+    End Function
+
+    ''' <summary>A new empty drawing, made current, as the host's NEW command makes it.</summary>
+    Public Function NewDrawing() As Autodesk.AutoCAD.ApplicationServices.Document
+        Start()
+        Return CadHost.Runner.NewDrawing()
     End Function
 
 End Module
