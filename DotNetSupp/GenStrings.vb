@@ -63,6 +63,8 @@ Namespace DotNetSupp
             If Value Is Nothing Then Return False
             Dim Txt As String = Value.Trim
             If Txt.Length = 0 Then Return False
+            ' A station as the station format writes it ("10+50.00") is the number without its plus.
+            If RegularExpressions.Regex.IsMatch(Txt, "^-?\d+\+\d+(\.\d*)?$") Then Txt = Txt.Replace("+", "")
             If Double.TryParse(Txt, NumberStyles.Float, CultureInfo.InvariantCulture, Result) Then Return True
             ' One comma and no dot is a decimal comma ("1,5" is 1.5); otherwise commas group thousands.
             If Txt.IndexOf(","c) >= 0 AndAlso Txt.IndexOf(","c) = Txt.LastIndexOf(","c) AndAlso Not Txt.Contains(".") Then

@@ -33,7 +33,9 @@ Namespace DotNetSupp
             WriteUShort(Wrt, Value, Count)
         End Sub
 
+        ''' <summary>Writes the value Count times; a Count of -1 writes it once big-endian (shapefile headers).</summary>
         Public Sub WriteInt32(ByVal Wrt As BinaryWriter, ByVal Value As Integer, Optional ByVal Count As Integer = 1)
+            If Count < 0 Then Wrt.Write(GenConvert.EndianInteger(Value)) : Return
             For I As Integer = 1 To Count : Wrt.Write(Value) : Next
         End Sub
 

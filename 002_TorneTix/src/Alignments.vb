@@ -180,7 +180,8 @@ Module Alignments
     Public Function GetPolyLine(ByVal AliOid As ObjectId) As Polyline
         GetPolyLine = Nothing
         If AliOid.IsValid = True Then
-            GetPolyLine = AliOid.GetObject(OpenMode.ForRead)
+            GetPolyLine = CType(AliOid.GetObject(OpenMode.ForRead), Polyline).Clone()
+            GetPolyLine.XData = New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "DSMW_CENTAG"))
             If GetPolyLine.Elevation.Equals(0.0) = False Then GetPolyLine.Elevation = 0.0
         End If
     End Function

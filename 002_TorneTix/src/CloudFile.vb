@@ -145,7 +145,7 @@ Public Class CloudFile : Implements IDisposable
 
     ''CloudFile Declarations
 
-    Private _DatLst As List(Of CloudSupport.CloudPoint)
+    Private _DatLst As New List(Of CloudSupport.CloudPoint)
     Private _HdrCnt As UInteger
     Private _ValFil As Boolean
     Private _PrjCod As String
@@ -154,12 +154,12 @@ Public Class CloudFile : Implements IDisposable
     Private _HasCol As Boolean
     Private _LimExt As Extents3d
     Private _LimAct As Boolean
-    Private _MinEas As Double
-    Private _MinNor As Double
-    Private _MinElv As Double
-    Private _MaxEas As Double
-    Private _MaxNor As Double
-    Private _MaxElv As Double
+    Private _MinEas As Double = Double.MaxValue
+    Private _MinNor As Double = Double.MaxValue
+    Private _MinElv As Double = Double.MaxValue
+    Private _MaxEas As Double = Double.MinValue
+    Private _MaxNor As Double = Double.MinValue
+    Private _MaxElv As Double = Double.MinValue
     Private _ClsArr() As Byte
     Private _ClsLim As List(Of Byte)
     Private _CurCol As Color

@@ -118,7 +118,7 @@ Public Module ExtCircularArc
     End Function
     Public Function ArcLength3D(ByVal CirArc As CircularArc3d) As Double
 
-        ArcLength3D = CirArc.GetLength(0.0#, 1.0#, 0.00000001)
+        ArcLength3D = CirArc.GetLength(CirArc.StartAngle, CirArc.EndAngle, 0.00000001)
 
     End Function
     Public Function ArcMidPoint(ByVal CirArc As CircularArc3d) As Point3d

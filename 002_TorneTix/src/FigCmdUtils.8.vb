@@ -238,7 +238,7 @@ Partial Module FigCmdUtils
                                             ' A name row heads each figure's points. Figures
                                             ' without a valid name are left out entirely, points
                                             ' included.
-                                            OutGrd.Rows.Add(FigNam, "", "", "", "", "", "", "", "", "", "")
+                                            OutGrd.Rows.Add(FigNam, "", "", "", "", "", "", "", "", "")
                                             ' The selection filter limits figures to the curve
                                             ' types listed at the prompt.
                                             Dim FigCur As Curve = FigEnt

@@ -21,7 +21,7 @@ Public Class ParShapeWrite
     ''' <summary>
     ''' DatDic is filled in Shown and read in Accept, one entry per parcel name.
     ''' </summary>
-    Private DatDic As Dictionary(Of String, Parcels.ParcelInfo)
+    Private DatDic As New Dictionary(Of String, Parcels.ParcelInfo)
     '
     '  Execute Command Button
     '

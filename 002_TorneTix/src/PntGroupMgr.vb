@@ -239,7 +239,7 @@ Public Class PntGroupMgr
                If IsNumeric(FldOne.Text) AndAlso IsNumeric(FldTwo.Text) Then
                   Dim EleBeg As Double = ToDouble(FldOne.Text), EleEnd As Double = ToDouble(FldTwo.Text)
                   For SelRow As Integer = 0 To WrkGrd.RowCount - 1
-                     If WrkGrd.Item(3, SelRow).Value.Between(EleBeg, EleEnd) = True Then WrkGrd.Rows(SelRow).Selected = DoAdd
+                     If CDbl(WrkGrd.Item(3, SelRow).Value).Between(EleBeg, EleEnd) = True Then WrkGrd.Rows(SelRow).Selected = DoAdd
                   Next
                End If
             End If
@@ -300,7 +300,7 @@ Public Class PntGroupMgr
                If IsNumeric(FldOne.Text) AndAlso IsNumeric(FldTwo.Text) Then
                   Dim PntBeg As Integer = ToInteger(FldOne.Text), PntEnd As Integer = ToInteger(FldTwo.Text)
                   For SelRow As Integer = 0 To WrkGrd.RowCount - 1
-                     If WrkGrd.Item(0, SelRow).Value.ToInteger.Between(PntBeg, PntEnd) = True Then WrkGrd.Rows(SelRow).Selected = DoAdd
+                     If CStr(WrkGrd.Item(0, SelRow).Value).ToInteger.Between(PntBeg, PntEnd) = True Then WrkGrd.Rows(SelRow).Selected = DoAdd
                   Next
                End If
             End If

@@ -370,11 +370,17 @@ Public Class ShapeFile
                     DatZLst.Add(_ShpRed.ReadDouble)
                 Next
 
+                ' The measure block is optional (PolygonZ is written without one): it is read only
+                ' when the record's content length holds it.
+                If _ShpRed.BaseStream.Position + 16 + PntNum * 8 <= _PosLst(RecInd) - 4 + _ConLst(RecInd) * 2 Then
                 _ShpRed.BaseStream.Seek(16, SeekOrigin.Current)
 
                 For PntIdx As Integer = 0 To PntNum - 1
                     DatMea.Add(_ShpRed.ReadDouble)
                 Next
+                Else
+                    DatMea.AddValues(PntNum, 0)
+                End If
             Else
                 ' Types without Z get zero elevations and zero measures so that indexing below
                 ' works the same for every type.
@@ -565,20 +571,20 @@ Public Class ShapeFile
             WriteDouble(_ShpWrt, PntLoc.Y, 1)
             _ConLst.Add(10)
         ElseIf _ShpTyp = ShapeType.PointZ Then
-            WriteInt32(_ShpWrt, 14, -1)
+            WriteInt32(_ShpWrt, 18, -1)
             WriteInt32(_ShpWrt, _ShpTyp, 1)
             WriteDouble(_ShpWrt, PntLoc.X, 1)
             WriteDouble(_ShpWrt, PntLoc.Y, 1)
             WriteDouble(_ShpWrt, PntLoc.Z, 1)
             WriteDouble(_ShpWrt, _MeaVal, 1)
-            _ConLst.Add(14)
+            _ConLst.Add(18)
         ElseIf _ShpTyp = ShapeType.PointM Then
-            WriteInt32(_ShpWrt, 12, -1)
+            WriteInt32(_ShpWrt, 14, -1)
             WriteInt32(_ShpWrt, _ShpTyp, 1)
             WriteDouble(_ShpWrt, PntLoc.X, 1)
             WriteDouble(_ShpWrt, PntLoc.Y, 1)
             WriteDouble(_ShpWrt, _MeaVal, 1)
-            _ConLst.Add(12)
+            _ConLst.Add(14)
         End If
         ' The overall extents grow with each shape and are written into both headers on
         ' Dispose.

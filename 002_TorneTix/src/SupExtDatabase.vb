@@ -112,9 +112,10 @@ Public Module SupExtDatabase
 
     ''' <summary>
     ''' The id of a layer, added when missing; ColIdx is the new layer's colour index (-1 keeps
-    ''' the default colour).
+    ''' the default colour). No name gives the current layer.
     ''' </summary>
     Public Function LayerAdd(ByVal UseDbs As Database, ByVal LayNam As String, ByVal ColIdx As Integer) As ObjectId
+        If String.IsNullOrEmpty(LayNam) Then Return UseDbs.Clayer
         Dim RetOid As ObjectId = ObjectId.Null
         InTransaction(UseDbs, Sub(Trn)
                                   Dim LayTbl As LayerTable = CType(Trn.GetObject(UseDbs.LayerTableId, OpenMode.ForRead), LayerTable)

@@ -962,14 +962,15 @@ Public Module SupExtEditor
     End Function
 
     ''' <summary>
-    ''' Joins the curves to the entity; the result lists the indexes of the curves that could not
-    ''' be joined.
+    ''' Joins the curves to the entity; a curve joined leaves the drawing, as the JOIN command
+    ''' leaves it. The result lists the indexes of the curves that could not be joined.
     ''' </summary>
     Public Function JoinEntities(ByVal PriEnt As Entity, ByVal AddEnt() As Entity) As IntegerCollection
         Dim RetCol As New IntegerCollection
         For EntIdx As Integer = 0 To AddEnt.Length - 1
             Try
                 PriEnt.JoinEntity(AddEnt(EntIdx))
+                If Not AddEnt(EntIdx).ObjectId.IsNull Then AddEnt(EntIdx).UpgradeOpen() : AddEnt(EntIdx).Erase()
             Catch ex As System.Exception
                 RetCol.Add(EntIdx)
             End Try

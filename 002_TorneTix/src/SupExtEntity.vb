@@ -20,8 +20,9 @@ Public NotInheritable Class SupExtEntity
 #Region "Geometry"
 
     ''' <summary>
-    ''' The points of the entity: a curve's vertices (its arcs divided into chords no longer than
-    ''' ArcRes when that is above zero), or the position of a point, text or block.
+    ''' The points of the entity: a curve's vertices (a line's or polyline's segments, arcs and
+    ''' straight ones, divided into pieces no longer than ArcRes when that is above zero), or the
+    ''' position of a point, text or block.
     ''' </summary>
     Public Shared Function Points(ByVal EntObj As Entity, ByVal ArcRes As Double) As List(Of Point3d)
         Dim RetLst As New List(Of Point3d)
@@ -37,20 +38,15 @@ Public NotInheritable Class SupExtEntity
                 Return RetLst
             End If
             Dim VtxLst As List(Of Point3d) = SupExtCurve.Points(CrvObj)
-            If ArcRes <= 0 OrElse Not (TypeOf CrvObj Is Polyline OrElse TypeOf CrvObj Is Arc) Then Return VtxLst
-            If TypeOf CrvObj Is Arc Then Return ArcChords(CrvObj, CrvObj.StartParam, CrvObj.EndParam, ArcRes)
-            Dim PlnObj As Polyline = CType(CrvObj, Polyline)
-            Dim SegCnt2 As Integer = IIf(PlnObj.Closed, PlnObj.NumberOfVertices, PlnObj.NumberOfVertices - 1)
-            For SegIdx As Integer = 0 To SegCnt2 - 1
-                If PlnObj.GetBulgeAt(SegIdx) = 0 Then
-                    RetLst.Add(PlnObj.GetPoint3dAt(SegIdx))
-                Else
-                    Dim ArcPts As List(Of Point3d) = ArcChords(PlnObj, SegIdx, SegIdx + 1, ArcRes)
-                    ArcPts.RemoveAt(ArcPts.Count - 1)
-                    RetLst.AddRange(ArcPts)
-                End If
+            If ArcRes <= 0 OrElse Not (TypeOf CrvObj Is Polyline OrElse TypeOf CrvObj Is Polyline3d OrElse TypeOf CrvObj Is Line OrElse TypeOf CrvObj Is Arc) Then Return VtxLst
+            If TypeOf CrvObj Is Arc OrElse TypeOf CrvObj Is Line Then Return ArcChords(CrvObj, CrvObj.StartParam, CrvObj.EndParam, ArcRes)
+            ' One segment a whole parameter, the closing one included on a closed figure.
+            For SegIdx As Integer = 0 To CInt(Round(CrvObj.EndParam)) - 1
+                Dim ArcPts As List(Of Point3d) = ArcChords(CrvObj, SegIdx, SegIdx + 1, ArcRes)
+                ArcPts.RemoveAt(ArcPts.Count - 1)
+                RetLst.AddRange(ArcPts)
             Next
-            If Not PlnObj.Closed Then RetLst.Add(PlnObj.GetPoint3dAt(PlnObj.NumberOfVertices - 1))
+            If Not CrvObj.Closed Then RetLst.Add(CrvObj.EndPoint)
         ElseIf TypeOf EntObj Is DBPoint Then
             RetLst.Add(CType(EntObj, DBPoint).Position)
         ElseIf TypeOf EntObj Is BlockReference Then

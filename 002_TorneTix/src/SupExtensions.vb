@@ -93,8 +93,10 @@ Public Module SupExtensions
         Return SupExtPoint3d.Clockwise(PntLst)
     End Function
 
+    ''' <summary>Removes repeated points and leaves the rest ordered by X, then Y (Compare3dByXY), ready for BinarySearch.</summary>
     <Extension()> Public Sub PurgeDups(ByVal PntLst As List(Of Point3d), Optional ByVal Use3D As Boolean = False)
         SupExtPoint3d.PurgeDups(PntLst, Use3D)
+        PntLst.Sort(New Compare3dByXY)
     End Sub
 
     <Extension()> Public Function Extents(ByVal PntLst As IEnumerable(Of Point3d)) As Extents3d

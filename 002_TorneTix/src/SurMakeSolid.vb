@@ -35,6 +35,7 @@ Public Class SurMakeSolid
         GenRegistry.RegPutValue("MapWorks", ObjKey, "SolLay", SolLay.Text)
         Dim MshCnt As Integer = 0
         Using CurTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Surfaces.Activate(SurLst.Text)
             Dim TriLst As List(Of Triangle) = Surfaces.GetTriangles(SurLst.Text)
             Dim LayOid As ObjectId = SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, SolLay.Text, -1)
             Dim ModSpc As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)

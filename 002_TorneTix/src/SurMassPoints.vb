@@ -28,9 +28,9 @@ Partial Public Class SurMassPoints
     ''' <summary>
     ''' Stays Nothing until a boundary is picked. An empty list means no usable boundary.
     ''' </summary>
-    Private BndPts As List(Of Point3d)
+    Private BndPts As New List(Of Point3d)
 
-    Private ObjKey As String
+    Private ObjKey As String = "SurMasPts"
 
     Private OutFmt As String
     ''' <summary>

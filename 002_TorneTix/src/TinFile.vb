@@ -1047,8 +1047,8 @@ Public Class TinFile
                 For EdgCnt As Integer = 0 To _EdgLst.Count - 1
                     ComSet.WriteLine(String.Format("{0} {1} {2} {3}", _
                                                          EdgCnt + 1, _
-                                                         _EdgLst(EdgCnt).Id1, _
-                                                         _EdgLst(EdgCnt).Id2, _
+                                                         _EdgLst(EdgCnt).Id1 + 1, _
+                                                         _EdgLst(EdgCnt).Id2 + 1, _
                                                          _EdgLst(EdgCnt).Int.ToByte))
                 Next
                 'Triangle Find
@@ -1080,7 +1080,7 @@ Public Class TinFile
                         If _EdgLst(EdgPnt).Id1 = Nod2 Then If _EdgLst(EdgPnt).Id2 = End2 Then Ln23 = EdgPnt
                         If _EdgLst(EdgPnt).Id1 = Nod3 Then If _EdgLst(EdgPnt).Id2 = End3 Then Ln31 = EdgPnt
                     Next
-                    ComSet.WriteLine(String.Format("{0} {1} {2} {3}", LopCnt + 1, Ln12, Ln23, Ln31))
+                    ComSet.WriteLine(String.Format("{0} {1} {2} {3}", LopCnt + 1, Ln12 + 1, Ln23 + 1, Ln31 + 1))
                 Next
                 ComSet.Close()
             End Using
@@ -1139,7 +1139,6 @@ Public Class TinFile
                 DotNetSupp.GenBinary.WriteInt32(ExpItf, PntOff, 1) 'Position Bytes; Bass Vertex Array
                 DotNetSupp.GenBinary.WriteInt32(ExpItf, _TriLst.Count, 1)
                 DotNetSupp.GenBinary.WriteInt16(ExpItf, 12, 1) 'Bytes	Per Face 
-                TriOff = 240
                 DotNetSupp.GenBinary.WriteInt32(ExpItf, TriOff, 1) 'Position Bytes; Face Array
                 DotNetSupp.GenBinary.WriteInt32(ExpItf, _EdgLst.Count, 1)
                 DotNetSupp.GenBinary.WriteInt16(ExpItf, 4, 1) 'Bytes	Per Edge

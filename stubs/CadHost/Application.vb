@@ -79,7 +79,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             {"ACADVER", "24.1s (LMS Tech)"}, {"AUTOSNAP", CShort(63)}, {"CMDECHO", CShort(1)}, {"CMDNAMES", ""},
             {"CVPORT", CShort(2)}, {"DELOBJ", CShort(3)}, {"FILEDIA", CShort(1)}, {"FILLETRAD", 0.0},
             {"GEOMARKERVISIBILITY", CShort(1)}, {"LASTPOINT", New Point3d(0, 0, 0)}, {"MODEMACRO", ""},
-            {"NOMUTT", CShort(0)}, {"OSMODE", CShort(4133)}, {"OSNAPZ", CShort(0)}, {"PICKSTYLE", CShort(1)},
+            {"NOMUTT", CShort(0)}, {"OSMODE", CShort(4133)}, {"OSNAPZ", CShort(0)}, {"PICKSTYLE", CShort(1)}, {"PICKBOX", CShort(3)},
             {"SNAPANG", 0.0}, {"SNAPMODE", CShort(0)}, {"SNAPUNIT", New Point2d(10, 10)}, {"SORTENTS", CShort(127)},
             {"USERS1", ""}, {"USERS2", ""}, {"USERS3", ""}, {"USERS4", ""}, {"USERS5", ""},
             {"VIEWCTR", New Point3d(0, 0, 0)}, {"VIEWSIZE", 100.0}, {"VIEWTWIST", 0.0}, {"TILEMODE", CShort(1)},
@@ -110,6 +110,9 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 Case "DWGPREFIX"
                     Dim Dir As String = Path.GetDirectoryName(Path.GetFullPath(Doc.Name))
                     Return Dir & Path.DirectorySeparatorChar
+                Case "DWGTITLED"
+                    ' 1 once the drawing has a file (opened or saved), 0 for a new one.
+                    Return CShort(If(String.IsNullOrEmpty(Doc.Database.Filename), 0, 1))
                 Case "CMDNAMES"
                     Return Runner.CurrentCommand.ToUpperInvariant()
             End Select

@@ -1113,9 +1113,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New()
         End Sub
         Public Sub New(xLine1Point As Point3d, xLine2Point As Point3d, dimensionLinePoint As Point3d, dimensionText As String, dimensionStyle As ObjectId)
-            XLine1Point = xLine1Point
-            XLine2Point = xLine2Point
-            DimLinePoint = dimensionLinePoint
+            Me.XLine1Point = xLine1Point
+            Me.XLine2Point = xLine2Point
+            Me.DimLinePoint = dimensionLinePoint
             Me.DimensionText = If(dimensionText, "")
             Me.DimensionStyle = dimensionStyle
             TextPosition = New Point3d((xLine1Point.X + xLine2Point.X) / 2, (xLine1Point.Y + xLine2Point.Y) / 2, xLine1Point.Z) + (dimensionLinePoint - xLine2Point)
@@ -1155,7 +1155,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Me.Rotation = rotation
             XLine1Point = line1Point
             XLine2Point = line2Point
-            DimLinePoint = dimensionLinePoint
+            Me.DimLinePoint = dimensionLinePoint
             Me.DimensionText = If(dimensionText, "")
             Me.DimensionStyle = dimensionStyle
         End Sub

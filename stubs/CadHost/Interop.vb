@@ -15,7 +15,7 @@ Namespace Autodesk.AutoCAD.Interop
         Private ReadOnly Groups As New List(Of AcadMenuGroup) From {New AcadMenuGroup("ACAD", "acad.cuix")}
 
         Public Function Load(menuFileName As String, Optional baseMenu As Object = Nothing) As AcadMenuGroup
-            Dim Group As New AcadMenuGroup(Path.GetFileNameWithoutExtension(menuFileName.Replace("\"c, "/"c)), menuFileName)
+            Dim Group As New AcadMenuGroup(Path.GetFileNameWithoutExtension(menuFileName.Replace("\"c, "/"c)), menuFileName) With {.Owner = Groups}
             Groups.Add(Group)
             Return Group
         End Function
@@ -32,6 +32,15 @@ Namespace Autodesk.AutoCAD.Interop
         End Sub
         Public ReadOnly Property Name As String
         Public ReadOnly Property MenuFileName As String
+        Friend Owner As List(Of AcadMenuGroup)
+
+        ''' <summary>The group's pull-down menus: the menu file's contents are not read here, so none.</summary>
+        Public ReadOnly Property Menus As New List(Of Object)
+
+        ''' <summary>Unloads the group: it leaves the loaded menu groups.</summary>
+        Public Sub Unload()
+            If Owner IsNot Nothing Then Owner.Remove(Me)
+        End Sub
     End Class
 
 End Namespace
