@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.Geometry
 ''' <summary>
 ''' Position markers: inserts of the block POSITIONMARKER in model space (the name the selection
 ''' filters of the projection tools look for), carrying a label (TxtStr) and a note (NotStr) as the
-''' attributes LABEL and NOTES. The block is defined on first use: a small circle with a cross.
+''' attributes TEXT and NOTES. The block is defined on first use: a small circle with a cross.
 ''' </summary>
 Public NotInheritable Class GeoMarker
 
@@ -12,7 +12,7 @@ Public NotInheritable Class GeoMarker
     End Sub
 
     Public Const MrkBlk As String = "POSITIONMARKER"
-    Private Const TxtTag As String = "LABEL"
+    Private Const TxtTag As String = "TEXT"
     Private Const NotTag As String = "NOTES"
 
     Public Structure MarkerData

@@ -469,7 +469,7 @@ Public Class GridFile
                 'Arc Ascii Grid File Format
                 Using ArcFil As New IO.StreamReader(FilNam)
                     Dim MemVal As String, BufLin As String, BufArr As List(Of String), HdrInd As Integer
-                    Dim XcdStr As Double, YcdStr As Double
+                    Dim XcdStr As Double = Double.NaN, YcdStr As Double = Double.NaN
 
                     For HdrInd = 1 To 6
                         BufLin = GenStrings.StripDouble(ArcFil.ReadLine.Trim) : BufLin = BufLin.Replace(",", ".") 'Regional Format Check
@@ -488,7 +488,7 @@ Public Class GridFile
                         End Select
                     Next
 
-                    If XcdStr <> 0 And YcdStr <> 0 Then
+                    If Not Double.IsNaN(XcdStr) And Not Double.IsNaN(YcdStr) Then
                         ' Corner is defined by Center, adjust to corner values
                         _MinEas = XcdStr - _CelWid / 2
                         _MinNor = YcdStr - _CelHgt / 2
@@ -738,7 +738,7 @@ Public Class GridFile
                 'ESRI Binary Float Grid with companion header file
                 Dim HdrFil As String = IO.Path.ChangeExtension(FilNam, ".hdr")
                 If IO.File.Exists(HdrFil) Then
-                    Dim ByteOrd As String = "LSBFIRST", XcdStr As Double, YcdStr As Double
+                    Dim ByteOrd As String = "LSBFIRST", XcdStr As Double = Double.NaN, YcdStr As Double = Double.NaN
 
                     Using StrFil As New IO.StreamReader(HdrFil, System.Text.Encoding.Default)
                         While StrFil.Peek >= 0
@@ -759,7 +759,7 @@ Public Class GridFile
                         StrFil.Close()
                     End Using
 
-                    If XcdStr <> 0 And YcdStr <> 0 Then
+                    If Not Double.IsNaN(XcdStr) And Not Double.IsNaN(YcdStr) Then
                         ' Corner is defined by Center, adjust to corner values
                         _MinEas = XcdStr - _CelWid / 2
                         _MinNor = YcdStr - _CelHgt / 2

@@ -852,14 +852,14 @@ Public Class PointFile
                     Dim ImpPnt As SurveyPoint
                     While FilRdr.Peek() >= 0
                         LinStr = FilRdr.ReadLine.Trim
-                        ' Only lines starting with STORE are points. The name is whatever follows
-                        ' those five letters in the first field, and the last field holds
+                        ' Only lines starting with STORE are points. The name is what follows
+                        ' those five letters in the first field, trimmed, and the last field holds
                         ' "elevation *description".
                         If LinStr.ToUpper.StartsWith("STORE") Then
                             ImpLst = New List(Of String)((LinStr).Split(","))
                             ImpPnt = New SurveyPoint
                             With ImpPnt
-                                .Point = ImpLst.Item(0).Trim.Substring(5)
+                                .Point = ImpLst.Item(0).Trim.Substring(5).Trim
                                 .Northing = CDbl(ImpLst.Item(1).Trim())
                                 .Easting = CDbl(ImpLst.Item(2).Trim())
                                 .Elevation = CDbl(SplitFirst(ImpLst.Item(3).Trim(), "*"))

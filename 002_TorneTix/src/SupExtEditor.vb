@@ -328,12 +328,12 @@ Public Module SupExtEditor
         Return Path.GetFileName(Edt.Document.Name)
     End Function
 
-    ''' <summary>Folder of the editor's drawing, without a trailing separator.</summary>
+    ''' <summary>Folder of the editor's drawing with a trailing separator: callers join a file name straight onto it.</summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function DwgPath(ByVal Edt As Editor) As String
         Dim DwgFol As String = Path.GetDirectoryName(Edt.Document.Name)
         If String.IsNullOrEmpty(DwgFol) Then DwgFol = CStr(Application.GetSystemVariable("DWGPREFIX")).TrimEnd("\"c, "/"c)
-        Return DwgFol
+        Return DwgFol & Path.DirectorySeparatorChar
     End Function
 
     ''' <summary>Folder of the editor's drawing with a trailing separator (DWGPREFIX).</summary>

@@ -211,9 +211,9 @@ Public Class SurColorRange
                 Dim MinClr As Color = RngMin.BackColor
                 Dim MaxClr As Color = RngMax.BackColor
 
-                Dim VecRed As Integer = MaxClr.R - MinClr.R
-                Dim VecGrn As Integer = MaxClr.G - MinClr.G
-                Dim VecBlu As Integer = MaxClr.B - MinClr.B
+                Dim VecRed As Integer = CInt(MaxClr.R) - MinClr.R
+                Dim VecGrn As Integer = CInt(MaxClr.G) - MinClr.G
+                Dim VecBlu As Integer = CInt(MaxClr.B) - MinClr.B
 
                 ' *** compute range steps and start building table
 

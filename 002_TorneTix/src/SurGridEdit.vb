@@ -209,13 +209,13 @@ Public Class SurGridEdit
                 Dim Dat(WrkGrd.RowCount, WrkGrd.ColumnCount) As Double
                 For R = 0 To SurObj.RowCount - 1
                     For C = 0 To SurObj.ColumnCount - 1
-                        If WrkGrd.Item(C, R).Value Is Nothing Then
+                        If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value Is Nothing Then
                             Dat(R, C) = CDbl(SurObj.NullValue)
                         Else
-                            If WrkGrd.Item(C, R).Value.ToString = "" Then
+                            If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value.ToString = "" Then
                                 Dat(R, C) = CDbl(SurObj.NullValue)
                             Else
-                                Dat(R, C) = CDbl(WrkGrd.Item(C, R).Value)
+                                Dat(R, C) = CDbl(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value)
                                 ' The minimum and maximum cover non-empty cells only. If every
                                 ' cell is empty, they keep Double.MaxValue and Double.MinValue.
                                 MinEle = Math.Min(MinEle, Dat(R, C))

@@ -683,11 +683,11 @@ Public Module Surfaces
     Public Function QuickMakeTin(ByVal TriLst As List(Of Triangle), ByVal SurNam As String) As Boolean
         QuickMakeTin = False
 
-        ' All corners are gathered and duplicates purged first, so a vertex shared by several
-        ' triangles gets one index.
+        ' All corners are gathered, rounded to 6 decimals, and duplicates purged first, so a
+        ' vertex shared by several triangles gets one index.
         Dim PntLst As New List(Of Point3d)
         For Each Tri As Triangle In TriLst
-            PntLst.AddRange(Tri.Points.ToArray)
+            PntLst.AddRange(Tri.Points.Select(Function(P) SupExtPoint3d.Rounded(P, 6)))
         Next
         SupExtPoint3d.PurgeDups(PntLst, False)
 
@@ -696,9 +696,7 @@ Public Module Surfaces
 
         For Each Tri As Triangle In TriLst
             TriTri = Nothing
-            ' The lookups use points rounded to 6 decimals, so they find a vertex only if
-            ' PurgeDups left it stored in the same rounded form; otherwise IndexOf gives -1 for
-            ' that corner.
+            ' The lookups use points rounded to 6 decimals, the form the corners were gathered in.
             TriTri.Id1 = PntLst.IndexOf(SupExtPoint3d.Rounded(Tri.PointA, 6))
             TriTri.Id2 = PntLst.IndexOf(SupExtPoint3d.Rounded(Tri.PointB, 6))
             TriTri.Id3 = PntLst.IndexOf(SupExtPoint3d.Rounded(Tri.PointC, 6))

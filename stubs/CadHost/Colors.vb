@@ -171,6 +171,7 @@ Namespace Autodesk.AutoCAD.Colors
         Public Shared Function FromColorIndex(colorMethod As ColorMethod, colorIndex As Short) As Color
             If colorMethod = ColorMethod.ByLayer Then Return New Color(New EntityColor(ColorMethod.ByLayer))
             If colorMethod = ColorMethod.ByBlock Then Return New Color(New EntityColor(ColorMethod.ByBlock))
+            If colorMethod = ColorMethod.None Then Return New Color(New EntityColor(ColorMethod.None))
             If colorIndex < 0 OrElse colorIndex > 256 Then Throw New ArgumentOutOfRangeException(NameOf(colorIndex))
             Return New Color(New EntityColor(colorMethod, colorIndex))
         End Function

@@ -545,8 +545,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private _rowHeights As New List(Of Double)
         Private _colWidths As New List(Of Double)
         Private _direction As Vector3d = Vector3d.XAxis
+        Friend ReadOnly ColumnNames As New List(Of String)
+        ''' <summary>A new table has one row of one cell, as the host makes it.</summary>
         Public Sub New()
             MyBase.New(Point3d.Origin, ObjectId.Null)
+            SetSize(1, 1)
         End Sub
         Public Property TableStyle As ObjectId
         Public Property FlowDirection As FlowDirection = FlowDirection.TopToBottom
@@ -1005,7 +1008,18 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             MyBase.New(table, 0, index, Math.Max(0, table.NumRows - 1), index)
             _tbl = table
         End Sub
-        Public Property Name As String = ""
+        ''' <summary>The column's name, kept by its table.</summary>
+        Public Property Name As String
+            Get
+                Return If(LeftColumn < _tbl.ColumnNames.Count, _tbl.ColumnNames(LeftColumn), "")
+            End Get
+            Set(value As String)
+                While _tbl.ColumnNames.Count <= LeftColumn
+                    _tbl.ColumnNames.Add("")
+                End While
+                _tbl.ColumnNames(LeftColumn) = value
+            End Set
+        End Property
         Public Property Width As Double
             Get
                 Return _tbl.ColumnWidth(LeftColumn)

@@ -189,6 +189,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Next
             Dim Ms As New MlineStyle() With {.Name = "Standard"}
             AddToDictionary("ACAD_MLINESTYLE", "Standard", Ms)
+            Dim Ts As New TableStyle() With {.Name = "Standard"}
+            AddToDictionary("ACAD_TABLESTYLE", "Standard", Ts)
 
             Dim Model As New BlockTableRecord() With {.Name = BlockTableRecord.ModelSpace}
             AddRecord(BlockTableSlot, Model)
@@ -209,6 +211,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _dimstyle = DirectCast(DimStyleTableSlot.Obj, SymbolTable).Find("Standard")
             _currentSpace = Model.Slot
             _cmlstyle = Ms.Slot
+            _tablestyle = Ts.Slot
         End Sub
 
         Private Sub AddToDictionary(dictName As String, key As String, obj As DBObject)

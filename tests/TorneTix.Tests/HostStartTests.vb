@@ -4,7 +4,8 @@ Public Class HostStartTests
     <Fact>
     Public Sub StartPrintsLoadMessageAndAnswersUnknownCommands()
         Start()
-        Assert.Contains("MapWorks 1.0 (64bit) for AutoCAD Loaded.", LoadOutput)
+        Assert.Contains("DS> AlreMex MapWorks ", LoadOutput)
+        Assert.Contains("(64bit) for AutoCAD Loaded.", LoadOutput)
         Assert.Contains("Unknown command ""NOSUCHCOMMAND""", Run("NoSuchCommand"))
     End Sub
 

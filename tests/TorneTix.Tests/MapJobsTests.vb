@@ -1,0 +1,322 @@
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports TorneTix
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
+
+''' <summary>
+''' The map, image, bore, pipe, profile and storm-water jobs (Map*, Img*, Geo*, Pip*, Pro*, Epa*),
+''' each run as its command runs it behind the licence check, and the shapefile rules they rest on.
+''' </summary>
+Public Class MapJobsTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Application.SetSystemVariable("CGEOCS", "")
+    End Sub
+
+    Private Shared Sub Near(expected As Double, actual As Double, tol As Double)
+        Assert.True(Math.Abs(expected - actual) <= tol, "expected " & expected & " got " & actual)
+    End Sub
+
+    ' ---- rules: shapefiles written and read back through ShapeFile ----
+
+    <Fact>
+    Public Sub ShapeFileKeepsPolylinesPointsAndTheirData()
+        Dim LinFil As String = PrjKit.TempPath("roads.shp")
+        Using Shp As New ShapeFile()
+            Shp.Create(LinFil, ShapeType.PolylineZ)
+            Shp.AddField("NAME", "C", 10)
+            Shp.AddField("LANES", "N", 3)
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(1, 2, 3), New Point3d(4, 6, 5), New Point3d(7, 2, 9)}})
+            Shp.WriteData(New Dictionary(Of String, String) From {{"name", "Main"}, {"LANES", "2"}})
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(10, 10, 1), New Point3d(20, 10, 2)}})
+            Shp.WriteData(New Dictionary(Of String, String) From {{"NAME", "A very long road name"}, {"LANES", "4"}})
+        End Using
+        Assert.True(File.Exists(Path.ChangeExtension(LinFil, ".shx")))
+        Using Shp As New ShapeFile()
+            Shp.Open(LinFil)
+            Assert.Equal(ShapeType.PolylineZ, Shp.FileType)
+            Assert.Equal(2UI, Shp.Count)
+            Dim Prt As List(Of Point3d) = Shp.ReadPoints(0)(0)
+            Assert.Equal(New Point3d(4, 6, 5), Prt(1))
+            Assert.Equal(3, Prt.Count)
+            Assert.Equal(New Point3d(20, 10, 2), Shp.ReadPoints(1)(0)(1))
+            Assert.Equal("Main", Shp.ReadData(0)("NAME"))
+            Assert.Equal("A very lon", Shp.ReadData(1)("NAME"))
+            Assert.Equal("4", Shp.ReadData(1)("LANES"))
+            Assert.Equal(20.0, Shp.Extents.MaxPoint.X)
+            Assert.Empty(Shp.ErrorList)
+        End Using
+
+        Dim PntFil As String = PrjKit.TempPath("wells.shp")
+        Using Shp As New ShapeFile()
+            Shp.Create(PntFil, ShapeType.PointZ)
+            Shp.AddField("ID", "N", 4)
+            Shp.WritePoint(New Point3d(5, 6, 7))
+            Shp.WriteData(New Dictionary(Of String, String) From {{"ID", "1"}})
+            Shp.WritePoint(New Point3d(8, 9, 10))
+            Shp.WriteData(New Dictionary(Of String, String) From {{"ID", "2"}})
+        End Using
+        Using Shp As New ShapeFile()
+            Shp.Open(PntFil)
+            Assert.Equal(ShapeType.PointZ, Shp.FileType)
+            Assert.Equal(New Point3d(8, 9, 10), Shp.ReadPoint(1))
+            Assert.Equal("2", Shp.ReadData(1)("ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShapeFilePolygonZClosesItsRingsAndReadsToTheLastRecord()
+        Dim PgnFil As String = PrjKit.TempPath("lots.shp")
+        Using Shp As New ShapeFile()
+            Shp.Create(PgnFil, ShapeType.PolygonZ)
+            Shp.AddField("LOT", "C", 4)
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(0, 0, 1), New Point3d(10, 0, 1), New Point3d(10, 10, 1), New Point3d(0, 0, 1)}})
+            Shp.WriteData(New Dictionary(Of String, String) From {{"LOT", "A"}})
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(20, 0, 2), New Point3d(30, 0, 2), New Point3d(30, 10, 2), New Point3d(20, 0, 2)}})
+            Shp.WriteData(New Dictionary(Of String, String) From {{"LOT", "B"}})
+        End Using
+        Using Shp As New ShapeFile()
+            Shp.Open(PgnFil)
+            Assert.Equal(2UI, Shp.Count)
+            Dim Lst As List(Of Point3d) = Shp.ReadPoints(1)(0)
+            Assert.Equal(New Point3d(30, 10, 2), Lst(2))
+            Assert.Equal(Lst.First(), Lst.Last())
+        End Using
+    End Sub
+
+    ' ---- map jobs ----
+
+    <Fact>
+    Public Sub MapFilExpWritesOneShapefilePerGeometryKind()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.Add(PrjKit.Pline(False, 0, 0, 100, 0, 100, 50))
+        PrjKit.Add(PrjKit.Pline(True, 200, 200, 260, 200, 260, 240, 200, 240))
+        Dim Dir As String = Path.GetDirectoryName(PrjKit.TempPath("x"))
+        For Each Old As String In Directory.GetFiles(Dir, "exp_*")
+            File.Delete(Old)
+        Next
+        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptShp").Checked = True
+                Find(Of TextBox)(f, "ShpPth").Text = Dir
+                Find(Of TextBox)(f, "ShpBas").Text = "exp"
+                Find(Of Button)(f, "ObjSel").PerformClick()
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub, {"all"})
+        Using Shp As New ShapeFile()
+            Shp.Open(Path.Combine(Dir, "exp_L2.shp"))
+            Assert.Equal(ShapeType.Polyline, Shp.FileType)
+            Assert.Equal(New Point3d(100, 50, 0), Shp.ReadPoints(0)(0)(2))
+        End Using
+        Using Shp As New ShapeFile()
+            Shp.Open(Path.Combine(Dir, "exp_P2.shp"))
+            Assert.Equal(ShapeType.Polygon, Shp.FileType)
+            Assert.Equal(New Point3d(260, 240, 0), Shp.ReadPoints(0)(0)(2))
+        End Using
+        Assert.Contains("UTM", File.ReadAllText(Path.Combine(Dir, "exp_L2.prj")))
+    End Sub
+
+    <Fact>
+    Public Sub MapFilExpWritesGeoJsonInLatLon()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.Add(PrjKit.Pline(False, 500000, 4982950.4, 510000, 4990000))
+        Dim OutFil As String = PrjKit.TempPath("exp.geojson")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptOth").Checked = True
+                Find(Of TextBox)(f, "TarFil").Text = OutFil
+                Find(Of Button)(f, "ObjSel").PerformClick()
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub, {"all"})
+        Dim Txt As String = File.ReadAllText(OutFil)
+        Assert.Contains("""type"": ""LineString""", Txt)
+        Assert.Matches("\[-93(\.0+)?, (44\.9999|45\.0000)", Txt)
+    End Sub
+
+    <Fact>
+    Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
+        PrjKit.Drawing("UTM84-15N")
+        Dim BlnFil As String = PrjKit.TempPath("trail.bln")
+        File.WriteAllLines(BlnFil, {"2,1", "-93.0,45.0", "-92.873,45.063"})
+        ShownDialog(Sub() Application.ShowModalDialog(New MapImport),
+            Sub(f)
+                Find(Of DataGridView)(f, "PrcGrd").Rows.Add("trail.bln", "TRAIL", "LL84", Path.GetDirectoryName(BlnFil) & Path.DirectorySeparatorChar)
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Ent As Entity = PrjKit.Entities().Single()
+        Assert.Equal("TRAIL", Ent.Layer)
+        Dim Pts As List(Of Point3d) = SupExtEntity.Points(Ent, 0.0)
+        Near(500000.0, Pts(0).X, 0.5)
+        Near(4982950.4, Pts(0).Y, 0.5)
+        Near(510000.0, Pts(1).X, 100.0)
+    End Sub
+
+
+    <Fact>
+    Public Sub MapShpManImportsTheShapefilesOfAFolderWithTheirData()
+        PrjKit.Drawing("")
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "shpman")
+        Directory.CreateDirectory(Dir)
+        Using Shp As New ShapeFile()
+            Shp.Create(Path.Combine(Dir, "pipes.shp"), ShapeType.PolylineZ)
+            Shp.AddField("NAME", "C", 8)
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(0, 0, 10), New Point3d(50, 0, 9), New Point3d(50, 40, 8)}})
+            Shp.WriteData(New Dictionary(Of String, String) From {{"NAME", "P-1"}})
+        End Using
+        ShownDialog(Sub() Application.ShowModalDialog(New MapShapeMan),
+            Sub(f)
+                Find(Of TextBox)(f, "ImpFol").Text = Dir & Path.DirectorySeparatorChar
+                PrjKit.ClickTool(f, "ImpFil")
+                PrjKit.ClickTool(f, "ImpPrc")
+                f.Close()
+            End Sub)
+        Dim Pln As Polyline3d = PrjKit.Entities().OfType(Of Polyline3d)().Single()
+        Assert.Equal(New Point3d(50, 40, 8), Pln.EndPoint)
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dim Tbl As String = EntityData.TableList(Pln.ObjectId).Single()
+            Assert.Equal("P-1", EntityData.GetDataDict(Pln.ObjectId, Tbl)("NAME"))
+            Trn.Commit()
+        End Using
+    End Sub
+
+    ' ---- image, storm-water jobs ----
+
+    ' A raster image of 20 x 10 pixels drawn one unit a pixel, its definition loaded, in model
+    ' space; its world file gives 2-unit pixels, the upper-left pixel centre at (1001, 2001).
+    Private Shared Function NewImage() As RasterImage
+        Dim ImgFil As String = PrjKit.TempPath("ortho.png")
+        Using Bmp As New System.Drawing.Bitmap(20, 10)
+            Bmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllText(Path.ChangeExtension(ImgFil, ".pgw"), "2.0" & vbLf & "0.0" & vbLf & "0.0" & vbLf & "-2.0" & vbLf & "1001.0" & vbLf & "2001.0" & vbLf)
+        Dim Img As New RasterImage()
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dim Dic As DBDictionary = CType(Trn.GetObject(RasterImageDef.CreateImageDictionary(SupExtDatabase.ActDbs), OpenMode.ForWrite), DBDictionary)
+            Dim Def As New RasterImageDef With {.SourceFileName = ImgFil}
+            Def.Load()
+            Dim DefId As ObjectId = Dic.SetAt("ortho", Def)
+            Trn.AddNewlyCreatedDBObject(Def, True)
+            Img.ImageDefId = DefId
+            Img.Orientation = New CoordinateSystem3d(Point3d.Origin, New Vector3d(20, 0, 0), New Vector3d(0, 10, 0))
+            Trn.Commit()
+        End Using
+        PrjKit.Add(Img)
+        Return Img
+    End Function
+
+    <Fact>
+    Public Sub ImgWldCmdPlacesAnImageByItsWorldFile()
+        PrjKit.Drawing("")
+        NewImage()
+        Dim Out As String = Behind(AddressOf ImgCmdUtils.WorldCommand, "all")
+        Assert.Contains("Images Placed: 1 of 1", Out)
+        Dim Ori As CoordinateSystem3d = PrjKit.Entities().OfType(Of RasterImage)().Single().Orientation
+        Assert.Equal(New Point3d(1000, 1982, 0), Ori.Origin)
+        Assert.Equal(New Vector3d(40, 0, 0), Ori.Xaxis)
+        Assert.Equal(New Vector3d(0, 20, 0), Ori.Yaxis)
+    End Sub
+
+    <Fact>
+    Public Sub ImgChgResScalesTheImageToTheNewResolution()
+        PrjKit.Drawing("")
+        NewImage()
+        Dim Out As String = Behind(AddressOf ImgCmdUtils.Resolution, "all", "0.5")
+        Assert.Contains("20 x 10 Pixels, Resolution 1.000000", Out)
+        Dim Ori As CoordinateSystem3d = PrjKit.Entities().OfType(Of RasterImage)().Single().Orientation
+        Assert.Equal(New Vector3d(10, 0, 0), Ori.Xaxis)
+        Assert.Equal(New Vector3d(0, 5, 0), Ori.Yaxis)
+    End Sub
+
+    <Fact>
+    Public Sub EpaSwmMakWritesSubcatchmentsInAcresWithTheirOutlines()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Hnd As String = PrjKit.Add(PrjKit.Pline(True, 0, 0, 100, 0, 100, 100, 0, 100))
+        Dim InpFil As String = PrjKit.TempPath("storm.inp")
+        ShownDialog(PrjKit.Job("EpaSwmmCmdUtils.MakeInput"), Sub(f) PrjKit.AnswerFile(f, InpFil), {"all"})
+        Dim Txt As String = File.ReadAllText(InpFil)
+        Assert.Contains("[SUBCATCHMENTS]", Txt)
+        Assert.Matches("(?m)^" & Hnd.ToUpper() & "\s.*\t2\.471", Txt)
+        Assert.Matches("(?m)^" & Hnd.ToUpper() & "\s+\t100\.000\s+\t100\.000", Txt)
+    End Sub
+
+
+    <Fact>
+    Public Sub MapFilExtOutlinesASurfaceFileWithItsSizeLabel()
+        PrjKit.Drawing("")
+        Dim XyzFil As String = PrjKit.TempPath("scan.xyz")
+        File.WriteAllLines(XyzFil, {"10 20 5", "110 70 8", "60 40 6"})
+        ShownDialog(AddressOf GenCmdUtils.FileExtents, Sub(f) PrjKit.AnswerFile(f, XyzFil))
+        Dim Box As Polyline = PrjKit.Entities().OfType(Of Polyline)().Single()
+        Assert.True(Box.Closed)
+        Assert.Equal(New Extents3d(New Point3d(10, 20, 8), New Point3d(110, 70, 8)), Box.GeometricExtents)
+        Assert.Equal(-3.0, Box.Thickness)
+        Dim Lbl As MText = PrjKit.Entities().OfType(Of MText)().Single()
+        Assert.Contains("(100.00w 50.00h3.00d)", Lbl.Contents)
+        Assert.Contains("5.00 to 8.00", Lbl.Contents)
+    End Sub
+
+
+    ' ---- bore jobs ----
+
+    <Fact>
+    Public Sub GeoBorImpInsertsABoreholeAtItsCollarWithItsStrata()
+        PrjKit.Drawing("")
+        Dim HolFil As String = PrjKit.TempPath("B-1.hol")
+        File.WriteAllLines(HolFil, {"VERSION:", "3.0", "4", "NAME¦B-1", "NORTH¦1000", "EAST¦2000", "COLLAR¦50",
+                                    "2", "4", "Thick¦Depth¦Elevation¦Strata", "2.5¦2.5¦47.5¦TOPSOIL", "4¦6.5¦43.5¦CLAY"}, System.Text.Encoding.Default)
+        ShownDialog(Sub() Application.ShowModalDialog(New GeoBoreImport),
+            Sub(f)
+                Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                Tab.SelectedTab = Tab.TabPages("ImpHol")
+                Find(Of DataGridView)(f, "HolGrd").Rows.Add("B-1.hol", Path.GetDirectoryName(HolFil) & Path.DirectorySeparatorChar)
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Bor As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Assert.Equal(New Point3d(2000, 1000, 50), Bor.Position)
+        Dim Sup As Type = GetType(Project).Assembly.GetType("TorneTix.GeoBoreSupport")
+        Dim Dat As System.Data.DataTable = Nothing
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dat = CType(Sup.GetMethod("GetBoreData").Invoke(Nothing, {Bor.ObjectId}), System.Data.DataTable)
+            Trn.Commit()
+        End Using
+        Assert.Equal(2, Dat.Rows.Count)
+        Assert.Equal("CLAY", CStr(Dat.Rows(1)("Strata")))
+        Assert.Equal("6.5", CStr(Dat.Rows(1)("Depth")))
+    End Sub
+
+
+    <Fact>
+    Public Sub EpaSwmImpDrawsTheSubcatchmentPolygonsOfAnInputFile()
+        PrjKit.Drawing("")
+        Dim InpFil As String = PrjKit.TempPath("basin.inp")
+        File.WriteAllLines(InpFil, {"[TITLE]", "", "[POLYGONS]", ";;Subcatchment   X-Coord   Y-Coord", "S1 0.000 0.000", "S1" & vbTab & "100.000 0.000", "S1 100.000 100.000", "S1 0.000 100.000", ""})
+        ' The dialog's file picker is a dialog of its own, so the form is shown modeless here and
+        ' only the picker is driven.
+        Using Frm As New EpaSwmmImport
+            Frm.Show()
+            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, InpFil))
+            Find(Of Button)(Frm, "Accept").PerformClick()
+        End Using
+        Dim Gon As Polyline = PrjKit.Entities().OfType(Of Polyline)().Single()
+        Assert.Equal("Polygons", Gon.Layer)
+        Assert.True(Gon.Closed)
+        Assert.Equal(4, Gon.NumberOfVertices)
+        Assert.Equal(10000.0, Gon.Area, 6)
+    End Sub
+
+    ' ---- profile jobs ----
+
+    <Fact>
+    Public Sub ProExpFilWritesProfileVerticesAsStationElevationCsv()
+        PrjKit.Drawing("")
+        PrjKit.Add(PrjKit.Pline(False, 0, 100, 50, 105, 100, 102))
+        Dim CsvFil As String = PrjKit.TempPath("profile.csv")
+        ShownDialog(PrjKit.Job("ProCmdUtils.ExportFile"), Sub(f) PrjKit.AnswerFile(f, CsvFil), {"Type", "Csv", "Proceed", "all"})
+        Dim Lines As String() = File.ReadAllLines(CsvFil)
+        Assert.Equal("Station,Elevation", Lines(0))
+        Assert.Equal({"0,100", "50,105", "100,102"}, Lines.Skip(1).ToArray())
+    End Sub
+
+End Class

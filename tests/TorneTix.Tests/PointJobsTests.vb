@@ -1,0 +1,778 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports System.Windows.Forms
+Imports TorneTix
+
+''' <summary>
+''' A drawing holding survey points, set up as the program sets it up: the point symbol
+''' (MapDefault.PntSymNam, MWPOINT) is loaded by Points.Add from the drawing of that name in the
+''' point folder setting (MapDefault.GenPntFol, by default Data\Points beside TorneTix.dll). The
+''' build does not place one there, so the fixture writes the same plain symbol (a circle with
+''' POINT, ELEV and DESC attributes) into a temp folder and points the setting there.
+''' </summary>
+Friend Module PointDrawing
+
+    Public ReadOnly PtFolder As String = Path.Combine(Path.GetTempPath(), "TorneTix_PointJobs")
+
+    Private Sub WriteSymbol()
+        Directory.CreateDirectory(PtFolder)
+        Dim SymFil As String = Path.Combine(PtFolder, MapDefault.PntSymNam & ".dwg")
+        If Not File.Exists(SymFil) Then
+            Using Dbs As New Database(True, True)
+                Using Trn As Transaction = Dbs.TransactionManager.StartTransaction()
+                    Dim Mdl As BlockTableRecord = CType(Trn.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Dbs), OpenMode.ForWrite), BlockTableRecord)
+                    Dim Cir As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
+                    Mdl.AppendEntity(Cir) : Trn.AddNewlyCreatedDBObject(Cir, True)
+                    Dim Row As Integer = 0
+                    For Each Tag As String In {"POINT", "ELEV", "DESC"}
+                        Dim Att As New AttributeDefinition(New Point3d(1, Row, 0), "", Tag, Tag, ObjectId.Null)
+                        Att.Height = 1
+                        Mdl.AppendEntity(Att) : Trn.AddNewlyCreatedDBObject(Att, True)
+                        Row -= 1
+                    Next
+                    Trn.Commit()
+                End Using
+                Dbs.SaveAs(SymFil, DwgVersion.Current)
+            End Using
+        End If
+        MapDefault.GenPntFol = PtFolder
+    End Sub
+
+    ''' <summary>A new drawing with the points "name,x,y,z,desc" added through Points.Add.</summary>
+    Public Sub NewWithPoints(ParamArray pnts As String())
+        NewDrawing()
+        WriteSymbol()
+        PtAddPoints("", pnts)
+    End Sub
+
+    ''' <summary>Adds the points "name,x,y,z,desc" through Points.Add, into the group when one is named.</summary>
+    Public Sub PtAddPoints(group As String, ParamArray pnts As String())
+        Dim Lst As New List(Of SurveyPoint)
+        For Each Txt As String In pnts
+            Dim F As String() = Txt.Split(","c)
+            Lst.Add(New SurveyPoint(New Point3d(Val(F(1)), Val(F(2)), Val(F(3)))) With {.Point = F(0), .RawDescription = If(F.Length > 4, F(4), ""), .Layer = "0"})
+        Next
+        PtTrans(Sub() Points.Add(Lst, False, group))
+    End Sub
+
+    Public Sub PtTrans(job As Action)
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            job()
+            Trn.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>The points in the drawing as "name x,y,z desc", in point order.</summary>
+    Public Function PtAll() As List(Of String)
+        Dim Res As New List(Of String)
+        PtTrans(Sub()
+                    For Each P As SurveyPoint In Points.GetAll()
+                        Res.Add(P.Point & " " & P.Easting.ToString("0.###") & "," & P.Northing.ToString("0.###") & "," & P.Elevation.ToString("0.###") & " " & P.RawDescription)
+                    Next
+                End Sub)
+        Return Res
+    End Function
+
+    ''' <summary>Adds the entity to model space through the host API; returns its handle.</summary>
+    Public Function PtEntity(ent As Entity) As String
+        Dim Hnd As String = ""
+        PtTrans(Sub()
+                    SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite).AppendEntity(ent)
+                    SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(ent, True)
+                    Hnd = ent.Handle.ToString()
+                End Sub)
+        Return Hnd
+    End Function
+
+    ''' <summary>The point of that name as "x,y,z desc layer" (Nothing when missing).</summary>
+    Public Function PtAt(name As String) As String
+        Dim Res As String = Nothing
+        PtTrans(Sub()
+                    For Each P As SurveyPoint In Points.GetAll()
+                        If P.Point = name Then Res = P.Easting.ToString("0.###") & "," & P.Northing.ToString("0.###") & "," & P.Elevation.ToString("0.###") & " " & P.RawDescription & " " & P.Layer
+                    Next
+                End Sub)
+        Return Res
+    End Function
+
+    ''' <summary>A part of the form that is no control (a tool strip item), by its designer name.</summary>
+    Public Function PtPart(Of T)(form As Form, name As String) As T
+        Return CType(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(form), T)
+    End Function
+
+    ''' <summary>Inserts a block of its own name (a circle and one attribute a tag) with those attribute values.</summary>
+    Public Function PtBlock(name As String, pos As Point3d, ParamArray tagValues As String()) As String
+        Dim Hnd As String = ""
+        PtTrans(Sub()
+                    Dim Dbs As Database = SupExtDatabase.ActDbs
+                    Dim Trn As Transaction = Dbs.TransactionManager.TopTransaction
+                    Dim Tbl As BlockTable = CType(Trn.GetObject(Dbs.BlockTableId, OpenMode.ForWrite), BlockTable)
+                    Dim Def As New BlockTableRecord With {.Name = name}
+                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+                    Dim Cir As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
+                    Def.AppendEntity(Cir) : Trn.AddNewlyCreatedDBObject(Cir, True)
+                    Dim Ref As New BlockReference(pos, Def.ObjectId)
+                    SupExtDatabase.ModelSpace(Dbs, OpenMode.ForWrite).AppendEntity(Ref) : Trn.AddNewlyCreatedDBObject(Ref, True)
+                    For Each Tv As String In tagValues
+                        Dim Att As New AttributeDefinition(Point3d.Origin, "", Tv.Split("="c)(0), "", ObjectId.Null)
+                        Def.AppendEntity(Att) : Trn.AddNewlyCreatedDBObject(Att, True)
+                        Dim AttRef As New AttributeReference()
+                        AttRef.SetAttributeFromBlock(Att, Ref.BlockTransform)
+                        AttRef.TextString = Tv.Split("="c)(1)
+                        Ref.AttributeCollection.AppendAttribute(AttRef) : Trn.AddNewlyCreatedDBObject(AttRef, True)
+                    Next
+                    Hnd = Ref.Handle.ToString()
+                End Sub)
+        Return Hnd
+    End Function
+
+    ''' <summary>
+    ''' Shows the dialog as the command shows it (Application.ShowModalDialog) and, once it is
+    ''' loaded and shown, drives it as a user would; a dialog still open after that is closed, as
+    ''' is any message box it raises. Driving after the form's Shown event, not from a timer, keeps
+    ''' the drive out of the DoEvents calls that the dialogs make while they load.
+    ''' </summary>
+    Public Sub PtDialog(Of T As Form)(form As T, drive As Action(Of T), Optional answers As String() = Nothing)
+        Dim Failed As Exception = Nothing
+        Dim Driven As Boolean = False
+        AddHandler form.Shown, Sub()
+                                   If Driven Then Return
+                                   Driven = True
+                                   form.BeginInvoke(New MethodInvoker(Sub()
+                                                                          Try
+                                                                              drive(form)
+                                                                          Catch Ex As Exception
+                                                                              Failed = Ex
+                                                                          End Try
+                                                                          If Not form.IsDisposed AndAlso form.Visible Then form.Close()
+                                                                      End Sub))
+                               End Sub
+        Using Closer As New Timer With {.Interval = 100}
+            AddHandler Closer.Tick, Sub()
+                                        For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If Frm IsNot form AndAlso Frm.Modal AndAlso Frm.Visible Then Frm.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            Behind(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(form), If(answers, New String() {}))
+        End Using
+        If Failed IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failed).Throw()
+    End Sub
+
+    ''' <summary>A file in the fixture's temp folder, written with the lines given.</summary>
+    Public Function PtFile(name As String, ParamArray lines As String()) As String
+        Directory.CreateDirectory(PtFolder)
+        Dim Fil As String = Path.Combine(PtFolder, name)
+        If lines.Length > 0 Then File.WriteAllLines(Fil, lines) Else If File.Exists(Fil) Then File.Delete(Fil)
+        Return Fil
+    End Function
+
+End Module
+
+''' <summary>The point jobs (Pnt*, PN2, PN3), each run as its command runs it behind the licence check.</summary>
+Public Class PointJobsTests
+
+    <Fact>
+    Public Sub PntInqInvReportsDistanceAndBearingBetweenTwoPoints()
+        NewWithPoints("1,100,100,10,IP", "2,130,140,14,IP")
+        Dim Out As String = Behind(Sub() PntCmdUtils.Inverse(), "Normal", "1", "2", "")
+        Assert.Contains("Point: 1  N: 100.0000  E: 100.0000  Z: 10.0000", Out)
+        Assert.Contains("Distance: 50.0000", Out)
+        Assert.Contains("Rise: 4.0000", Out)
+    End Sub
+
+    <Fact>
+    Public Sub PntInqLstPrintsEachSelectedPoint()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        Dim Out As String = Behind(Sub() PntCmdUtils.List(), "All")
+        Assert.Matches("1  200\.0+  100\.0+  10\.0+", Out)
+        Assert.Matches("2  240\.0+  130\.0+  14\.0+", Out)
+    End Sub
+
+    <Fact>
+    Public Sub PntAddLinAddsPointsAlongTheLineWithInterpolatedElevation()
+        NewWithPoints("1,0,0,0,A", "2,100,0,10,B")
+        Behind(Sub() PntCmdUtils.OnLine(), "1", "2", "25", "")
+        Assert.Equal("25,0,2.5 1:2@25.00 0", PtAt("3"))
+    End Sub
+
+    <Fact>
+    Public Sub PntAddOfsAddsLeftAndRightOffsetPoints()
+        NewWithPoints("1,0,0,5,A", "2,0,100,5,B")
+        Behind(Sub() PntCmdUtils.Offset(), "1", "2", "50", "10", "12", "")
+        Assert.StartsWith("-10,50,5 ", PtAt("3"))
+        Assert.StartsWith("12,50,5 ", PtAt("4"))
+    End Sub
+
+    <Fact>
+    Public Sub PntAddSlpAddsPointAtGradeFromTheBeginPoint()
+        NewWithPoints("1,0,0,100,A", "2,50,0,0,B")
+        Behind(Sub() PntCmdUtils.OnSlope(), "1", "2", "10")
+        Assert.StartsWith("50,0,105 ", PtAt("3"))
+    End Sub
+
+    <Fact>
+    Public Sub PntIntBrgAddsPointAtBearingBearingIntersection()
+        NewWithPoints("1,0,0,0,A", "2,100,0,0,B")
+        Behind(Sub() PntCmdUtils.IsectBrgBrg(), "1", "45", "2", "135", "12", "IX")
+        Assert.StartsWith("50,50,12 IX", PtAt("3"))
+    End Sub
+
+    <Fact>
+    Public Sub PntIntBrdAddsPointAtBearingDistanceIntersectionNearestThePick()
+        NewWithPoints("1,0,0,0,A", "2,50,30,0,B")
+        Behind(Sub() PntCmdUtils.IsectBrgDis(), "1", "0", "2", "50", "85,0", "7", "BD")
+        Assert.StartsWith("90,0,7 BD", PtAt("3"))
+    End Sub
+
+    <Fact>
+    Public Sub PntIntDisAddsPointAtDistanceDistanceIntersectionNearestThePick()
+        NewWithPoints("1,0,0,0,A", "2,60,0,0,B")
+        Behind(Sub() PntCmdUtils.IsectDisDis(), "1", "50", "2", "50", "30,35", "3", "DD")
+        Assert.StartsWith("30,40,3 DD", PtAt("3"))
+    End Sub
+
+    <Fact>
+    Public Sub PntIntPtsAddsPointWhereTwoPointPairsCross()
+        NewWithPoints("1,0,0,0,A", "2,100,100,0,B", "3,0,100,0,C", "4,100,0,0,D")
+        Behind(Sub() PntCmdUtils.Isect4Points(), "1", "2", "3", "4", "9", "X")
+        Assert.StartsWith("50,50,9 X", PtAt("5"))
+    End Sub
+
+    <Fact>
+    Public Sub PntAddCenAddsPointAtCentroidOfSelectedObject()
+        NewWithPoints()
+        Dim Pl As New Polyline()
+        For Each V As Point2d In {New Point2d(0, 0), New Point2d(10, 0), New Point2d(10, 20), New Point2d(0, 20)}
+            Pl.AddVertexAt(Pl.NumberOfVertices, V, 0, 0, 0)
+        Next
+        Pl.Closed = True
+        PtEntity(Pl)
+        Behind(Sub() PntCmdUtils.Centroids(), "all", "Extents")
+        Assert.Equal({"1 5,10,0 "}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtAvgMovesRetainedPointToTheMeanAndErasesTheOthers()
+        NewWithPoints("1,0,0,0,A", "2,10,0,2,B", "3,2,6,4,C")
+        Behind(Sub() PntCmdUtils.Average(), "All", "2")
+        Assert.Equal({"2 4,2,2 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtPrpMovesSelectedPointsToANewLayer()
+        NewWithPoints("1,0,0,0,A", "2,10,0,2,B")
+        Behind(Sub() PntCmdUtils.Properties(), "All", "Layer", "SURVEY")
+        Assert.EndsWith(" SURVEY", PtAt("1"))
+        Assert.EndsWith(" SURVEY", PtAt("2"))
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtRenRenumbersTheDrawingFromAStartNumber()
+        NewWithPoints("1,0,0,0,A", "2,10,0,2,B")
+        Behind(Sub() PntCmdUtils.Renumber(), "Database", "101")
+        Assert.Equal({"101 0,0,0 A", "102 10,0,2 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtSclScalesPointsAboutTheBasePoint()
+        NewWithPoints("1,10,10,5,A", "2,20,10,5,B")
+        Behind(Sub() PntCmdUtils.Scale(), "All", "10,10,0", "2", "Yes")
+        Assert.Equal({"1 10,10,10 A", "2 30,10,10 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntInqStaPrintsCountRangeAndNextNumber()
+        NewWithPoints("1,0,0,1,A", "2,10,20,3,B", "5,5,5,2,C")
+        Dim Out As String = Behind(Sub() PntCmdUtils.Status())
+        Assert.Contains("Points in Drawing: 3", Out)
+        Assert.Contains("Next Point Number: 6", Out)
+        Assert.Contains("Northing: 0.000 to 20.000", Out)
+    End Sub
+
+    <Fact>
+    Public Sub PntInqZomReportsThePointZoomedTo()
+        NewWithPoints("7,12,34,5,A")
+        Assert.Contains("Point 7  N: 34.000  E: 12.000  Z: 5.000", Behind(Sub() PntCmdUtils.ZoomTo(), "7"))
+    End Sub
+
+    <Fact>
+    Public Sub PN3TypesThePointsCoordinatesAtTheCommandLine()
+        NewWithPoints("7,12,34,5,A")
+        Assert.Contains("Command: 12,34,5", Behind(Sub()
+                                                       PntCmdUtils.TransCmd(3)
+                                                       CadHost.Runner.Execute("")
+                                                   End Sub, "7"))
+    End Sub
+
+    <Fact>
+    Public Sub PntDrwWrpDrawsTheHullOfTheSelectedPoints()
+        NewWithPoints("1,0,0,0,A", "2,10,0,0,B", "3,10,10,0,C", "4,0,10,0,D", "5,5,5,0,E")
+        Behind(Sub() PntCmdUtils.Shrink(), "All", "Graham")
+        Dim Verts As New List(Of String)
+        PtTrans(Sub()
+                    For Each Id As ObjectId In SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead)
+                        Dim P3 As Polyline3d = TryCast(Id.GetObject(OpenMode.ForRead), Polyline3d)
+                        If P3 Is Nothing Then Continue For
+                        For Each Vid As ObjectId In P3
+                            Dim V As PolylineVertex3d = CType(Vid.GetObject(OpenMode.ForRead), PolylineVertex3d)
+                            Verts.Add(V.Position.X & "," & V.Position.Y)
+                        Next
+                    Next
+                End Sub)
+        Assert.Equal(4, Verts.Count)
+        Assert.DoesNotContain("5,5", Verts)
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtSnpMovesPointsOntoTheSelectedLine()
+        NewWithPoints("1,3,4,7,A")
+        Dim Ln As String = PtEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+        Behind(Sub() PntCmdUtils.Snap(), "All", "Line", Ln)
+        Assert.Equal({"1 3,0,7 A"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntFilImpPostsThePointsOfATextFile()
+        NewWithPoints()
+        Dim Fil As String = PtFile("imp.txt", "1,200,100,10,IP", "2,240,130,14,CP")
+        PtDialog(New PntFileImport(),
+                                        Sub(F)
+                                            Find(Of CheckBox)(F, "MatApp").Checked = False
+                                            Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                                            Find(Of Button)(F, "Accept").PerformClick()
+                                        End Sub)
+        Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntFilExpWritesTheDrawingsPointsToAFile()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        Dim Fil As String = PtFile("exp.dat")
+        PtDialog(New PntFileExport(),
+                    Sub(F)
+                        Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
+                        Find(Of TextBox)(F, "OutFil").Text = Fil
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1,100,200,10,IP", "2,130,240,14,CP"}, File.ReadAllLines(Fil))
+    End Sub
+
+    <Fact>
+    Public Sub PntFilCnvWritesEachFileInTheChosenFormat()
+        NewWithPoints()
+        Dim Fil As String = PtFile("cnv.auf", "1,200,100,10,IP", "2,240,130,14,CP")
+        Dim Dat As String = PtFile("cnv.dat")
+        PtDialog(New PntFileConvert(),
+                    Sub(F)
+                        Find(Of ComboBox)(F, "ExpFmt").Text = "ASCII Data File (*.dat)"
+                        Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1,100,200,10,IP", "2,130,240,14,CP"}, File.ReadAllLines(Dat))
+    End Sub
+
+    <Fact>
+    Public Sub PntFilCmbMergesFilesWithLaterPointsReplacingEarlier()
+        NewWithPoints()
+        Dim One As String = PtFile("cmb1.auf", "1,200,100,10,IP", "2,240,130,14,CP")
+        Dim Two As String = PtFile("cmb2.auf", "2,250,131,15,CX", "3,260,140,16,TP")
+        Dim Out As String = PtFile("cmb.auf")
+        PtDialog(New PntFileCombine(),
+                    Sub(F)
+                        Find(Of TextBox)(F, "OutFil").Text = Out
+                        For Each Fil As String In {One, Two}
+                            Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                        Next
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1,200,100,10,IP", "2,250,131,15,CX", "3,260,140,16,TP"}, File.ReadAllLines(Out))
+    End Sub
+
+    <Fact>
+    Public Sub PntFilCmpListsTheDifferencesBetweenTwoFiles()
+        NewWithPoints()
+        Dim Pri As String = PtFile("cmpp.auf", "1,200,100,10,IP", "2,240,130,14,CP")
+        Dim Sec As String = PtFile("cmps.auf", "1,200,100,10,IP", "2,244,133,14,CP", "9,1,1,1,X")
+        Dim Rows As New List(Of String)
+        PtDialog(New PntFileCompare(),
+                    Sub(F)
+                        Find(Of TextBox)(F, "PriFil").Text = Pri
+                        Find(Of TextBox)(F, "SecFil").Text = Sec
+                        Find(Of Control)(F, "CmpDec").Text = "2"
+                        PtPart(Of ToolStripComboBox)(F, "RepDec").Text = "1"
+                        Find(Of Button)(F, "Process").PerformClick()
+                        For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
+                            Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
+                        Next
+                    End Sub)
+        Assert.Equal(3, Rows.Count)
+        Assert.Equal("1|200.0|100.0|10.0|200.0|100.0|10.0|||||", Rows(0))
+        Assert.StartsWith("2|240.0|130.0|14.0|244.0|133.0|14.0|3.0|4.0||36" & ChrW(176) & "52", Rows(1))
+        Assert.EndsWith("|5.0", Rows(1))
+        Assert.Equal("9||||1.0|1.0|1.0|||||", Rows(2))
+    End Sub
+
+    <Fact>
+    Public Sub PN2TypesThePointsPlanCoordinatesAtTheCommandLine()
+        NewWithPoints("7,12,34,5,A")
+        Dim Out As String = Behind(Sub()
+                                       PntCmdUtils.TransCmd(2)
+                                       CadHost.Runner.Execute("")
+                                   End Sub, "7")
+        Assert.Contains("Command: 12,34" & vbLf, Out)
+    End Sub
+
+    <Fact>
+    Public Sub PntAddIntAddsPointsAtWholeElevationsBetweenTwoPoints()
+        NewWithPoints("1,0,0,100.5,A", "2,100,0,105.5,B")
+        Behind(Sub() PntCmdUtils.Interp(), "1", "2", "101", "1")
+        Assert.Equal(7, PtAll().Count)
+        Assert.StartsWith("10,0,101 ", PtAt("3"))
+        Assert.StartsWith("90,0,105 ", PtAt("7"))
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtElvRaisesSelectedPointsByAVerticalOffset()
+        NewWithPoints("1,0,0,10,A", "2,10,0,12,B")
+        Behind(Sub() PntCmdUtils.Elevation(), "All", "Vertical", "2.5")
+        Assert.Equal({"1 0,0,12.5 A", "2 10,0,14.5 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtDupErasesPointsThatRepeatAnother()
+        NewWithPoints("1,5,5,1,A", "2,5,5,1,A", "3,5,5,2,A", "4,9,9,1,B")
+        Dim Out As String = Behind(Sub() PntCmdUtils.Duplicates(), "All", "Yes", "Yes")
+        Assert.Contains("Removing Duplicates: 2", Out)
+        Assert.Equal({"1 5,5,1 A", "3 5,5,2 A", "4 9,9,1 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntGrpCmdListsTheNumbersOfEachGroup()
+        NewWithPoints("1,0,0,0,A")
+        PtAddPoints("TOPO", "5,1,1,1,T", "6,2,2,2,T", "7,3,3,3,T")
+        Assert.Contains("DS> TOPO: 5-7", Behind(Sub() PntCmdUtils.GroupCommands(), "Numbers", "TOPO"))
+    End Sub
+
+    <Fact>
+    Public Sub PntCnvNodConvertsCirclesAndNodesToPoints()
+        NewWithPoints()
+        PtEntity(New Circle(New Point3d(5, 6, 7), Vector3d.ZAxis, 1))
+        PtEntity(New DBPoint(New Point3d(8, 9, 1)))
+        Behind(Sub() PntCmdUtils.ConvertNodes(), "all")
+        Assert.Equal({"1 5,6,7 ", "2 8,9,1 "}, PtAll().OrderBy(Function(S) S).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PntDrwLinDrawsAPolylineThroughPickedPoints()
+        NewWithPoints("1,0,0,0,A", "2,10,0,0,B", "3,10,10,0,C")
+        Behind(Sub() PntCmdUtils.DrawLinear(), "Polyline", "1", "2", "3", "")
+        Dim Verts As String = ""
+        PtTrans(Sub()
+                    For Each Id As ObjectId In SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead)
+                        Dim Pl As Polyline = TryCast(Id.GetObject(OpenMode.ForRead), Polyline)
+                        If Pl Is Nothing Then Continue For
+                        For I As Integer = 0 To Pl.NumberOfVertices - 1
+                            Verts &= Pl.GetPoint2dAt(I).X & "," & Pl.GetPoint2dAt(I).Y & ";"
+                        Next
+                    Next
+                End Sub)
+        Assert.Equal("0,0;10,0;10,10;", Verts)
+    End Sub
+
+    <Fact>
+    Public Sub PntAddSngAddsTheTypedPoint()
+        NewWithPoints("1,0,0,0,A")
+        PtDialog(New PntAddDialog(),
+                    Sub(F)
+                        Find(Of Control)(F, "PntNor").Text = "250"
+                        Find(Of Control)(F, "PntEas").Text = "120"
+                        Find(Of Control)(F, "PntElv").Text = "33.5"
+                        Find(Of Control)(F, "PntDes").Text = "MH"
+                        Find(Of Button)(F, "Process").PerformClick()
+                    End Sub)
+        Assert.Equal("120,250,33.5 MH 0", PtAt("2"))
+    End Sub
+
+    <Fact>
+    Public Sub PntAddRadAddsPointsAroundTheHubAtEachAngle()
+        NewWithPoints("1,100,100,10,HUB")
+        PtDialog(New PntAddRadial(),
+                    Sub(F)
+                        Find(Of Button)(F, "HubPik").PerformClick()
+                        Find(Of Control)(F, "HorDis").Text = "10"
+                        Find(Of Control)(F, "BegAzi").Text = "0"
+                        Find(Of Control)(F, "EndAzi").Text = "180"
+                        Find(Of Control)(F, "IncAng").Text = "90"
+                        Find(Of Control)(F, "PntElv").Text = "4"
+                        Find(Of Control)(F, "PntDes").Text = "RAD"
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub, {"1"})
+        Assert.Equal({"1 100,100,10 HUB", "2 100,110,4 RAD", "3 110,100,4 RAD", "4 100,90,4 RAD"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntAddGrdAddsAGridOfPoints()
+        NewWithPoints()
+        PtDialog(New PntAddGrid(),
+                    Sub(F)
+                        Find(Of Control)(F, "LowNor").Text = "0"
+                        Find(Of Control)(F, "LowEas").Text = "0"
+                        Find(Of Control)(F, "HghNor").Text = "10"
+                        Find(Of Control)(F, "HghEas").Text = "20"
+                        Find(Of Control)(F, "IntVer").Text = "10"
+                        Find(Of Control)(F, "IntHor").Text = "10"
+                        Find(Of Control)(F, "PntElv").Text = "5"
+                        Find(Of Control)(F, "PntDes").Text = "G"
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1 0,0,5 G", "2 10,0,5 G", "3 20,0,5 G", "4 0,10,5 G", "5 10,10,5 G", "6 20,10,5 G"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtTrnTranslatesTheGroupFromReferenceToTargetPoint()
+        NewWithPoints("9,100,50,3,TARGET")
+        PtAddPoints("MOVE", "1,0,0,0,A", "2,10,0,1,B")
+        PtDialog(New PntEditTransform(),
+                    Sub(F)
+                        Find(Of ComboBox)(F, "GrpLst").Text = "MOVE"
+                        Find(Of RadioButton)(F, "TrnOpt").Checked = True
+                        Find(Of CheckBox)(F, "AdjElv").Checked = False
+                        Find(Of Control)(F, "TrnRef").Text = "1"
+                        Find(Of Control)(F, "TrnTar").Text = "9"
+                        Find(Of Button)(F, "TrnPrc").PerformClick()
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1 100,50,0 A", "2 110,50,1 B", "9 100,50,3 TARGET"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntInqStkReportsAngleAndDistanceFromTheOccupiedPoint()
+        NewWithPoints("1,0,0,0,OCC", "2,0,100,0,BS", "3,30,40,5,STK")
+        Dim Rep As String = PtFile("stk.htm")
+        PtDialog(New PntInqStakeout(),
+                    Sub(F)
+                        Find(Of Control)(F, "OccNam").Text = "1"
+                        Find(Of Control)(F, "BakNam").Text = "2"
+                        PtPart(Of ToolStripButton)(F, "GenRep").PerformClick()
+                        SupExtWebBrowser.SaveAsFile(Find(Of WebBrowser)(F, "WebWin"), Rep)
+                    End Sub)
+        Dim Html As String = File.ReadAllText(Rep)
+        Assert.Contains("P:1 N:0.0000 E:0.0000", Html)
+        Assert.Contains("<tr><td>3</td><td>36&#176;52&#39;12&quot;</td><td align=""right"">50.00</td>", Html)
+    End Sub
+
+    <Fact>
+    Public Sub PntInqRepTabulatesTheGroupsPoints()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        Dim Rep As String = PtFile("rep.htm")
+        PtDialog(New PntInqReport(),
+                    Sub(F)
+                        PtPart(Of ToolStripButton)(F, "GenRep").PerformClick()
+                        SupExtWebBrowser.SaveAsFile(Find(Of WebBrowser)(F, "WebWin"), Rep)
+                    End Sub)
+        Dim Html As String = File.ReadAllText(Rep)
+        Assert.Contains("<td>1</td>", Html)
+        Assert.Matches("<td>2</td>.*240\.0+.*130\.0+.*14\.0+", Html)
+    End Sub
+
+    <Fact>
+    Public Sub PntCnvBlkConvertsAttributedBlocksToPoints()
+        NewWithPoints()
+        PtBlock("OLDPT", New Point3d(12, 34, 0), "NUMBER=77", "ELEVATION=5.5", "CODE=FH")
+        PtDialog(New PntConvBlock(),
+                    Sub(F)
+                        Find(Of CheckBox)(F, "BlkObt").Checked = True
+                        Find(Of CheckBox)(F, "BlkDel").Checked = True
+                        Find(Of Button)(F, "BlkSel").PerformClick()
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub, {"all"})
+        Assert.Equal({"77 12,34,5.5 FH"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntCnvTxtMakesAPointAtEachElevationText()
+        NewWithPoints()
+        PtEntity(New DBText With {.Position = New Point3d(10, 20, 0), .TextString = "123.45", .Height = 1})
+        PtDialog(New PntConvText(),
+                    Sub(F)
+                        Find(Of RadioButton)(F, "OthNon").Checked = True
+                        Find(Of RadioButton)(F, "TxtEl1").Checked = True
+                        Find(Of Button)(F, "GeoSel").PerformClick()
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub, {"all"})
+        Assert.Equal({"1 10,20,123.45 "}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntShpWrtWritesTheGroupAsAPointShapeFile()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        Dim Shp As String = PtFile("pnts.shp")
+        PtDialog(New PntShapeWrite(),
+                    Sub(F)
+                        Find(Of Control)(F, "OutFil").Text = Shp
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Dim Got As New List(Of String)
+        Using Esri As New ShapeFile
+            Esri.Open(Shp)
+            For I As Integer = 0 To CInt(Esri.Count) - 1
+                Dim P As Point3d = Esri.ReadPoint(I)
+                Dim Dat As Dictionary(Of String, String) = Esri.ReadData(I)
+                Got.Add(Dat("POINT").Trim() & " " & P.X & "," & P.Y & "," & P.Z & " " & Dat("RAWDEPTION").Trim() & " " & Dat("ELEVATION").Trim())
+            Next
+        End Using
+        Assert.Equal({"1 100,200,0 IP 10", "2 130,240,0 CP 14"}, Got)
+    End Sub
+
+    <Fact>
+    Public Sub PntGrpMgrAddsThePointsInAnElevationRangeToTheGroup()
+        NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,2,0,25,C", "4,3,0,12,D")
+        PtTrans(Sub() Points.GroupAdd("MID"))
+        PtDialog(New PntGroupMgr(),
+                    Sub(F)
+                        Find(Of ListBox)(F, "GrpLst").Text = "MID"
+                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = "Add Elevation Range"
+                        PtPart(Of ToolStripTextBox)(F, "FldOne").Text = "10"
+                        PtPart(Of ToolStripTextBox)(F, "FldTwo").Text = "20"
+                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
+                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
+                    End Sub)
+        Dim Rng As String = ""
+        PtTrans(Sub() Rng = Points.GroupRange("MID"))
+        Assert.Equal("2,4", Rng)
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtSprWritesEditedCellsBackToThePoints()
+        NewWithPoints("1,0,0,5,A", "2,1,0,15,B")
+        PtDialog(New PntEditSpread(),
+                    Sub(F)
+                        Dim Grd As DataGridView = Find(Of DataGridView)(F, "WrkGrd")
+                        Dim Row As DataGridViewRow = Grd.Rows.Cast(Of DataGridViewRow).First(Function(R) CStr(R.Cells(0).Value) = "2")
+                        Row.Cells(3).Value = 16.25
+                        Row.Cells(4).Value = "BX"
+                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1 0,0,5 A", "2 1,0,16.25 BX"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntInqSelSelectsThePointsInANumberRange()
+        NewWithPoints("1,0,0,0,A", "2,1,0,0,B", "3,2,0,0,C", "4,3,0,0,D")
+        Assert.Contains("Total of [2] Points Found/Selected.", Behind(Sub() PntCmdUtils.Selects(), "Number", "2", "3"))
+        Dim Names As New List(Of String)
+        PtTrans(Sub()
+                    For Each Id As ObjectId In SupExtEditor.ActEdt.SelectImplied().Value.GetObjectIds()
+                        Names.Add(Points.Block2Survey(CType(Id.GetObject(OpenMode.ForRead), BlockReference)).Point)
+                    Next
+                End Sub)
+        Assert.Equal({"2", "3"}, Names.OrderBy(Function(S) S).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PntInqHypLinksEachPointToTheImageItsDescriptionNames()
+        NewWithPoints("1,0,0,0,PHOTO-IMG1", "2,1,0,0,PHOTO-NONE")
+        Dim Img As String = PtFile("IMG1.jpg", "image")
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PntHypDes", "ImgFol", PtFolder)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PntHypDes", "UseTyp", "Desc")
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PntHypDes", "RegStr", "[^-]+$")
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PntHypDes", "ImgExt", "Jpg")
+        Dim Out As String = Behind(Sub() PntCmdUtils.HyperLink(), "Relative", "No", "", "All")
+        Assert.Contains("NONE.jpg] Not Found", Out)
+        Dim Links As New List(Of String)
+        PtTrans(Sub()
+                    For Each P As SurveyPoint In Points.GetAll()
+                        For Each Lnk As HyperLink In CType(P.ObjectId.GetObject(OpenMode.ForRead), Entity).Hyperlinks
+                            Links.Add(P.Point & " " & Lnk.Name & " " & Lnk.Description)
+                        Next
+                    Next
+                End Sub)
+        Assert.Equal({"1 " & PtFolder & "\IMG1.jpg IMG1"}, Links)
+    End Sub
+
+    <Fact>
+    Public Sub PntLabNeaDimensionsThePointsInNearestNeighbourOrder()
+        NewWithPoints("1,0,0,0,A", "2,30,0,0,B", "3,10,0,0,C")
+        Behind(Sub() PntCmdUtils.LabelNear(), "All", "-1,0")
+        Dim Dims As New List(Of String)
+        PtTrans(Sub()
+                    For Each Id As ObjectId In SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead)
+                        Dim D As AlignedDimension = TryCast(Id.GetObject(OpenMode.ForRead), AlignedDimension)
+                        If D IsNot Nothing Then Dims.Add(D.XLine1Point.X & ">" & D.XLine2Point.X)
+                    Next
+                End Sub)
+        Assert.Equal({"0>10", "10>30"}, Dims)
+    End Sub
+
+    <Fact>
+    Public Sub PntCnvLeaMakesAPointAtEachLeaderFromTheTextBesideIt()
+        NewWithPoints()
+        Dim Ldr As New Leader()
+        Ldr.AppendVertex(New Point3d(10, 10, 0))
+        Ldr.AppendVertex(New Point3d(20, 20, 0))
+        PtEntity(Ldr)
+        PtEntity(New DBText With {.Position = New Point3d(21, 21, 0), .TextString = "101", .Height = 1})
+        PtEntity(New DBText With {.Position = New Point3d(21, 19.5, 0), .TextString = "ELEV 55.5", .Height = 1})
+        Behind(Sub() PntCmdUtils.ConvertLeaders(), "all", "0.75")
+        Assert.Equal({"101 10,10,55.5 101"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtAttMovesThePickedAttribute()
+        NewWithPoints("1,0,0,0,A")
+        Dim Pick As String = ""
+        PtTrans(Sub()
+                    Dim Blk As BlockReference = CType(Points.GetAll()(0).ObjectId.GetObject(OpenMode.ForRead), BlockReference)
+                    For Each AttId As ObjectId In Blk.AttributeCollection
+                        If CType(AttId.GetObject(OpenMode.ForRead), AttributeReference).Tag = "DESC" Then Pick = Blk.Handle.ToString() & ">" & AttId.Handle.ToString()
+                    Next
+                End Sub)
+        Behind(Sub() PntCmdUtils.Attribute(), Pick, "Position", "5,6")
+        Dim Pos As Point3d
+        PtTrans(Sub() Pos = CType(SupExtDatabase.ActDbs.GetObjectId(False, New Handle(Convert.ToInt64(Pick.Split(">"c)(1), 16)), 0).GetObject(OpenMode.ForRead), AttributeReference).Position)
+        Assert.Equal("5,6", Pos.X & "," & Pos.Y)
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtCluMergesPointsCloserThanTheRadiusIntoTheLowestNumber()
+        NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
+        PtDialog(New PntEditClusters(),
+               Sub(F)
+                   Find(Of Control)(F, "FndRad").Text = "1"
+                   Find(Of RadioButton)(F, "CrdAvg").Checked = True
+                   Find(Of RadioButton)(F, "ElvAvg").Checked = True
+                   Find(Of RadioButton)(F, "PntLow").Checked = True
+                   Find(Of RadioButton)(F, "DesLon").Checked = True
+                   Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
+                   Find(Of CheckBox)(F, "DesMat").Checked = Not Find(Of CheckBox)(F, "DesMat").Checked
+                   Find(Of CheckBox)(F, "DesMat").Checked = False
+                   Find(Of Button)(F, "Accept").PerformClick()
+               End Sub)
+        Assert.Equal({"1 0.1,0,11 A", "3 50,50,5 C"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntFilTxtParsesTheColumnsOfADelimitedFile()
+        NewWithPoints()
+        Dim Fil As String = PtFile("cols.txt", "ID,EAST,NORTH,Z,CODE", "11,300.5,400.25,5,MH", "12,310,420,6,TC")
+        Dim Rows As New List(Of String)
+        PtDialog(New PntFileText(),
+               Sub(F)
+                   Find(Of Control)(F, "PriFil").Text = Fil
+                   Find(Of Button)(F, "Open").PerformClick()
+                   Find(Of Control)(F, "HdrIgn").Text = "1"
+                   Find(Of Control)(F, "PntFld").Text = "1"
+                   Find(Of Control)(F, "EasFld").Text = "2"
+                   Find(Of Control)(F, "NorFld").Text = "3"
+                   Find(Of Control)(F, "ElvFld").Text = "4"
+                   Find(Of Control)(F, "DesFld").Text = "5"
+                   Find(Of Button)(F, "Process").PerformClick()
+                   For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
+                       Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
+                   Next
+               End Sub)
+        Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, Rows)
+    End Sub
+
+End Class
