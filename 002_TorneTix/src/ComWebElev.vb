@@ -202,11 +202,11 @@ Public Class ComWebElev
         Dim RowCol As Project.RowColWind = Project.TileWindow(GeoExt, ZomLev)
         For RowIdx As Int32 = RowCol.RowMin To RowCol.RowMax
             For ColIdx As Int32 = RowCol.ColMin To RowCol.ColMax
-                Dim WebZen As String = WebDat & "\ZEN-" & ZomLev & "-" & ColIdx & "-" & RowIdx & ".png"
+                Dim WebZen As String = Path.Combine(WebDat, "ZEN-" & ZomLev & "-" & ColIdx & "-" & RowIdx & ".png")
                 ' A cached tile is always reused, so deleting the file is the only way to fetch it
                 ' again. Download errors here are not caught and reach the caller.
                 If Not File.Exists(WebZen) Then '< New Tile
-                    Dim TilUrl As String = "http://s3.amazonaws.com/elevation-tiles-prod/terrarium/" & ZomLev & "/" & ColIdx & "/" & RowIdx & ".png"
+                    Dim TilUrl As String = MapDefault.GenTilUrl & ZomLev & "/" & ColIdx & "/" & RowIdx & ".png"
                     Dim WebReq As HttpWebRequest = WebRequest.Create(TilUrl)
                     Dim WebRes As HttpWebResponse = CType(WebReq.GetResponse(), HttpWebResponse)
                     Dim WebBmp As Image = Bitmap.FromStream(WebRes.GetResponseStream())

@@ -160,6 +160,16 @@ Public Module MapDefault
             PutSetting("GenWebFol", value)
         End Set
     End Property
+    Private VarGenTilUrl As String = CStr(GetSetting("GenTilUrl", "http://s3.amazonaws.com/elevation-tiles-prod/terrarium/"))
+    Public Property GenTilUrl() As String
+        Get
+            Return VarGenTilUrl
+        End Get
+        Set(ByVal value As String)
+            VarGenTilUrl = value
+            PutSetting("GenTilUrl", value)
+        End Set
+    End Property
     Private VarGeoBorBlk As String = CStr(GetSetting("GeoBorBlk", "BOREHOLE"))
     Public Property GeoBorBlk() As String
         Get
