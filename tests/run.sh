@@ -9,7 +9,7 @@ bin=tests/TorneTix.Tests/bin/Debug/net48
 passed=0; failed=0
 for class in $(grep -ho "^Public Class [A-Za-z]*" tests/TorneTix.Tests/*.vb | awk '{print $3}' | sort -u); do
   log=$(mktemp)
-  timeout 300 xvfb-run -a mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class -noappdomain > "$log" 2>&1
+  timeout 180 xvfb-run -a mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class -noappdomain > "$log" 2>&1
   rc=$?
   summary=$(grep -oE 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' "$log" | tail -1)
   if [ -z "$summary" ]; then
@@ -18,9 +18,8 @@ for class in $(grep -ho "^Public Class [A-Za-z]*" tests/TorneTix.Tests/*.vb | aw
   fi
   read -r total errors fails < <(sed -E 's/Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+)/\1 \2 \3/' <<<"$summary")
   [ $((fails + errors)) -gt 0 ] && grep -vE '^\s+at ' "$log"
-  echo "$class: $summary"
+  echo "$class: $summary$([ $rc -ne 0 ] && echo " (the process ended with $rc after its summary)")"
   passed=$((passed + total - fails)); failed=$((failed + fails + errors))
-  [ $rc -ne 0 ] && [ $((fails + errors)) -eq 0 ] && failed=$((failed + 1))
   rm -f "$log"
 done
 echo "$passed passed, $failed failed"

@@ -483,7 +483,8 @@ Partial Public Module SupExtMath
     ''' <summary>
     ''' The crossing in plan of the line through BegOne and EndOne with the line through BegTwo and
     ''' EndTwo (both taken as endless), its elevation along the first line. The result is an
-    ''' IntCodes value: IntTrue when the crossing lies on both segments, IntNone when it lies beyond
+    ''' IntCodes value: IntTrue when the crossing lies inside both segments, IntEndOne or IntEndTwo
+    ''' when it lies on both at an end of the first or the second, IntNone when it lies beyond
     ''' either, Parallel or Collinear (IntPnt left as it was) when the lines do not cross.
     ''' </summary>
     Public Function PntIntDirDir(ByVal BegOne As Point3d, ByVal EndOne As Point3d, ByVal BegTwo As Point3d, ByVal EndTwo As Point3d,
@@ -501,8 +502,10 @@ Partial Public Module SupExtMath
         Dim ParTwo As Double = ((BegTwo.X - BegOne.X) * DirOneY - (BegTwo.Y - BegOne.Y) * DirOneX) / DenVal
         IntPnt = New Point3d(BegOne.X + DirOneX * ParOne, BegOne.Y + DirOneY * ParOne, BegOne.Z + (EndOne.Z - BegOne.Z) * ParOne)
         Const EdgTol As Double = 0.000000001
-        If ParOne >= -EdgTol AndAlso ParOne <= 1 + EdgTol AndAlso ParTwo >= -EdgTol AndAlso ParTwo <= 1 + EdgTol Then Return CInt(IntCodes.IntTrue)
-        Return CInt(IntCodes.IntNone)
+        If ParOne < -EdgTol OrElse ParOne > 1 + EdgTol OrElse ParTwo < -EdgTol OrElse ParTwo > 1 + EdgTol Then Return CInt(IntCodes.IntNone)
+        If Abs(ParOne) <= EdgTol OrElse Abs(ParOne - 1) <= EdgTol Then Return CInt(IntCodes.IntEndOne)
+        If Abs(ParTwo) <= EdgTol OrElse Abs(ParTwo - 1) <= EdgTol Then Return CInt(IntCodes.IntEndTwo)
+        Return CInt(IntCodes.IntTrue)
 
     End Function
 

@@ -154,6 +154,16 @@ Public Class FigureJobsTests
     End Sub
 
     <Fact>
+    Public Sub AuditIntersectsFlagsACrossingButNotNeighboursMeetingAtAVertex()
+        NewDrawing()
+        Pline(False, 0, 0, 10, 0, 10, 10, 0, 10)
+        Has(Behind(Job("FigCmdUtils.Audit"), "all", "Intersects"), "No errors detected")
+        NewDrawing()
+        Dim H As String = Pline(False, 0, 0, 10, 10, 10, 0, 0, 10)
+        Has(Behind(Job("FigCmdUtils.Audit"), H, "Intersects"), "GMCLEAR")
+    End Sub
+
+    <Fact>
     Public Sub BreakByDistanceCutsTheFigureEveryStep()
         NewDrawing()
         Pline(False, 0, 0, 25, 0)
