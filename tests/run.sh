@@ -1,15 +1,18 @@
 #!/usr/bin/env bash
-# Builds everything, then runs each test class in its own Mono process under Xvfb (the host
-# stand-in holds one drawing and one command line per process), and prints "N passed, N failed".
+# Builds everything, then runs each test class in its own Mono process on one Xvfb display (the
+# host stand-in holds one drawing and one command line per process); prints "N passed, N failed".
 set -u
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
-dotnet build TorneTix.sln -nologo -v q || exit 1
+if [ -z "${TORNETIX_TEST_DISPLAY:-}" ]; then
+  dotnet build TorneTix.sln -nologo -v q || exit 1
+  TORNETIX_TEST_DISPLAY=1 exec xvfb-run -a bash tests/run.sh
+fi
 bin=tests/TorneTix.Tests/bin/Debug/net48
 passed=0; failed=0
 for class in $(grep -ho "^Public Class [A-Za-z]*" tests/TorneTix.Tests/*.vb | awk '{print $3}' | sort -u); do
   log=$(mktemp)
-  timeout 180 xvfb-run -a mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class -noappdomain > "$log" 2>&1
+  timeout 180 mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class -noappdomain > "$log" 2>&1
   rc=$?
   summary=$(grep -oE 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' "$log" | tail -1)
   if [ -z "$summary" ]; then

@@ -450,7 +450,7 @@ Partial Public Class PntAddTraverse
                 End If
 
                 'Update progress meter
-                PntPro.Value = (I / (WrkGrd.RowCount - 2)) * 100
+                PntPro.Value = (I / Math.Max(1, WrkGrd.RowCount - 2)) * 100
             Next
 
             'Add to database
@@ -510,7 +510,7 @@ Partial Public Class PntAddTraverse
                 End If
 
                 'Update progress meter
-                LinPro.Value = (I / (WrkGrd.RowCount - 2)) * 100
+                LinPro.Value = (I / Math.Max(1, WrkGrd.RowCount - 2)) * 100
             Next
 
             'Commit changes

@@ -97,7 +97,7 @@ Public Class SurTplDesign
                             ' accepted pick.
                             Dim MyCrv As Curve = PathObj
                             Dim FltCrv As Curve = SupExtCurve.Flattened(MyCrv)
-                            Dim SrcLen As Double = Length2d(FltCrv)
+                            Dim SrcLen As Double = SupExtCurve.Length2D(FltCrv)
                             ' The spacing is rounded to a whole count of stations over the
                             ' flattened length. For example, length 103 and interval 10 give 10
                             ' spaces of 10.3 each.

@@ -134,6 +134,7 @@ Partial Public Class SurPlotAll
                 FilSys.Enabled = GenStrings.IsValid(FilCod)
                 If FilSys.Enabled AndAlso SrcTxt.Enabled AndAlso Not GenStrings.IsValid(SrcTxt.Text) Then SrcTxt.Text = FilCod
                 SurfaceFileInfo.ListSurface(ResGrd, FilDlg.FileName, SurTyp, GrdHed, TinHed, MinPnt, MaxPnt)
+                Accept.Enabled = True
             Finally
                 Cursor = Cursors.Default
             End Try

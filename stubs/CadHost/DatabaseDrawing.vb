@@ -509,7 +509,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private Sub ReadDrawingFile(fileName As String)
             If Not IO.File.Exists(fileName) Then Throw New Autodesk.AutoCAD.Runtime.Exception(ErrorStatus.FileNotFound)
             DxfFile.Read(Me, fileName)
-            Filename = IO.Path.GetFullPath(fileName)
+            Me.Filename = IO.Path.GetFullPath(fileName)
         End Sub
 
         Public Sub DxfOut(fileName As String, precision As Integer, dwgVersion As DwgVersion)
@@ -522,7 +522,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Saves the drawing. The stand-in keeps drawings as plain DXF, also under a .dwg name.</summary>
         Public Sub SaveAs(fileName As String, version As DwgVersion)
             DxfFile.Write(Me, fileName, 16)
-            Filename = IO.Path.GetFullPath(fileName)
+            Me.Filename = IO.Path.GetFullPath(fileName)
         End Sub
         Public Sub SaveAs(fileName As String, bBakAndRename As Boolean, version As DwgVersion, security As Object)
             SaveAs(fileName, version)

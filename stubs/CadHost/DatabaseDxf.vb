@@ -622,6 +622,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                             Case "$PDSIZE" : Db.Pdsize = Vals(0).D
                             Case "$LTSCALE" : Db.Ltscale = Vals(0).D
                             Case "$DIMSCALE" : Db.Dimscale = Vals(0).D
+                            Case "$EXTMIN" : Db.Extmin = New Point3d(Vals(0).D, Vals(1).D, Vals(2).D)
+                            Case "$EXTMAX" : Db.Extmax = New Point3d(Vals(0).D, Vals(1).D, Vals(2).D)
                             Case "$CLAYER"
                                 Dim Name As String = Vals(0).Value
                                 _fixups.Add(Sub()
