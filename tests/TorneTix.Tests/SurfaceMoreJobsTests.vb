@@ -1,0 +1,237 @@
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports TorneTix
+Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
+
+''' <summary>More surface jobs (Sur* commands), each run behind its licence check on input built here.</summary>
+Public Class SurfaceMoreJobsTests
+
+    <Fact>
+    Public Sub SurMasPts_MakesTinFromLidarFileClasses()
+        NewDrawing()
+        Dim Las As String = SdLas(Path.Combine(SdScratch(), "mass.las"))
+        SdShown(Sub() AcApp.ShowModalDialog(New SurMassPoints),
+                Sub(f)
+                    SdNested(Sub() SdItem(f, "TbrOpn").PerformClick(), Las)
+                    SdItem(f, "ClaAll").PerformClick()
+                    For Each Opt As String In {"BndApp", "DisApp", "ElvApp", "FacApp", "IntApp"}
+                        Find(Of CheckBox)(f, Opt).Checked = False
+                    Next
+                    Find(Of RadioButton)(f, "OutTin").Checked = True
+                    Find(Of TextBox)(f, "TinNam").Text = "Mass"
+                    SdNested(Sub() Find(Of Button)(f, "PrcTog").PerformClick())
+                    f.Close()
+                End Sub)
+        Dim Tin As TinSurface = SdStoredTin("Mass")
+        Assert.Equal(25, Tin.Points.Count)
+        Assert.Equal(SdPlane(13, 27), Tin.ElevationAt(New Point3d(13, 27, 0)), 2)
+    End Sub
+
+    <Fact>
+    Public Sub SurGrdPth_TracesDesignGradeBySampling()
+        SdPlaneTin("Ground")
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGradePath),
+                Sub(f)
+                    Find(Of ComboBox)(f, "SurNam").Text = "Ground"
+                    Find(Of RadioButton)(f, "MthPol").Checked = True
+                    Find(Of CheckBox)(f, "PanSwp").Checked = False
+                    Find(Of NumericUpDown)(f, "PerGrd").Value = 10
+                    Find(Of NumericUpDown)(f, "HorVal").Value = 5
+                    Find(Of NumericUpDown)(f, "TolVal").Value = 0.99D
+                    Find(Of NumericUpDown)(f, "MaxVal").Value = 12
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"12,13", "30,13"})
+        Dim Pl As Polyline3d = SdOfType(Of Polyline3d)().Single()
+        Dim Pts As New List(Of Point3d)
+        Using Tr As Transaction = Pl.Database.TransactionManager.StartTransaction()
+            For Each Id As ObjectId In Pl
+                Pts.Add(CType(Tr.GetObject(Id, OpenMode.ForRead), PolylineVertex3d).Position)
+            Next
+            Tr.Commit()
+        End Using
+        ' The plane's steepest grade is 11.18 %: steps of 5 climb at 10 % on it until past 12 long.
+        Assert.Equal(4, Pts.Count)
+        Assert.Equal(SdPlane(12, 13), Pts(0).Z, 6)
+        For I As Integer = 1 To Pts.Count - 1
+            Assert.Equal(SdPlane(Pts(I).X, Pts(I).Y), Pts(I).Z, 6)
+            Dim Run As Double = Math.Sqrt((Pts(I).X - Pts(I - 1).X) ^ 2 + (Pts(I).Y - Pts(I - 1).Y) ^ 2)
+            Assert.Equal(5, Run, 6)
+            Assert.InRange(100 * (Pts(I).Z - Pts(I - 1).Z) / Run, 9.9, 10.1)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SurGrdVec_DrawsSlopeVectorUpToTargetSurface()
+        SdPlaneTin("Ground")
+        Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints().Select(Function(p) p + New Vector3d(0, 0, 2)).ToList(), "Upper"))
+        Dim Anc As String = PtBlock("ANCHOR", New Point3d(10, 20, 0), "SLOPE=50", "LENGTH=")
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGradeVecs),
+                Sub(f)
+                    Find(Of ComboBox)(f, "PriLst").Text = "Ground"
+                    Find(Of ComboBox)(f, "TarLst").Text = "Upper"
+                    Find(Of ComboBox)(f, "DrwLst").Text = "Lines"
+                    Find(Of CheckBox)(f, "DelOld").Checked = False
+                    Find(Of CheckBox)(f, "SetElv").Checked = True
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {Anc, ""})
+        ' Due east at 50 % from the ground (102) the vector gains 0.4 a unit on a surface 2 above: 5 units.
+        Dim Ln As Line = SdOfType(Of Line)().Single()
+        Assert.Equal(New Point3d(10, 20, SdPlane(10, 20)), Ln.StartPoint)
+        Assert.True(Ln.EndPoint.IsEqualTo(New Point3d(15, 20, SdPlane(15, 20) + 2), New Tolerance(0.000001, 0.000001)))
+        Dim Blk As BlockReference = SdOfType(Of BlockReference)().Single(Function(b) b.Handle.ToString() = Anc)
+        Assert.Equal(SdPlane(10, 20), Blk.Position.Z, 9)
+        Dim Len As String = Nothing
+        PtTrans(Sub()
+                    For Each Id As ObjectId In Blk.AttributeCollection
+                        Dim Att As AttributeReference = Id.GetObject(OpenMode.ForRead)
+                        If Att.Tag = "LENGTH" Then Len = Att.TextString
+                    Next
+                End Sub)
+        Assert.Equal(Math.Sqrt(5 ^ 2 + 2.5 ^ 2).ToString("0.000"), Len)
+    End Sub
+
+    <Fact>
+    Public Sub SurPadDes_DaylightsPadDownToGroundAtFillSlope()
+        SdPlaneTin("Ground")
+        Dim Pad As String = SdPline(True, 105, 15, 15, 25, 16, 24, 26, 14, 25)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurPadDesign),
+                Sub(f)
+                    Find(Of ComboBox)(f, "UseUni").Text = "Percent"
+                    Find(Of Control)(f, "CutSlp").Text = "50"
+                    Find(Of Control)(f, "FilSlp").Text = "50"
+                    Find(Of RadioButton)(f, "DrwLin").Checked = True
+                    Find(Of CheckBox)(f, "IntMod").Checked = False
+                    Find(Of CheckBox)(f, "CalVol").Checked = False
+                    Find(Of CheckBox)(f, "GrpRes").Checked = False
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {Pad})
+        Dim Vecs As New List(Of Point3d())
+        Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            For Each Pl As Polyline3d In SdOfType(Of Polyline3d)()
+                Dim Pts As Point3d() = Pl.Cast(Of ObjectId)().Select(Function(i) CType(Tr.GetObject(i, OpenMode.ForRead), PolylineVertex3d).Position).ToArray()
+                If Pts.Length = 2 Then Vecs.Add(Pts)
+            Next
+            Tr.Commit()
+        End Using
+        ' The pad (105) stands above the ground everywhere: each vector falls at 50 % onto the ground.
+        Assert.True(Vecs.Count >= 8)
+        For Each V As Point3d() In Vecs
+            Assert.Equal(105, V(0).Z, 6)
+            Assert.Equal(SdPlane(V(1).X, V(1).Y), V(1).Z, 1)
+            Assert.Equal(0.5, (V(0).Z - V(1).Z) / Math.Sqrt((V(1).X - V(0).X) ^ 2 + (V(1).Y - V(0).Y) ^ 2), 2)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SurTplDes_SweepsTemplateBlockAlongPath()
+        SdPlaneTin("Ground")
+        PtTrans(Sub()
+                    Dim Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.TopTransaction
+                    Dim Tbl As BlockTable = Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite)
+                    Dim Def As New BlockTableRecord With {.Name = "TPL"}
+                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+                    Dim Tpl As New Polyline()
+                    Tpl.AddVertexAt(0, New Point2d(-5, 0), 0, 0, 0)
+                    Tpl.AddVertexAt(1, New Point2d(0, 0), 0, 0, 0)
+                    Tpl.AddVertexAt(2, New Point2d(5, -1), 0, 0, 0)
+                    Def.AppendEntity(Tpl) : Trn.AddNewlyCreatedDBObject(Tpl, True)
+                End Sub)
+        Dim Pth As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(10, 20, 110), New Point3d(30, 20, 110)}), False)
+        Dim PthHnd As String = SdAdd(Pth)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurTplDesign),
+                Sub(f)
+                    Find(Of ListBox)(f, "BlkLst").SelectedItem = "TPL"
+                    Find(Of NumericUpDown)(f, "TarInt").Value = 10
+                    Find(Of CheckBox)(f, "GrpRes").Checked = False
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {PthHnd})
+        ' A section every 10 along the path heading east: the template's left (-5) lies north.
+        Dim Secs As New List(Of String)
+        Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            For Each Pl As Polyline3d In SdOfType(Of Polyline3d)().Where(Function(p) p.Handle.ToString() <> PthHnd)
+                Secs.Add(String.Join(" ", Pl.Cast(Of ObjectId)().Select(Function(i) CType(Tr.GetObject(i, OpenMode.ForRead), PolylineVertex3d).Position).Select(Function(p) $"{p.X:0.###},{p.Y:0.###},{p.Z:0.###}")))
+            Next
+            Tr.Commit()
+        End Using
+        Assert.Equal({"10,25,110 10,20,110 10,15,109", "20,25,110 20,20,110 20,15,109", "30,25,110 30,20,110 30,15,109"}, Secs.OrderBy(Function(x) x).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SurPltAll_PlotsTinFileAsFacesExaggerated()
+        NewDrawing()
+        Dim Src As String = Path.Combine(SdScratch(), "plot.mst")
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Tin.SaveFile(Src)
+               End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurPlotAll),
+                Sub(f)
+                    SdNested(Sub() Find(Of Button)(f, "FilSel").PerformClick(), Src)
+                    Find(Of RadioButton)(f, "DrwFac").PerformClick()
+                    Find(Of TextBox)(f, "SrcTxt").Text = ""
+                    Find(Of TextBox)(f, "LimMin").Text = ""
+                    Find(Of TextBox)(f, "LimMax").Text = ""
+                    Find(Of ComboBox)(f, "VerExg").Text = "2"
+                    Find(Of TextBox)(f, "VerBas").Text = "100"
+                    For Each Opt As String In {"DrwExt", "GrpRes", "ZomRes", "PltNul"}
+                        Find(Of CheckBox)(f, Opt).Checked = False
+                    Next
+                    Find(Of CheckBox)(f, "DrwInt").Checked = True
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        ' Each of the 32 triangles as a face, its heights above 100 doubled.
+        Dim Faces As List(Of Face) = SdOfType(Of Face)()
+        Assert.Equal(32, Faces.Count)
+        Assert.All(Faces, Sub(fc)
+                              Dim V As Point3d = fc.GetVertexAt(1)
+                              Assert.Equal(100 + 2 * (SdPlane(V.X, V.Y) - 100), V.Z, 6)
+                          End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SurFilRev_ReviewsChosenFileAndDrawsItsExtents()
+        NewDrawing()
+        ' A folder of few neighbours (the temp folder holds thousands, slow to open in the tree).
+        Dim Dir As String = Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "TorneTix.ReviewTest")).FullName
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Tin.SaveFile(Path.Combine(Dir, "review.mst"))
+               End Sub)
+        Dim Typ As Boolean
+        SdShown(Sub() AcApp.ShowModalDialog(New SurReview),
+                Sub(f)
+                    Dim Lst As DataGridView = Find(Of DataGridView)(f, "FilLst")
+                    ' Down the folder tree from the root to the folder, as a user opens it.
+                    Dim Tre As TreeView = Find(Of TreeView)(f, "DirTre")
+                    Dim Nod As TreeNode = Tre.Nodes.Find("/", True)(0)
+                    For Each Part As String In Dir.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
+                        Nod.Expand()
+                        Nod = Nod.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = Part)
+                    Next
+                    Tre.SelectedNode = Nod
+                    Lst.CurrentCell = Lst.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "review.mst").Cells(0)
+                    GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Lst, {EventArgs.Empty})
+                    Typ = Find(Of RadioButton)(f, "TypTin").Checked
+                    Find(Of Button)(f, "ExtDrw").PerformClick()
+                    f.Close()
+                End Sub)
+        Directory.Delete(Dir, True)
+        Assert.True(Typ)
+        Dim Box As Polyline = SdOfType(Of Polyline)().Single()
+        Assert.Equal({"0,0", "0,40", "40,40", "40,0"}, Enumerable.Range(0, Box.NumberOfVertices).Select(Function(i) Box.GetPoint2dAt(i).X & "," & Box.GetPoint2dAt(i).Y).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SurCnvSec_TagsSectionBreakPointsInTurn()
+        NewDrawing()
+        Behind(Sub() SurCmdUtils.SectToPlan(), "Breaks", "BP#", "1,2", "3,4", "")
+        Dim Tags As List(Of DBText) = SdOfType(Of DBText)()
+        Assert.Equal({"BP1@1,2", "BP2@3,4"}, Tags.Select(Function(t) t.TextString & "@" & t.AlignmentPoint.X & "," & t.AlignmentPoint.Y).ToArray())
+    End Sub
+
+End Class
