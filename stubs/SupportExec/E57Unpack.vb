@@ -1,0 +1,7 @@
+Namespace SupportExec
+    Module E57Unpack
+        Function Run(ByVal ArgArr As String()) As Integer
+            Return 1
+        End Function
+    End Module
+End Namespace
