@@ -261,7 +261,7 @@ Public Class MapJobsTests
     ' ---- bore jobs ----
 
     <Fact>
-    Public Sub GeoBorImpInsertsABoreholeAtItsCollarWithItsStrata()
+    Private Shared Function ImportHole() As BlockReference
         PrjKit.Drawing("")
         Dim HolFil As String = PrjKit.TempPath("B-1.hol")
         File.WriteAllLines(HolFil, {"VERSION:", "3.0", "4", "NAME¦B-1", "NORTH¦1000", "EAST¦2000", "COLLAR¦50",
@@ -273,7 +273,28 @@ Public Class MapJobsTests
                 Find(Of DataGridView)(f, "HolGrd").Rows.Add("B-1.hol", Path.GetDirectoryName(HolFil) & Path.DirectorySeparatorChar)
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub)
-        Dim Bor As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Return PrjKit.Entities().OfType(Of BlockReference)().Single()
+    End Function
+
+    <Fact>
+    Public Sub GeoBorExpPastesTheHolesIntoSheetsOfTheRunningSpreadsheet()
+        ImportHole()
+        ShownDialog(Sub() Application.ShowModalDialog(New GeoBoreExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptExl").Checked = True
+                Dim Hol As ListBox = Find(Of ListBox)(f, "HolLst")
+                Hol.SetSelected(Hol.Items.IndexOf("STRATA"), True)
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Xls As Object = CreateObject("Excel.Application")
+        Assert.Equal("B-1", CStr(Xls.Worksheets("Header").Cells(2, 1).Value))
+        Dim Sht As Object = Xls.Worksheets("Boreholes")
+        Assert.Contains("CLAY", Enumerable.Range(2, 5).Select(Function(c) CStr(Sht.Cells(3, c).Value)))
+    End Sub
+
+    <Fact>
+    Public Sub GeoBorImpInsertsABoreholeAtItsCollarWithItsStrata()
+        Dim Bor As BlockReference = ImportHole()
         Assert.Equal(New Point3d(2000, 1000, 50), Bor.Position)
         Dim Sup As Type = GetType(Project).Assembly.GetType("TorneTix.GeoBoreSupport")
         Dim Dat As System.Data.DataTable = Nothing

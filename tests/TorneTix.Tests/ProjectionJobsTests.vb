@@ -279,6 +279,24 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjExlPrcConvertsTheRowsOfTheRunningSpreadsheet()
+        PrjKit.Drawing("")
+        Dim Xls As Object = CreateObject("Excel.Application")
+        Xls.Cells(2, 1).Value = 45.0 : Xls.Cells(2, 2).Value = -93.0
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjExcelParse),
+            Sub(f)
+                Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
+                Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
+                Find(Of ComboBox)(f, "SrcNor").Text = "A" : Find(Of ComboBox)(f, "SrcEas").Text = "B"
+                Find(Of ComboBox)(f, "TarNor").Text = "C" : Find(Of ComboBox)(f, "TarEas").Text = "D"
+                Find(Of TextBox)(f, "RowBeg").Text = "2" : Find(Of TextBox)(f, "RowEnd").Text = "2"
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Near(4982950.4, CDbl(Xls.Cells(2, 3).Value), 0.5)
+        Near(500000.0, CDbl(Xls.Cells(2, 4).Value), 0.01)
+    End Sub
+
+    <Fact>
     Public Sub PrjFndSysListsTheSystemsHoldingAPointAndAssignsTheChosenOne()
         PrjKit.Drawing("")
         Application.SetSystemVariable("INSUNITS", 6)
