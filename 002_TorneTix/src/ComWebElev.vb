@@ -32,6 +32,9 @@ Public Class ComWebElev
     End Property
     Private _BldInd As Boolean = False
     Private _BldLst As New List(Of Int32)
+    Private _BngUrl As String = CStr(GenRegistry.RegGetValue("MapWorks", "SurWebElv", "BngUrl", "http://dev.virtualearth.net/REST/v1/Elevation/"))
+    Private _GooUrl As String = CStr(GenRegistry.RegGetValue("MapWorks", "SurWebElv", "GooUrl", "https://maps.googleapis.com/maps/api/elevation/"))
+    Private _UsgUrl As String = CStr(GenRegistry.RegGetValue("MapWorks", "SurWebElv", "UsgUrl", "http://nationalmap.gov/epqs/"))
 #End Region
 #Region "Class Procedures"
     Public Function ElevAtPoint(ByVal GeoPnt As Point3d) As Double
@@ -42,7 +45,7 @@ Public Class ComWebElev
             Case WebProvider.Bing '< MSDN Bing Reference
                 '---see more at: http://msdn.microsoft.com/en-us/library/ff701713.aspx
                 If GenStrings.IsValid(_ApiKey) Then
-                    Dim UrlExp As String = "http://dev.virtualearth.net/REST/v1/Elevation/List?points=[y],[x]&output=xml&key=" & _ApiKey
+                    Dim UrlExp As String = _BngUrl & "List?points=[y],[x]&output=xml&key=" & _ApiKey
                     ' Y is sent first, so points must be geographic, with X as longitude and Y as
                     ' latitude.
                     Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString).Replace("[y]", GeoPnt.Y.ToString)
@@ -53,7 +56,7 @@ Public Class ComWebElev
                 End If
             Case WebProvider.Google '< MSDN Google Reference
                 '---see more at: https://developers.google.com/maps/documentation/elevation/start
-                Dim UrlExp As String = "https://maps.googleapis.com/maps/api/elevation/xml?locations=[y],[x]"
+                Dim UrlExp As String = _GooUrl & "xml?locations=[y],[x]"
                 ' Google may be called without a key, but Bing is skipped entirely when no key is
                 ' set.
                 If GenStrings.IsValid(_ApiKey) Then UrlExp &= "&key=" & _ApiKey
@@ -64,7 +67,7 @@ Public Class ComWebElev
                 End If
             Case WebProvider.USGS '< USGS Reference
                 '---see more at: http://geonames.usgs.gov/webservices/webmap.html
-                Dim UrlExp As String = "http://nationalmap.gov/epqs/pqs.php?x=[x]&y=[y]&units=Meters&output=xml"
+                Dim UrlExp As String = _UsgUrl & "pqs.php?x=[x]&y=[y]&units=Meters&output=xml"
                 Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString).Replace("[y]", GeoPnt.Y.ToString)
                 Dim StrVal As String = WebProcess(UrlStr)
                 If GenStrings.IsValid(StrVal) Then
@@ -93,7 +96,7 @@ Public Class ComWebElev
                             CrdStr &= IIf(CrdStr.Length <> 0, ",", "")
                             CrdStr &= GeoPts(ForIdx).Y.ToString & "," & GeoPts(ForIdx).X.ToString
                         Next
-                        Dim UrlStr As String = "http://dev.virtualearth.net/REST/v1/Elevation/List?points=" & CrdStr & "&output=xml&key=" & _ApiKey
+                        Dim UrlStr As String = _BngUrl & "List?points=" & CrdStr & "&output=xml&key=" & _ApiKey
                         Dim StrVal As String = WebProcess(UrlStr)
                         If GenStrings.IsValid(StrVal) Then
                             Dim StrExt As String = GenStrings.Extract(StrVal, "<Elevations>", "</Elevations>")
@@ -126,7 +129,7 @@ Public Class ComWebElev
                         CrdStr &= IIf(CrdStr.Length <> 0, "|", "")
                         CrdStr &= GeoPts(ForIdx).Y.ToString & "," & GeoPts(ForIdx).X.ToString
                     Next
-                    Dim UrlStr As String = "https://maps.googleapis.com/maps/api/elevation/xml?locations=" & CrdStr & "&sensor=false"
+                    Dim UrlStr As String = _GooUrl & "xml?locations=" & CrdStr & "&sensor=false"
                     If GenStrings.IsValid(_ApiKey) Then UrlStr &= "&key=" & _ApiKey
                     Dim StrVal As String = WebProcess(UrlStr)
                     If GenStrings.IsValid(StrVal) Then

@@ -21,7 +21,7 @@ Partial Public Class ImgTmsTiles
 
     Dim TilWin As RowColWind
 
-    Dim MsgCol As Brush
+    Dim MsgCol As Brush = Brushes.Black
 
     Dim ObjKey As String
 

@@ -202,7 +202,7 @@ Public Class LidarReader : Implements IDisposable
     Private _LazObj As laszip.net.LASzip
     Private _PntCnt As UInteger
     Private _PntInd As UInteger
-    Private _CrdArr() As Double
+    Private _CrdArr(2) As Double
     Private _FilExt As Extents3d
     Private _FilVer As Version
     Private _FltDat As DateTime

@@ -396,7 +396,7 @@ NoGo:
                         If StrRes.Status = PromptStatus.OK Then
                             '
                             Dim DatTim As Date = DateTime.Now
-                            Dim AdrStr As String = "https://nominatim.openstreetmap.org/search?q="
+                            Dim AdrStr As String = RegGetValue("MapWorks", MbrNam, "SrvUrl", "https://nominatim.openstreetmap.org/") & "search?q="
                             ' Special characters become spaces and spaces become "+", for example
                             ' "10 Main St" becomes "10+Main+St".
                             AdrStr = AdrStr & StripSpecial(StrRes.StringResult, " ").Replace(" ", "+") & "&format=xml"
@@ -468,7 +468,7 @@ NoGo:
                             Dim GeoPnt As Point3d = ToLatLon(DocRes.Value, False)
                             ' The [x] and [y] placeholders are replaced below; latitude takes Y
                             ' and longitude takes X.
-                            Dim RevStr As String = "https://nominatim.openstreetmap.org/reverse?" &
+                            Dim RevStr As String = RegGetValue("MapWorks", MbrNam, "SrvUrl", "https://nominatim.openstreetmap.org/") & "reverse?" &
                                                    "lat=[y]&" &
                                                    "lon=[x]&" &
                                                    "format=xml"
@@ -1233,7 +1233,7 @@ NoGo:
                     ' Get Lat Lon extents
                     Dim MinPnt As Point3d = ToLatLon(DocExt.MinPoint, False)
                     Dim MaxPnt As Point3d = ToLatLon(DocExt.MaxPoint, False)
-                    Dim OsmStr As String = "http://api.openstreetmap.org/api/0.6/map?bbox="
+                    Dim OsmStr As String = RegGetValue("MapWorks", MbrNam, "SrvUrl", "http://api.openstreetmap.org/api/0.6/") & "map?bbox="
                     ' The bbox takes min longitude, min latitude, max longitude, max latitude.
                     ' ToStringXY writes X (longitude) before Y (latitude) to give that order.
                     OsmStr &= ToStringXY(MinPnt, "") & ","

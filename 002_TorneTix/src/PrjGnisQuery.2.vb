@@ -8,6 +8,7 @@ Partial Public Class PrjGnisQuery
     ''' Help topic key passed to ShowHelp.
     ''' </summary>
     Private ObjKey As String = "PrjGnsQue"
+    Private SrvUrl As String = CStr(GenRegistry.RegGetValue("MapWorks", "PrjGnsQue", "SrvUrl", "http://geonames.usgs.gov/pls/gnis/"))
 #Region "Form Arc"
     Private Sub MainForm_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         Dim FirAlt As Exception
@@ -15,7 +16,7 @@ Partial Public Class PrjGnisQuery
             ' Runs on every activation with a 500 ms timeout. Process is disabled only when Ping
             ' throws, because its True or False result is not checked. Nothing re-enables the
             ' button later.
-            My.Computer.Network.Ping("geonames.usgs.gov", 500)
+            My.Computer.Network.Ping(New Uri(SrvUrl).Host, 500)
         Catch FirAlt
             MsgBox("USGS Geographic Names site is not responding", MsgBoxStyle.Exclamation, Me.Text)
             Process.Enabled = False
@@ -100,7 +101,7 @@ Partial Public Class PrjGnisQuery
         ' Every parameter is always sent, left empty when its control is blank, and filled values
         ' are wrapped in single quotes. Feature "Bear" and state "Utah" alone give
         ' x?fname='Bear'&state='Utah'&cnty=&cell=&ftype=
-        StrBld.Append("http://geonames.usgs.gov/pls/gnis/x?")
+        StrBld.Append(SrvUrl & "x?")
         StrBld.Append("fname=")
         If FeaNam.Text.Length > 0 Then StrBld.Append("'" & FeaNam.Text & "'")
         StrBld.Append("&state=")

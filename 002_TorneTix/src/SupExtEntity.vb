@@ -354,7 +354,7 @@ Public NotInheritable Class SupExtEntity
 
     ''' <summary>Stores the fields as the application's xdata ("NAME¦VALUE" strings), registering the application.</summary>
     Public Shared Sub SetExtended(ByVal EntObj As DBObject, ByVal FldDic As IDictionary(Of String, String), ByVal AppNam As String)
-        SupExtDatabase.RegAppAdd(EntObj.Database, AppNam)
+        SupExtDatabase.RegAppAdd(If(EntObj.Database, SupExtDatabase.ActDbs()), AppNam) '< one not yet added goes to the active drawing
         Using XdaBuf As New ResultBuffer
             XdaBuf.Add(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), AppNam))
             For Each FldPar As KeyValuePair(Of String, String) In FldDic

@@ -32,14 +32,14 @@ Public Class SurLidarEdit
   Private CurExt As Extents3d
   Private ModAct As Boolean
   Private AppNam As String
-  Private LayDic As Dictionary(Of String, String)
+  Private LayDic As New Dictionary(Of String, String)
   ''' <summary>
   ''' The keys are load order indexes from CurCnt. OidDic and IntDic map both ways between plotted
   ''' entities and these keys.
   ''' </summary>
-  Private CurDic As Dictionary(Of Integer, LidarPoint)
-  Private OidDic As Dictionary(Of ObjectId, Integer)
-  Private IntDic As Dictionary(Of Integer, ObjectId)
+  Private CurDic As New Dictionary(Of Integer, LidarPoint)
+  Private OidDic As New Dictionary(Of ObjectId, Integer)
+  Private IntDic As New Dictionary(Of Integer, ObjectId)
   Private ObjKey As String
 #End Region
 

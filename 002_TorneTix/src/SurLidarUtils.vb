@@ -2113,7 +2113,7 @@ SkipMod:
                             tAzm = SupExtMath.Azimuth(tPPR.Value, tIniPnt)
                             tDist = SupExtMath.Distance(tPPR.Value, tIniPnt, False)
                             AzmAdd = tAzm + tPDR.Value
-                            NewPnt = SupExtMath.PntPolar(tPPR.Value, AzmAdd, tDist, Double.MinValue)
+                            NewPnt = SupExtMath.PntPolar(tPPR.Value, AzmAdd, tDist, tIniPnt.Z)
                             tLW.SetPoint(NewPnt.X, NewPnt.Y, NewPnt.Z)
                             tLW.SetClass(tLR.Classification)
                             tLW.SetIntensity(tLR.Intensity)

@@ -1322,7 +1322,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Reads the image's size in pixels.</summary>
         Public Sub Load()
             If Not IO.File.Exists(_source) Then Throw New Autodesk.AutoCAD.Runtime.Exception(ErrorStatus.FileNotFound)
-            Using Img As Drawing.Image = Drawing.Image.FromFile(_source)
+            ' Read through a managed stream: the native image reader takes no backslash paths under Mono.
+            Using Stm As New IO.FileStream(_source, IO.FileMode.Open, IO.FileAccess.Read), Img As Drawing.Image = Drawing.Image.FromStream(Stm)
                 _size = New Vector2d(Img.Width, Img.Height)
             End Using
             _loaded = True
