@@ -9,6 +9,10 @@ Namespace SupportExec
         ' /GetDataTable file table xsd xml | /GetDataSet file xsd xml: schema and data written as XML.
         Function Run(ByVal ArgArr As String()) As Integer
             If ArgArr.Length < 2 Then Return 1
+            ' Jet finds a table whatever the case of its name; mdbtools wants it as stored.
+            If ArgArr.Length > 2 AndAlso ArgArr(0).ToUpperInvariant <> "/GETDATASET" Then
+                ArgArr(2) = If(TableList(ArgArr(1)).FirstOrDefault(Function(T) String.Equals(T, ArgArr(2), StringComparison.OrdinalIgnoreCase)), ArgArr(2))
+            End If
             Select Case ArgArr(0).ToUpperInvariant
                 Case "/GETTABLES"
                     For Each TblNam As String In TableList(ArgArr(1)) : Console.Write(TblNam & vbCrLf) : Next
@@ -26,8 +30,7 @@ Namespace SupportExec
                     For Each TblNam As String In TableList(ArgArr(1)) : DatSet.Tables.Add(ReadTable(ArgArr(1), TblNam)) : Next
                     DatSet.WriteXmlSchema(ArgArr(2))
                     DatSet.WriteXml(ArgArr(3))
-                Case Else
-                    Return 1
+                Case Else : Return 1
             End Select
             Return 0
         End Function
@@ -50,9 +53,7 @@ Namespace SupportExec
         ' The table's rows from mdb-export, in columns typed after mdb-schema (else strings).
         Private Function ReadTable(FilNam As String, TblNam As String) As DataTable
             Dim DatTbl As New DataTable(TblNam)
-            For Each FldDef As String() In FieldList(FilNam, TblNam)
-                DatTbl.Columns.Add(FldDef(0), ColumnType(FldDef(1)))
-            Next
+            For Each FldDef As String() In FieldList(FilNam, TblNam) : DatTbl.Columns.Add(FldDef(0), ColumnType(FldDef(1))) : Next
             Dim RowLst As List(Of List(Of Object)) = ParseCsv(MdbTool("mdb-export", "-B", "-D", "%Y-%m-%d %H:%M:%S", "-T", "%Y-%m-%d %H:%M:%S", FilNam, TblNam))
             For Ix As Integer = 1 To RowLst.Count - 1
                 Dim NewRow As DataRow = DatTbl.NewRow
@@ -113,9 +114,7 @@ Namespace SupportExec
                 ToolPrc.StartInfo.StandardOutputEncoding = Text.Encoding.UTF8
                 ToolPrc.StartInfo.EnvironmentVariables("LC_NUMERIC") = "C"
                 ToolPrc.Start()
-                Dim OutStr As String = ToolPrc.StandardOutput.ReadToEnd
-                ToolPrc.WaitForExit()
-                Return OutStr
+                Return ToolPrc.StandardOutput.ReadToEnd
             End Using
         End Function
     End Module
