@@ -986,6 +986,22 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                         If rec(K).Code = 10 Then Ld.AppendVertex(New Point3d(rec(K).D, rec(K + 1).D, If(rec(K + 2).Code = 30, rec(K + 2).D, 0)))
                     Next
                     Return Ld
+                Case "ACAD_TABLE"
+                    ' rows (91), columns (92), row heights (141), column widths (142); each cell from its 171 on: text (1), height (140), alignment (170)
+                    Dim Tb As New Table() With {.Position = PointOf(rec, 10)}
+                    Dim Cols As Integer = Int(rec, 92, 1), Cel As Integer = -1, Rh As Integer = 0, Cw As Integer = 0
+                    Tb.SetSize(Int(rec, 91, 1), Cols)
+                    For Each Pr As Pair In rec
+                        Select Case Pr.Code
+                            Case 141 : If Rh < Tb.NumRows Then Tb.SetRowHeight(Rh, Pr.D) : Rh += 1
+                            Case 142 : If Cw < Cols Then Tb.SetColumnWidth(Cw, Pr.D) : Cw += 1
+                            Case 171 : Cel += 1
+                            Case 1 : If Cel >= 0 Then Tb.Cells(Cel \ Cols, Cel Mod Cols).TextString = Pr.Value
+                            Case 140 : If Cel >= 0 Then Tb.Cells(Cel \ Cols, Cel Mod Cols).TextHeight = Pr.D
+                            Case 170 : If Cel >= 0 Then Tb.Cells(Cel \ Cols, Cel Mod Cols).Alignment = CType(Pr.I, CellAlignment)
+                        End Select
+                    Next
+                    Return Tb
             End Select
             Return Nothing
         End Function
