@@ -111,7 +111,10 @@ Namespace DotNetSupp
             If Txt.Length < 2 Then Return Dms2DD(Txt)
             Dim NsC As Char = Txt(0), EwC As Char = Txt(Txt.Length - 1)
             If (NsC <> "N"c AndAlso NsC <> "S"c) OrElse (EwC <> "E"c AndAlso EwC <> "W"c) Then Return Dms2DD(Txt)
-            Dim Ang As Double = Math.Abs(Dms2DD(Txt.Substring(1, Txt.Length - 2)))
+            Dim Mid As String = Txt.Substring(1, Txt.Length - 2)
+            ' Packed digits (N053015E, as legal descriptions are read) are DDMMSS: read as DD.MMSS.
+            If Regex.IsMatch(Mid, "^\d{4,}$") Then Mid = Mid.Insert(2, ".")
+            Dim Ang As Double = Math.Abs(Dms2DD(Mid))
             Return QuadrantAzimuth(If(NsC = "N"c, If(EwC = "E"c, 1, 4), If(EwC = "E"c, 2, 3)), Ang)
         End Function
 

@@ -414,10 +414,15 @@ Namespace DotNetSupp
             Grd.DataSource = Nothing
             Grd.Rows.Clear() : Grd.Columns.Clear()
             If Tbl Is Nothing Then Exit Sub
+            ' Mono sizes the columns over the new row as each column comes, before that row holds
+            ' the column's cell: columns are sized once all are in.
+            Dim Fit As DataGridViewAutoSizeColumnsMode = Grd.AutoSizeColumnsMode
+            Grd.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
             For Each Col As DataColumn In Tbl.Columns
                 Dim Idx As Integer = Grd.Columns.Add(Col.ColumnName, If(String.IsNullOrEmpty(Col.Caption), Col.ColumnName, Col.Caption))
                 Grd.Columns(Idx).ValueType = Col.DataType
             Next
+            Grd.AutoSizeColumnsMode = Fit
             For Each Row As DataRow In Tbl.Rows
                 If Row.RowState = DataRowState.Deleted Then Continue For
                 Grd.Rows.Add(Row.ItemArray)

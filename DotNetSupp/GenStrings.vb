@@ -37,10 +37,10 @@ Namespace DotNetSupp
             Return Value.ToString
         End Function
 
-        ''' <summary>True when the string holds something other than blanks.</summary>
+        ''' <summary>True when the string holds something other than blanks (spaces); a line break alone is valid.</summary>
         <Extension()>
         Public Function IsValid(ByVal Value As String) As Boolean
-            Return Value IsNot Nothing AndAlso Value.Trim.Length > 0
+            Return Value IsNot Nothing AndAlso Value.Trim(" "c).Length > 0
         End Function
 
         ''' <summary>True when the value's text holds something other than blanks (Nothing and DBNull are not valid).</summary>

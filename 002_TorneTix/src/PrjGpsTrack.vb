@@ -186,7 +186,7 @@ Public Class PrjGpsTrack
 
     Private Sub GpsAct_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GpsAct.Click
 
-        If GpsAct.Tag = 0 Then  'Start Active Session
+        If Val(GpsAct.Tag) = 0 Then  'Start Active Session (the designer tags the button "PLAY")
 
             ' DwgSys is read in DocActivated. Without it no session starts.
             If GenStrings.IsValid(DwgSys) Then

@@ -115,7 +115,7 @@ Public Class SecSampleSurface
                                         pLin.SetDatabaseDefaults() : pLin.LayerId = SerLay : pLin.ColorIndex = 256
                                         '
                                         Dim mSco As ComSections.SectionInfo = New ComSections.SectionInfo
-                                        mSco.AliOid = ALI.HorOid : mSco.SerNam = SerNam.Text : ComSections.SetSectionInfo(pLin, mSco)
+                                        mSco.AliOid = ALI.HorOid : mSco.SerNam = SerStr : ComSections.SetSectionInfo(pLin, mSco)
                                         ' The entity must be appended to model space before the
                                         ' transaction takes it as newly created.
                                         mSpa.AppendEntity(pLin) : trn.AddNewlyCreatedDBObject(pLin, True) : End If

@@ -557,6 +557,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                         Throw New Autodesk.AutoCAD.Runtime.Exception(ErrorStatus.InvalidInput)
                     ElseIf Tv.TypeCode < 1000 Then
                         Throw New Autodesk.AutoCAD.Runtime.Exception(ErrorStatus.InvalidInput)
+                    ElseIf Tv.TypeCode = DxfCode.ExtendedDataHandle AndAlso TypeOf Tv.Value Is Handle Then
+                        ' As the host gives it back: a handle in xdata reads as its hex text.
+                        Values.Add(New TypedValue(Tv.TypeCode, Tv.Value.ToString()))
                     Else
                         Values.Add(Tv)
                     End If

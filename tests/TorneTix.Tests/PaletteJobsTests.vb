@@ -1,0 +1,323 @@
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Windows
+Imports TorneTix
+
+''' <summary>
+''' The palette jobs (a user control in a palette set) and the pipe, point-harvest and other
+''' dialog jobs, each run as its command runs it behind the licence check.
+''' </summary>
+Public Class PaletteJobsTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CGEOCS", "")
+    End Sub
+
+    ' Shows the user control in a palette set as the command does, then closes it as a user does:
+    ' hidden, not disposed, since its control stays joined to the host's document events.
+    Private Shared Sub InPalette(Of T As Control)(name As String, ctl As T, check As Action(Of T))
+        Dim Pal As New PaletteSet(name, Guid.NewGuid())
+        Pal.Add(name, ctl)
+        Pal.Visible = True
+        Try
+            check(ctl)
+        Finally
+            Pal.Visible = False
+        End Try
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    <Fact>
+    Public Sub DwgPrjTreListsThePointsOfTheDrawingInItsTree()
+        PointDrawing.NewWithPoints("10,5,5,0,EX", "2,7,7,0,EX")
+        InPalette("DwgPrjTre", New AppProject,
+                  Sub(c)
+                      Dim PntNod As TreeNode = Find(Of TreeView)(c, "PrjTre").Nodes(0).Nodes("PointRoot")
+                      PntNod.Expand()
+                      Assert.Equal({"2", "10"}, PntNod.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                      Assert.Equal("(2) Points", CivItem(c, "StaLbl").Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SecVueSelShowsTheRangesOfTheChosenSectionView()
+        NewDrawing()
+        For Each Vue As String In {"CL 1+00", "CL 2+00"}
+            CivTrans(Function()
+                         Dim Dbs As Database = SupExtDatabase.ActDbs
+                         Dim Tbl As BlockTable = Dbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                         Dim Def As New BlockTableRecord With {.Name = Vue}
+                         Tbl.Add(Def) : Dbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                         Dim Lin As New Line(New Point3d(-20, 99, 0), New Point3d(If(Vue = "CL 1+00", 30, 40), 102, 0))
+                         Def.AppendEntity(Lin) : Dbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Lin, True)
+                         Return 0
+                     End Function)
+            CivAdd(New BlockReference(New Point3d(0, 0, 0), CivTrans(Function() CType(SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForRead), BlockTable)(Vue))))
+        Next
+        InPalette("SecVueSel", New SecViewSelect,
+                  Sub(c)
+                      Dim Lst As ToolStripComboBox = CivItem(c, "SecLst")
+                      Assert.Equal({"CL 1+00", "CL 2+00"}, Lst.Items.Cast(Of String)().ToArray())
+                      Lst.SelectedIndex = 0
+                      CivItem(c, "ForOne").PerformClick()
+                      Assert.Equal({"99.00", "102.00", "-20.00", "40.00"}, {"ElvMin", "ElvMax", "OfsMin", "OfsMax"}.Select(Function(n) Find(Of TextBox)(c, n).Text).ToArray())
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EntDatFltSavesTheDataEditedForTheSelectedObject()
+        NewDrawing()
+        Dim Key As String = EntityData.DataTableKey("DSMW_XDATA")
+        Dim Hnd As String = CivPline(False, 0, 0, 100, 0)
+        Dim Oid As ObjectId = CivByHandle(Hnd).ObjectId
+        CivTrans(Function() EntityData.SetDataDict(Oid, Key, New Dictionary(Of String, String) From {{"TYPE", "EP"}}))
+        InPalette("EntDatFlt", New EntDataFloat,
+                  Sub(c)
+                      SupExtEditor.ActEdt.SetImpliedSelection({Oid})
+                      Dim Grd As DataGridView = Find(Of DataGridView)(c, "WrkGrd")
+                      Assert.Equal("EP", Grd(1, 0).Value)
+                      Grd(1, 0).Value = "CL"
+                      CivItem(c, "ObjSav").PerformClick()
+                      Assert.Equal("(1) Object Saved", CivItem(c, "StaLab").Text)
+                  End Sub)
+        SupExtEditor.ActEdt.SetImpliedSelection(New ObjectId() {})
+        Assert.Equal("CL", CivTrans(Function() EntityData.GetDataDict(Oid, Key))("TYPE"))
+    End Sub
+
+    <Fact>
+    Public Sub PrjCurTrkShowsTheCursorInTheDrawingAndAddedSystems()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.KeepSettings("PrjCurTrk", {"CrdAdd", "CrdDec", "CrdCom"}, {"", "3", "True"},
+            Sub()
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjCurTrk", "CrdAdd", "LL84")
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjCurTrk", "CrdDec", "3")
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjCurTrk", "CrdCom", True)
+                ' The cursor follows the points given at prompts while the palette (AppCommand.CurTrk) shows.
+                AppCommand.CurTrk = New PaletteSet("PrjCurTrk", Guid.NewGuid())
+                Dim Ctl As New PrjCursorTrack
+                AppCommand.CurTrk.Add("PrjCurTrk", Ctl)
+                AppCommand.CurTrk.Visible = True
+                Behind(Sub() SupExtEditor.ActEdt.GetPoint("Point:"), "500000,4982950")
+                AppCommand.CurTrk.Visible = False
+                Dim Grd As DataGridView = Find(Of DataGridView)(Ctl, "CrdGrd")
+                ' The palette's designer checks DMS, which its load keeps: a geographic system shows in DMS.
+                Assert.Equal({"UTM84-15N", "4,982,950.000", "500,000.000"}, {Grd(0, 0).Value, Grd(1, 0).Value, Grd(2, 0).Value})
+                Assert.Equal({"LL84", "44°59'59.987"" N", "93°00'00.000"" W"}, {Grd(0, 1).Value, Grd(1, 1).Value, Grd(2, 1).Value})
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PntFilHarReportsAndOutlinesThePointFilesOfAFolder()
+        NewDrawing()
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "harvest_pts")
+        Directory.CreateDirectory(Path.Combine(Dir, "sub"))
+        ' Point, northing, easting, elevation, description.
+        File.WriteAllLines(Path.Combine(Dir, "site.auf"), {"1,200,100,10,IP", "2,240,130,14,CP"})
+        File.WriteAllLines(Path.Combine(Dir, "sub", "more.txt"), {"1,10,20,5,IP", "2,30,60,7,CP", "3,20,40,6,CP"})
+        File.WriteAllText(Path.Combine(Dir, "notes.doc"), "not points")
+        Dim RepFil As String = PrjKit.TempPath("harvest.csv")
+        PrjKit.KeepSettings("PntFilHar", {"SrcFol", "SubFol", "RepFil", "DrwExt"}, {"", "True", "", "True"},
+            Sub() PtDialog(New PntFileHarvest,
+                           Sub(f)
+                               Dim Fld As Func(Of String, Object) = Function(n) f.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                               CType(Fld("SrcFol"), TextBox).Text = Dir
+                               CType(Fld("SubFol"), CheckBox).Checked = True
+                               CType(Fld("RepFil"), TextBox).Text = RepFil
+                               CType(Fld("DrwExt"), CheckBox).Checked = True
+                               AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Accept").PerformClick()
+                           End Sub))
+        Assert.Equal({"File,Points,MinEasting,MinNorthing,MaxEasting,MaxNorthing,MinElevation,MaxElevation",
+                      """" & Path.Combine(Dir, "site.auf") & """,2,100.000,200.000,130.000,240.000,10.000,14.000",
+                      """" & Path.Combine(Dir, "sub", "more.txt") & """,3,20.000,10.000,60.000,30.000,5.000,7.000"}, File.ReadAllLines(RepFil))
+        Dim Box As Polyline = CivEntities().OfType(Of Polyline)().First()
+        Assert.Equal({New Point2d(100, 200), New Point2d(130, 200), New Point2d(130, 240), New Point2d(100, 240)}, Enumerable.Range(0, 4).Select(Function(i) Box.GetPoint2dAt(i)).ToArray())
+        Assert.Equal({"site.auf (2)", "more.txt (3)"}, CivEntities().OfType(Of DBText)().Select(Function(t) t.TextString).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EpaSwmSurMakesASurfaceAndPointsFromTheNodesAndTheirReportedDepths()
+        PointDrawing.NewWithPoints()
+        Dim Inp As String = PrjKit.TempPath("swmm.inp"), Rpt As String = PrjKit.TempPath("swmmrun.rpt")
+        File.WriteAllLines(Inp, {"[COORDINATES]", ";;Node X-Coord Y-Coord", ";;---- ------- -------", "J1 1000 2000", "J2 1100 2000", "J3 1000 2100", ""})
+        ' The reported value sits in columns 52 to 58 (Begin 52, Length 7).
+        Dim Row As Func(Of String, String, String) = Function(n, v) ("  " & n).PadRight(52) & v.PadRight(10)
+        File.WriteAllLines(Rpt, {"  EPA SWMM", "  ******************", "  Node Depth Summary", "  ******************", "",
+                                 "  ---------------------", Row("J1", "101.50"), Row("J2", "102.00"), Row("J3", "103.25")})
+        PrjKit.KeepSettings("EpaSwmSur", {"BegTxt", "LenTxt", "GenPts", "GenSur"}, {"52", "7", "True", "True"},
+            Sub() PtDialog(New EpaSwmmSurface,
+                           Sub(f)
+                               ' What the input and report browse buttons do with the files chosen.
+                               f.ReadInputFile(Inp)
+                               f.ReadReportFile(Rpt) : Find(Of TextBox)(f, "RepFil").Text = Rpt
+                               Find(Of TextBox)(f, "BegTxt").Text = "52" : Find(Of TextBox)(f, "LenTxt").Text = "7"
+                               Find(Of CheckBox)(f, "GenSur").Checked = True : Find(Of CheckBox)(f, "GenPts").Checked = True
+                               Find(Of TextBox)(f, "SurNam").Text = "swmmrun"
+                               Find(Of ComboBox)(f, "SecLst").SelectedIndex = 0
+                               Find(Of Button)(f, "CalElv").PerformClick()
+                               Find(Of Button)(f, "Accept").PerformClick()
+                           End Sub))
+        Assert.Equal({"1000,2000,101.5", "1100,2000,102", "1000,2100,103.25"}, PtAll().Select(Function(p) p.Split(" "c)(1)).ToArray())
+        Assert.Equal("TIN", Surfaces.GetNameDict()("swmmrun"))
+        Assert.Equal(102.0625, Surfaces.ElevAtPoint(New Point3d(1025, 2025, 0), "swmmrun"), 6)
+    End Sub
+
+    <Fact>
+    Public Sub MapFilPubWritesTheLayersChosenToAKmlFile()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Pln As Polyline = PrjKit.Pline(False, 500000, 4982950, 500100, 4983050)
+        CivTrans(Function() SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "ROADS", -1))
+        Pln.Layer = "ROADS"
+        PrjKit.Add(Pln)
+        Dim Kml As String = PrjKit.TempPath("publish.kml")
+        PrjKit.KeepSettings("MapFilPub", {"OutKml", "OutLea", "OutGmp", "GeoUsd", "GeoUsl"}, {"False", "True", "False", "False", "True"},
+            Sub() PtDialog(New MapPublish,
+                           Sub(f)
+                               Find(Of RadioButton)(f, "OutKml").Checked = True
+                               Find(Of Button)(f, "PrgFor").PerformClick()
+                               Find(Of RadioButton)(f, "GeoUsl").Checked = True
+                               Dim Lay As ListBox = Find(Of ListBox)(f, "GeoLay")
+                               Lay.SelectedItems.Add("ROADS")
+                               Find(Of Button)(f, "PrgFor").PerformClick()
+                               Find(Of TextBox)(f, "FilNam").Text = Kml
+                               Find(Of RadioButton)(f, "KmlAsc").Checked = True : Find(Of CheckBox)(f, "ShoNow").Checked = False
+                               Find(Of Button)(f, "PrgFor").PerformClick()
+                               Find(Of Button)(f, "PrgFor").PerformClick()
+                           End Sub))
+        Dim Txt As String = File.ReadAllText(Kml)
+        ' A folder of the layer, its polyline's ends in longitude and latitude.
+        Assert.Matches("<name>ROADS</name>\s*<Placemark>[\s\S]*<coordinates>\s*-93,44\.99999\d*\s+-92\.99873\d*,45\.00089", Txt)
+    End Sub
+
+    <Fact>
+    Public Sub ImgSymPlcPlacesACameraLinkedToEachImageOfAFolder()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "photos")
+        Directory.CreateDirectory(Dir)
+        Using Bmp As New System.Drawing.Bitmap(8, 8)
+            Bmp.Save(Path.Combine(Dir, "IMG_0042.jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        PrjKit.KeepSettings("ImgSymPlc", {"NonIgn", "NonCrd", "AddHyp", "UseRel", "AddAtt", "BlkLay"}, {"True", "False", "True", "True", "False", ""},
+            Sub() CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New ImgSymbols),
+                             Sub(f)
+                                 If PrjKit.AnswerFolder(f, Dir) Then Return
+                                 ' An image with no position goes where the user types.
+                                 Find(Of RadioButton)(f, "NonCrd").Checked = True
+                                 Find(Of TextBox)(f, "NonEas").Text = "500010" : Find(Of TextBox)(f, "NonNor").Text = "4982960"
+                                 Find(Of CheckBox)(f, "AddHyp").Checked = True : Find(Of CheckBox)(f, "UseRel").Checked = False
+                                 Find(Of CheckBox)(f, "AddAtt").Checked = False : CivItem(f, "BlkLay").Text = ""
+                                 CivItem(f, "TbrFol").PerformClick()
+                                 Find(Of Button)(f, "Accept").PerformClick()
+                             End Sub))
+        Dim Cam As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
+        Assert.Equal("GpsCamera", Cam.Name)
+        Assert.Equal(New Point3d(500010, 4982960, 0), Cam.Position)
+        Assert.Equal(Path.Combine(Dir, "IMG_0042.jpg"), Cam.Hyperlinks(0).Name)
+    End Sub
+
+    <Fact>
+    Public Sub PrjGpsTrkListsTheSurfacesAndReportsAPortThatWillNotOpen()
+        PrjKit.Drawing("UTM84-15N")
+        CivTrans(Function() Surfaces.QuickMakeTin(New List(Of Point3d) From {New Point3d(0, 0, 10), New Point3d(100, 0, 10), New Point3d(0, 100, 10)}, "GROUND"))
+        ' The palette shows as the command shows it (AppCommand.GpsTrk), which its timer watches.
+        AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
+        Dim Ctl As New PrjGpsTrack
+        AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
+        AppCommand.GpsTrk.Visible = True
+        Try
+            Dim Sur As DataGridViewRow = Find(Of DataGridView)(Ctl, "SurGrd").Rows(0)
+            Assert.Equal({True, "GROUND"}, {Sur.Cells(0).Value, Sur.Cells(1).Value})
+            ' No receiver here: starting on a port that is not there shows the port's error.
+            Dim Com As ComboBox = Find(Of ComboBox)(Ctl, "ComLst")
+            Com.SelectedIndex = Com.Items.Add("/dev/ttyNoGps")
+            Assert.Equal("MessageBoxForm", ShownDialog(Sub() Find(Of Button)(Ctl, "GpsAct").PerformClick()).Name)
+        Finally
+            AppCommand.GpsTrk.Visible = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ParRedTxtDrawsTheCoursesReadFromALegalDescription()
+        NewDrawing()
+        PtDialog(New ParLegReader,
+                 Sub(f)
+                     Find(Of RichTextBox)(f, "DesRaw").Text = "N 00 00 00 E 100.00" & vbLf & "N 90 00 00 E 100.00" & vbLf & "S 00 00 00 E 100.00" & vbLf & "S 90 00 00 W 100.00"
+                     PtPart(Of ToolStripButton)(f, "PrcTxt").PerformClick()
+                     PtPart(Of ToolStripButton)(f, "DrwRes").PerformClick()
+                 End Sub)
+        Dim Pln As Polyline = CivEntities().OfType(Of Polyline)().Single()
+        Assert.Equal({New Point2d(10000, 5000), New Point2d(10000, 5100), New Point2d(10100, 5100), New Point2d(10100, 5000), New Point2d(10000, 5000)},
+                     Enumerable.Range(0, 5).Select(Function(i) New Point2d(Math.Round(Pln.GetPoint2dAt(i).X, 6), Math.Round(Pln.GetPoint2dAt(i).Y, 6))).ToArray())
+    End Sub
+
+    ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2.
+    Private Shared Function PipeXml() As String
+        Dim Fil As String = PrjKit.TempPath("pipes.xml")
+        File.WriteAllText(Fil, "<LandXML><PipeNetworks><PipeNetwork name=""SAN""><Structs>" &
+            "<Struct name=""MH1"" elevRim=""100"" elevSump=""94""><Center>2000 1000</Center><CircStruct diameter=""4""/><Invert elev=""95"" flowDir=""Out"" refPipe=""P1""/></Struct>" &
+            "<Struct name=""MH2"" elevRim=""99"" elevSump=""93""><Center>2100 1000</Center><CircStruct diameter=""4""/><Invert elev=""94.5"" flowDir=""In"" refPipe=""P1""/></Struct>" &
+            "</Structs><Pipes><Pipe name=""P1"" refStart=""MH1"" refEnd=""MH2""><CircPipe diameter=""0.5"" material=""PVC""/></Pipe></Pipes></PipeNetwork></PipeNetworks></LandXML>")
+        Return Fil
+    End Function
+
+    Private Shared Function ImportPipes() As String
+        NewDrawing()
+        Dim Fil As String = PipeXml()
+        Return CivDialogs(Sub() Capture(PrjKit.Job("NetCmdUtils.Import")), Sub(f) CivAnswerFile(f, Fil))
+    End Function
+
+    <Fact>
+    Public Sub PipNetImpBuildsTheStructuresAndPipesOfALandXmlNetwork()
+        ImportPipes()
+        Dim Ents As List(Of Entity) = CivEntities()
+        Dim Str As List(Of BlockReference) = Ents.OfType(Of BlockReference)().ToList()
+        Assert.Equal({"MH1", "MH2"}, Str.Select(Function(b) SupExtEntity.GetExtended(b)("NAME")).ToArray())
+        Assert.Equal({New Point3d(1000, 2000, 0), New Point3d(1000, 2100, 0)}, Str.Select(Function(b) b.Position).ToArray())
+        Dim Pip As Mline = Ents.OfType(Of Mline)().Single()
+        Assert.Equal(New Point3d(1000, 2100, 0), Pip.VertexAt(1))
+        Dim Dat As Dictionary(Of String, String) = SupExtEntity.GetExtended(Pip)
+        Assert.Equal({"P1", "95", "94.5", "PVC"}, {Dat("NAME"), Dat("BEGELV"), Dat("ENDELV"), Dat("PIPMAT")})
+    End Sub
+
+    <Fact>
+    Public Sub PipDrwSolDrawsSolidsForTheCylinderStructuresAndPipes()
+        ImportPipes()
+        CivTrans(Function()
+                     For Each Ent As Entity In CivEntities()
+                         Ent.UpgradeOpen()
+                         Dim Dat As Dictionary(Of String, String) = SupExtEntity.GetExtended(Ent)
+                         Dat("TYPNAM") = "Cylinder"
+                         SupExtEntity.SetExtended(Ent, Dat, "DSMW_XDATA")
+                     Next
+                     Return 0
+                 End Function)
+        PrjKit.KeepSettings("PipDrwSol", {"DrwOpt", "DelOpt"}, {"Solids", "Yes"},
+            Sub() Behind(AddressOf PipCmdUtils.Draw3DGeom, "all", "Solids", "Yes"))
+        Dim Sol As List(Of Solid3d) = CivEntities().OfType(Of Solid3d)().ToList()
+        Assert.Equal({"PS3", "PS3", "PP3"}, Sol.Select(Function(s) CivXdata(s, "DSMW_PIPE3D")(1)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PntAddObjAddsPointsAtTheNewVerticesOfTheObjects()
+        PointDrawing.NewWithPoints("1,0,0,0,EX")
+        Dim Pln As String = PtEntity(PrjKit.Pline(False, 0, 0, 10, 0, 10, 10))
+        PrjKit.KeepSettings("PntAddObj", {"PtsAlo", "PrcVtx", "PtsInt", "PntDes"}, {"True", "True", "False", ""},
+            Sub() PtDialog(New PntAddObjects,
+                           Sub(f)
+                               ' Mono's auto-size layout grows this form on each show until its paint fails.
+                               f.AutoSize = False
+                               Find(Of CheckBox)(f, "PtsAlo").Checked = True
+                               Find(Of RadioButton)(f, "PrcVtx").Checked = True
+                               Find(Of CheckBox)(f, "PtsInt").Checked = False
+                               Find(Of Button)(f, "ObjSel").PerformClick()
+                               Find(Of TextBox)(f, "PntDes").Text = "FENCE"
+                               Find(Of Button)(f, "Accept").PerformClick()
+                           End Sub, {Pln}))
+        Assert.Equal({"1 0,0,0 EX", "2 10,0,0 FENCE", "3 10,10,0 FENCE"}, PtAll())
+    End Sub
+
+End Class
