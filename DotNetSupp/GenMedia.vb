@@ -145,7 +145,8 @@ Namespace DotNetSupp
             Dim Res As New ImageInfo
             If String.IsNullOrEmpty(FilNam) OrElse Not File.Exists(FilNam) Then Return Res
             Try
-                Using Fs As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite), Img As Image = Image.FromStream(Fs, False, False)
+                ' Read from the file itself: Mono's image loader takes EXIF tags only from a file, not a stream.
+                Using Img As Image = Image.FromFile(FilNam)
                     Dim Prps As New Dictionary(Of Integer, PropertyItem)
                     For Each Prp As PropertyItem In Img.PropertyItems
                         Prps(Prp.Id) = Prp
@@ -170,7 +171,7 @@ Namespace DotNetSupp
                         Res.CamOri = BitConverter.ToUInt16(Prps(&H112).Value, 0)
                     End If
                 End Using
-            Catch ex As ArgumentException
+            Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is OutOfMemoryException
                 ' Not an image: no position.
             End Try
             Return Res

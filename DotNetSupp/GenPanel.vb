@@ -93,9 +93,17 @@ Namespace DotNetSupp
         ''' <summary>Draws the panel again now.</summary>
         Public Sub RedrawAll(ByVal Pan As Control)
             StateOf(Pan)
-            Pan.Invalidate()
-            Pan.Update()
+            ' A redraw asked for from the panel's own Paint handlers is the paint under way.
+            If Not Redrawing.Add(Pan) Then Exit Sub
+            Try
+                Pan.Invalidate()
+                Pan.Update()
+            Finally
+                Redrawing.Remove(Pan)
+            End Try
         End Sub
+
+        Private ReadOnly Redrawing As New HashSet(Of Control)
 
         ''' <summary>Fits the drawing to the panel's new size and draws it again.</summary>
         Public Sub ResizeAll(ByVal Pan As Control)

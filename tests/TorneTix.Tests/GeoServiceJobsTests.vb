@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -18,16 +16,8 @@ Public Class GeoServiceJobsTests
     Private ReadOnly Url As String
 
     Public Sub New()
-        Dim Lsn As New TcpListener(IPAddress.Loopback, 0)
-        Lsn.Start() : Dim Port As Integer = CType(Lsn.LocalEndpoint, IPEndPoint).Port : Lsn.Stop()
-        Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(GeoServiceJobsTests).Assembly.Location), "GeoServices.exe")
-        Dim Psi As New ProcessStartInfo(Exe, Port.ToString()) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
-            Psi.FileName = Process.GetCurrentProcess().MainModule.FileName
-            Psi.Arguments = """" & Exe & """ " & Port
-        End If
-        Srv = Process.Start(Psi)
-        Assert.StartsWith("Listening", Srv.StandardOutput.ReadLine())
+        Dim Port As Integer
+        Srv = StartServer("GeoServices.exe", Port)
         Url = "http://127.0.0.1:" & Port & "/"
         PrjKit.Drawing("UTM84-15N")
     End Sub

@@ -1,7 +1,5 @@
 Imports System.Data
 Imports System.Drawing
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -26,16 +24,7 @@ Public Class MapImageJobsTests
 
     ''' <summary>Starts the stand-in server on a free loopback port and waits until it listens.</summary>
     Private Sub StartServer()
-        Dim Lsn As New TcpListener(IPAddress.Loopback, 0)
-        Lsn.Start() : Port = CType(Lsn.LocalEndpoint, IPEndPoint).Port : Lsn.Stop()
-        Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(MapImageJobsTests).Assembly.Location), "MapImages.exe")
-        Dim Psi As New ProcessStartInfo(Exe, Port.ToString()) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
-            Psi.FileName = Process.GetCurrentProcess().MainModule.FileName
-            Psi.Arguments = """" & Exe & """ " & Port
-        End If
-        Srv = Process.Start(Psi)
-        Assert.StartsWith("Listening", Srv.StandardOutput.ReadLine())
+        Srv = PluginHost.StartServer("MapImages.exe", Port)
     End Sub
 
     ''' <summary>The raster image the job inserted, its picture and the corners it spans in the drawing.</summary>

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -19,26 +17,11 @@ Public Class WebElevationTests
         Return 1000.0 + 100.0 * lon + 150.0 * lat
     End Function
 
-    ''' <summary>Starts the stand-in server on a free loopback port and waits until it listens.</summary>
-    Private Shared Function StartServer(ByRef port As Integer) As Process
-        Dim Lsn As New TcpListener(IPAddress.Loopback, 0)
-        Lsn.Start() : port = CType(Lsn.LocalEndpoint, IPEndPoint).Port : Lsn.Stop()
-        Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(WebElevationTests).Assembly.Location), "TerrainTiles.exe")
-        Dim Psi As New ProcessStartInfo(Exe, port.ToString()) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
-            Psi.FileName = Process.GetCurrentProcess().MainModule.FileName
-            Psi.Arguments = """" & Exe & """ " & port
-        End If
-        Dim Srv As Process = Process.Start(Psi)
-        Assert.StartsWith("Listening", Srv.StandardOutput.ReadLine())
-        Return Srv
-    End Function
-
     <Fact>
     Public Sub SurWebElvTileWindowMakesPointsAtTheServedElevations()
         PrjKit.Drawing("UTM84-15N")
         Dim Port As Integer
-        Dim Srv As Process = StartServer(Port)
+        Dim Srv As Process = StartServer("TerrainTiles.exe", Port)
         Dim OldUrl As String = MapDefault.GenTilUrl, OldFol As String = MapDefault.GenWebFol
         Dim TilFol As String = Path.Combine(Path.GetTempPath(), "webelv_" & Guid.NewGuid().ToString("N"))
         Try
