@@ -132,36 +132,27 @@ Public Module GeoServer
     End Function
 
     Public Function Main(args As String()) As Integer
-        Dim Port As Integer
-        If args.Length < 1 OrElse Not Integer.TryParse(args(0), Port) Then
-            Console.Error.WriteLine("usage: GeoServices <port>")
-            Return 1
-        End If
-        Using Lsn As New HttpListener()
-            Lsn.Prefixes.Add("http://127.0.0.1:" & Port & "/")
-            Lsn.Start()
-            Console.WriteLine("Listening on port " & Port)
-            Console.Out.Flush()
-            Do
-                Dim Ctx As HttpListenerContext = Lsn.GetContext()
-                Dim Res As HttpListenerResponse = Ctx.Response
-                Try
-                    Dim Xml As XElement = Answer(Ctx.Request.Url.AbsolutePath.Split("/"c).Last(), Ctx.Request.Url.Query)
-                    If Xml Is Nothing Then
-                        Res.StatusCode = 404
-                    Else
-                        Dim Buf As Byte() = Encoding.UTF8.GetBytes(Xml.ToString(SaveOptions.DisableFormatting))
-                        Res.ContentType = "text/xml; charset=utf-8"
-                        Res.ContentLength64 = Buf.Length
-                        Res.OutputStream.Write(Buf, 0, Buf.Length)
-                    End If
-                Catch ex As Exception
-                    Console.Error.WriteLine(ex.Message)
-                    Res.StatusCode = 400
-                End Try
-                Res.Close()
-            Loop
-        End Using
+        Return Serve("GeoServices", args, AddressOf Respond)
     End Function
+
+    ''' <summary>Writes the XML answer of the request, 404 when no service fits, 400 when the request is bad.</summary>
+    Private Sub Respond(ctx As HttpListenerContext)
+        Dim Res As HttpListenerResponse = ctx.Response
+        Try
+            Dim Xml As XElement = Answer(ctx.Request.Url.AbsolutePath.Split("/"c).Last(), ctx.Request.Url.Query)
+            If Xml Is Nothing Then
+                Res.StatusCode = 404
+            Else
+                Dim Buf As Byte() = Encoding.UTF8.GetBytes(Xml.ToString(SaveOptions.DisableFormatting))
+                Res.ContentType = "text/xml; charset=utf-8"
+                Res.ContentLength64 = Buf.Length
+                Res.OutputStream.Write(Buf, 0, Buf.Length)
+            End If
+        Catch ex As Exception
+            Console.Error.WriteLine(ex.Message)
+            Res.StatusCode = 400
+        End Try
+        Res.Close()
+    End Sub
 
 End Module

@@ -35,25 +35,7 @@ Public Module TileServer
     End Function
 
     Public Function Main(args As String()) As Integer
-        Dim Port As Integer
-        If args.Length < 1 OrElse Not Integer.TryParse(args(0), Port) Then
-            Console.Error.WriteLine("usage: TerrainTiles <port>")
-            Return 1
-        End If
-        Using Lsn As New HttpListener()
-            Lsn.Prefixes.Add("http://127.0.0.1:" & Port & "/")
-            Lsn.Start()
-            Console.WriteLine("Listening on port " & Port)
-            Console.Out.Flush()
-            Do
-                Dim Ctx As HttpListenerContext = Lsn.GetContext()
-                Try
-                    Answer(Ctx)
-                Catch ex As Exception
-                    Console.Error.WriteLine(ex.Message)
-                End Try
-            Loop
-        End Using
+        Return Serve("TerrainTiles", args, AddressOf Answer)
     End Function
 
     Private Sub Answer(ctx As HttpListenerContext)
