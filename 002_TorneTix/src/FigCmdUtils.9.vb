@@ -289,6 +289,8 @@ Partial Module FigCmdUtils
                 VerIdx += 1
               End If
             End While
+            ' The walk stops short of the last point, which an open figure still ends on.
+            If Not SupExtEntity.IsClosed(EntSel) Then VerSeg.Add(New Vertex3d(PtsArc.Item(PtsArc.Count - 1)))
 
             If DidArc Then
               GenFigures.SetData(EntSel, VerSeg)

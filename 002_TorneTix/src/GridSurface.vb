@@ -884,16 +884,31 @@ Partial Public Class GridSurface
         '
         ' Purpose: Obtains intersection of segment with File
         '
-        ' Parameters: PriPnt - Primary Segment point Z corresponds to rotation
-        ' SecPnt - Secondary Segment point Z corresponds Z axis rotation
+        ' Parameters: PriPnt - Primary Segment point
+        ' SecPnt - Secondary Segment point, giving the direction from PriPnt
         '
-        ' Returns: Point of Intersection
+        ' Returns: Point of Intersection, Point3d.Origin when the grid is not met
         '
-        ' Remarks: Assume that there is no Z movement from segment start to end point
+        ' Remarks: The hit nearest PriPnt towards SecPnt, on the cells' triangles as ElevationAt
+        ' splits them
         '
         ' Examples: Dim IntPnt = Grid.Intersection(PntA, PntB)
         '
         Dim IntPnt As Point3d = Point3d.Origin
+        Dim RayVec As Vector3d = SecPnt - PriPnt
+        Dim BstDst As Double = Double.MaxValue
+        Dim RayPnt As Point3d
+        For Each QadCel As Quadrangle In Quadrangles()
+            For Each TriPnt As Point3d In {QadCel.PointB, QadCel.PointD}
+                If SupExtMath.RayPlaneIntersect(PriPnt, SecPnt, QadCel.PointA, TriPnt, QadCel.PointC, RayPnt) = 1 Then
+                    Dim RayDst As Double = (RayPnt - PriPnt).DotProduct(RayVec)
+                    If RayDst >= 0 AndAlso RayDst < BstDst Then
+                        BstDst = RayDst
+                        IntPnt = RayPnt
+                    End If
+                End If
+            Next
+        Next
 
         Return IntPnt
     End Function

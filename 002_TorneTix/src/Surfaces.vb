@@ -555,9 +555,9 @@ Public Module Surfaces
             End If
         End If
 
-        If CurTin IsNot Nothing Then
+        If CurTin.IsValid Then
             Intersection = CurTin.Intersection(PriPnt, SecPnt)
-        ElseIf CurGrd IsNot Nothing Then
+        ElseIf CurGrd.IsValid Then
             Intersection = CurGrd.Intersection(PriPnt, SecPnt)
         End If
 

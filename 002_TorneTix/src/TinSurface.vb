@@ -525,23 +525,25 @@ Public Class TinSurface
                             Select Case True
                                 ' The corner whose side differs from both others is the one
                                 ' the level cuts off, and the segment joins the crossings on
-                                ' its two edges. Differing signs mean differing values, so the
-                                ' divisors are never zero. For corners at Z 10, 20 and 20 with
+                                ' its two edges. A corner on the level counts as below it, so
+                                ' the segment then runs from that corner across the triangle.
+                                ' Differing sides mean differing values, so the divisors are
+                                ' never zero. For corners at Z 10, 20 and 20 with
                                 ' level 15, BegCmp is -5 and EndCmp is 5, so the crossing lies
                                 ' halfway along P1-P3.
-                                Case Math.Sign(BegCmp) <> Math.Sign(SecCmp) AndAlso Math.Sign(BegCmp) <> Math.Sign(EndCmp)
+                                Case (BegCmp > 0) <> (SecCmp > 0) AndAlso (BegCmp > 0) <> (EndCmp > 0)
                                     BegX = P1.X - (BegCmp * (P3.X - P1.X) / (EndCmp - BegCmp))
                                     BegY = P1.Y - (BegCmp * (P3.Y - P1.Y) / (EndCmp - BegCmp))
                                     EndX = P1.X - (BegCmp * (P2.X - P1.X) / (SecCmp - BegCmp))
                                     EndY = P1.Y - (BegCmp * (P2.Y - P1.Y) / (SecCmp - BegCmp))
                                     CmpSum = 2
-                                Case Math.Sign(SecCmp) <> Math.Sign(BegCmp) AndAlso Math.Sign(SecCmp) <> Math.Sign(EndCmp)
+                                Case (SecCmp > 0) <> (BegCmp > 0) AndAlso (SecCmp > 0) <> (EndCmp > 0)
                                     BegX = P2.X - (SecCmp * (P3.X - P2.X) / (EndCmp - SecCmp))
                                     BegY = P2.Y - (SecCmp * (P3.Y - P2.Y) / (EndCmp - SecCmp))
                                     EndX = P2.X - (SecCmp * (P1.X - P2.X) / (BegCmp - SecCmp))
                                     EndY = P2.Y - (SecCmp * (P1.Y - P2.Y) / (BegCmp - SecCmp))
                                     CmpSum = 2
-                                Case Math.Sign(EndCmp) <> Math.Sign(BegCmp) AndAlso Math.Sign(EndCmp) <> Math.Sign(SecCmp)
+                                Case (EndCmp > 0) <> (BegCmp > 0) AndAlso (EndCmp > 0) <> (SecCmp > 0)
                                     BegX = P3.X - (EndCmp * (P1.X - P3.X) / (BegCmp - EndCmp))
                                     BegY = P3.Y - (EndCmp * (P1.Y - P3.Y) / (BegCmp - EndCmp))
                                     EndX = P3.X - (EndCmp * (P2.X - P3.X) / (SecCmp - EndCmp))
@@ -1035,16 +1037,15 @@ Public Class TinSurface
     End Property
     ''' <summary>
     ''' Returns the hit on the first triangle, in list order, whose intersection lies on the
-    ''' same X side of PriPnt as SecPnt. Returns Point3d.Origin when no triangle qualifies.
+    ''' side of PriPnt towards SecPnt. Returns Point3d.Origin when no triangle qualifies.
     ''' </summary>
     Public Function Intersection(ByVal PriPnt As Point3d, ByVal SecPnt As Point3d) As Point3d
 
         Dim IntPnt As Point3d = Point3d.Origin
-        Dim PosX As Boolean = (SecPnt.X - PriPnt.X > 0)
         Dim RayPnt As Point3d
         For Each Tin In _TriLst
             Dim RayTyp As Integer = SupExtMath.RayPlaneIntersect(PriPnt, SecPnt, _PntLst(Tin.Id1), _PntLst(Tin.Id2), _PntLst(Tin.Id3), RayPnt)
-            If RayTyp = 1 AndAlso (RayPnt.X - PriPnt.X > 0) = PosX Then
+            If RayTyp = 1 AndAlso (RayPnt - PriPnt).DotProduct(SecPnt - PriPnt) >= 0 Then
                 IntPnt = RayPnt
                 Exit For
             End If

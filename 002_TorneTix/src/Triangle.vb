@@ -237,22 +237,22 @@ Public Class Triangle
             If D1 <= 0 AndAlso D2 <= 0 AndAlso D3 <= 0 Then Continue For
 
             ' Find Crossed Sides
-            If Math.Sign(D1) <> Math.Sign(D2) AndAlso Math.Sign(D1) <> Math.Sign(D3) Then
-                ' The lone vertex whose sign differs from the other two owns both crossed sides,
-                ' and each end is interpolated along one of them. Example: D1 = -2 and D3 = 2 give
-                ' X1 = P1.X + (P3.X - P1.X) / 2, the midpoint of side CA.
+            If (D1 > 0) <> (D2 > 0) AndAlso (D1 > 0) <> (D3 > 0) Then
+                ' The lone vertex on its side of the level (a vertex on it counts as below) owns
+                ' both crossed sides, and each end is interpolated along one of them. Example:
+                ' D1 = -2 and D3 = 2 give X1 = P1.X + (P3.X - P1.X) / 2, the midpoint of side CA.
                 Dim X1 As Double = _P1.X - D1 * (_P3.X - _P1.X) / (D3 - D1)
                 Dim Y1 As Double = _P1.Y - D1 * (_P3.Y - _P1.Y) / (D3 - D1)
                 Dim X2 As Double = _P1.X - D1 * (_P2.X - _P1.X) / (D2 - D1)
                 Dim Y2 As Double = _P1.Y - D1 * (_P2.Y - _P1.Y) / (D2 - D1)
                 RetSegLst.Add(New Segment(X1, Y1, Elv, X2, Y2, Elv))
-            ElseIf Math.Sign(D2) <> Math.Sign(D1) AndAlso Math.Sign(D2) <> Math.Sign(D3) Then
+            ElseIf (D2 > 0) <> (D1 > 0) AndAlso (D2 > 0) <> (D3 > 0) Then
                 Dim X1 As Double = _P2.X - D2 * (_P3.X - _P2.X) / (D3 - D2)
                 Dim Y1 As Double = _P2.Y - D2 * (_P3.Y - _P2.Y) / (D3 - D2)
                 Dim X2 As Double = _P2.X - D2 * (_P1.X - _P2.X) / (D1 - D2)
                 Dim Y2 As Double = _P2.Y - D2 * (_P1.Y - _P2.Y) / (D1 - D2)
                 RetSegLst.Add(New Segment(X1, Y1, Elv, X2, Y2, Elv))
-            ElseIf Math.Sign(D3) <> Math.Sign(D1) AndAlso Math.Sign(D3) <> Math.Sign(D2) Then
+            ElseIf (D3 > 0) <> (D1 > 0) AndAlso (D3 > 0) <> (D2 > 0) Then
                 Dim X1 As Double = _P3.X - D3 * (_P1.X - _P3.X) / (D1 - D3)
                 Dim Y1 As Double = _P3.Y - D3 * (_P1.Y - _P3.Y) / (D1 - D3)
                 Dim X2 As Double = _P3.X - D3 * (_P2.X - _P3.X) / (D2 - D3)
@@ -658,7 +658,7 @@ Public Class Triangle
 
                     ElseIf Grd < ExtGrd Then
                         Lb = Mpt
-                    ElseIf Grd > ExtGrd Then
+                    Else
                         Ub = Mpt
                     End If
 
@@ -700,7 +700,7 @@ Public Class Triangle
                             ' The second pass compares absolute grades, so a falling target can
                             ' still be found where the signed test above failed.
                             Lb = Mpt
-                        ElseIf Math.Abs(Grd) > Math.Abs(ExtGrd) Then
+                        Else
                             Ub = Mpt
                         End If
 

@@ -282,13 +282,15 @@ Public Class FigureJobsTests
             Dim A As Double = Math.PI * I / 40
             Xy.Add(100 - 50 * Math.Cos(A)) : Xy.Add(50 * Math.Sin(A))
         Next
+        Xy.AddRange({150, -30, 150, -60})
         Dim H As String = Pline(False, Xy.ToArray())
         Behind(Job("FigCmdUtils.RestoreArcs"), H)
         Dim Done As Polyline = ByHandle(H)
-        ' The run of 40 chords becomes one arc from the first point (the walk leaves out the last point).
+        ' The run of 40 chords becomes one arc from the first point; the straight end stays whole.
         Assert.Equal(New Point2d(50, 0), Done.GetPoint2dAt(0))
-        Assert.True(Done.NumberOfVertices < 5, "vertices " & Done.NumberOfVertices)
+        Assert.Equal(5, Done.NumberOfVertices)
         Near(-Math.Tan(Math.PI * 39 / 40 / 4), Done.GetBulgeAt(0), 0.0001)
+        Assert.Equal(New Point2d(150, -60), Done.GetPoint2dAt(4))
     End Sub
 
     <Fact>

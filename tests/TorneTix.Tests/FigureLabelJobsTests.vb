@@ -43,6 +43,25 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub DaylightFindsTheGroundLineOnAGridSurface()
+        NewDrawing()
+        Behind(Sub()
+                   ' The module keeps the last surface loaded; a TIN of an earlier drawing must not answer.
+                   Surfaces.Deactivate()
+                   Dim Grd As New GridSurface("Graded", New Extents3d(New Point3d(0, 0, 0), New Point3d(40, 40, 0)), 10)
+                   SdPlanePoints().ForEach(Sub(p) Grd.SetValue(p))
+                   Grd.IsValid = True
+                   Grd.SaveGrid("Graded")
+               End Sub)
+        Dim H As String = Pline3d(False, 10, 10, 104, 20, 10, 105, 30, 10, 106)
+        Behind(Job("FigCmdUtils.Daylight"), H, "10,20")
+        Dim Edge As Polyline3d = OfType(Of Polyline3d)().Single(Function(p) p.Handle.ToString() <> H)
+        Assert.Equal(3, Vertices(Edge).Count)
+        Assert.All(Vertices(Edge), Sub(p) Near(SdPlane(p.X, p.Y), p.Z))
+        Assert.All(Vertices(Edge), Sub(p) Near(10 + 2.5 / 0.3, p.Y))
+    End Sub
+
+    <Fact>
     Public Sub OverrulesTurnOnTheChosenLabelsAndASecondRunTurnsThemOff()
         NewDrawing()
         Dim Ovr As RegenOverrule = GetType(AppStartup).Assembly.GetType("TorneTix.AppSupport").GetField("AppOvrObj", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)

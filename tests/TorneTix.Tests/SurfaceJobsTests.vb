@@ -297,12 +297,30 @@ Public Class SurfaceJobsTests
         Dim Lines As List(Of Polyline) = SdOfType(Of Polyline)().Where(Function(p) p.Layer.StartsWith("CONTOUR")).ToList()
         Assert.Contains(Lines, Function(p) p.Elevation = 101 AndAlso p.Layer = "CONTOUR-MINOR")
         Assert.Contains(Lines, Function(p) p.Elevation = 105 AndAlso p.Layer = "CONTOUR-MAJOR")
+        ' Levels that pass through the plane's points give no contour that collapses onto one.
+        Assert.All(Lines, Sub(p) Assert.True(p.Length > 0.001, "zero-length contour at " & p.Elevation))
         For Each Con As Polyline In Lines.Where(Function(p) p.Elevation = 103)
             For I As Integer = 0 To Con.NumberOfVertices - 1
                 Dim V As Point2d = Con.GetPoint2dAt(I)
                 Assert.Equal(103, SdPlane(V.X, V.Y), 6)
             Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub SurConGen_RunsTheContourOnThroughCornersOnTheLevel()
+        NewDrawing()
+        Behind(Sub() Surfaces.QuickMakeTin(New List(Of Point3d) From {New Point3d(1000, 5000, 100), New Point3d(1100, 5000, 110),
+            New Point3d(1100, 5100, 120), New Point3d(1000, 5100, 110), New Point3d(1050, 5050, 112), New Point3d(1070, 5020, 108)}, "Corners"))
+        SdShown(Sub() AcApp.ShowModalDialog(New SurContour),
+                    Sub(f)
+                        SdRow(Of TextBox)(f, "Minor Interval:").Text = "5"
+                        SdButtonOf(f, "Accept").PerformClick()
+                    End Sub)
+        Dim Con As Polyline = SdOfType(Of Polyline)().Single(Function(p) p.Elevation = 110)
+        Dim Pts As List(Of String) = Enumerable.Range(0, Con.NumberOfVertices).Select(Function(i) Con.GetPoint2dAt(i).X.ToString("0.00") & "," & Con.GetPoint2dAt(i).Y.ToString("0.00")).ToList()
+        If Pts(0) <> "1100.00,5000.00" Then Pts.Reverse()
+        Assert.Equal({"1100.00,5000.00", "1075.00,5033.33", "1060.00,5035.00", "1041.67,5041.67", "1000.00,5100.00"}, Pts)
     End Sub
 
     <Fact>

@@ -62,6 +62,52 @@ Public Class SurfaceMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurGrdPth_TinEdgeWalkClimbsAtDesignGrade()
+        SdPlaneTin("Ground")
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGradePath),
+                Sub(f)
+                    Find(Of ComboBox)(f, "SurNam").Text = "Ground"
+                    Find(Of RadioButton)(f, "MthTin").Checked = True
+                    Find(Of NumericUpDown)(f, "PerGrd").Value = 10
+                    Find(Of ComboBox)(f, "TinDec").SelectedIndex = 1
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"12,13", "30,13"})
+        Dim Pts As List(Of Point3d) = Vertices(SdOfType(Of Polyline3d)().Single())
+        Assert.True(Pts.Count > 2, "vertices " & Pts.Count)
+        For I As Integer = 1 To Pts.Count - 1
+            Assert.Equal(SdPlane(Pts(I).X, Pts(I).Y), Pts(I).Z, 6)
+            Dim Run As Double = Math.Sqrt((Pts(I).X - Pts(I - 1).X) ^ 2 + (Pts(I).Y - Pts(I - 1).Y) ^ 2)
+            Assert.InRange(100 * (Pts(I).Z - Pts(I - 1).Z) / Run, 9.99, 10.01)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SurGrdVec_DueSouthVectorMeetsTargetOnlyAhead()
+        SdPlaneTin("Ground")
+        Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints().Select(Function(p) p + New Vector3d(0, 0, 2)).ToList(), "Upper"))
+        ' Both point due south; the falling one would meet the upper plane only behind its start.
+        Dim Ris As String = PtBlock("ANCHOR", New Point3d(10, 20, 0), "SLOPE=50")
+        Dim Fal As String = PtBlock("FALL", New Point3d(30, 20, 0), "SLOPE=-50")
+        PtTrans(Sub()
+                    For Each Hnd As String In {Ris, Fal}
+                        Dim Blk As BlockReference = ByHandle(Hnd).ObjectId.GetObject(OpenMode.ForWrite)
+                        Blk.Rotation = 1.5 * Math.PI
+                    Next
+                End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGradeVecs),
+                Sub(f)
+                    Find(Of ComboBox)(f, "PriLst").Text = "Ground"
+                    Find(Of ComboBox)(f, "TarLst").Text = "Upper"
+                    Find(Of ComboBox)(f, "DrwLst").Text = "Lines"
+                    Find(Of CheckBox)(f, "DelOld").Checked = False
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {Ris & " " & Fal, ""})
+        ' Due south at 50 % from the ground (102) the vector gains 0.55 a unit on the plane 2 above.
+        Dim Ln As Line = SdOfType(Of Line)().Single()
+        Assert.True(Ln.EndPoint.IsEqualTo(New Point3d(10, 20 - 2 / 0.55, SdPlane(10, 20 - 2 / 0.55) + 2), New Tolerance(0.000001, 0.000001)), Ln.EndPoint.ToString())
+    End Sub
+
+    <Fact>
     Public Sub SurGrdVec_DrawsSlopeVectorUpToTargetSurface()
         SdPlaneTin("Ground")
         Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints().Select(Function(p) p + New Vector3d(0, 0, 2)).ToList(), "Upper"))
