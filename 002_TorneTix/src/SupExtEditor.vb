@@ -755,25 +755,12 @@ Public Module SupExtEditor
     End Sub
 
     ''' <summary>
-    ''' Runs a command given as its tokens (command name, then its answers): they are handed to
-    ''' the command line. 5100 (RTNORM) once handed on.
+    ''' Runs a command given as its tokens (command name, then its answers) at once, through the
+    ''' host's Editor.Command; an entity id reaches its prompt as that entity. 5100 (RTNORM) once it
+    ''' has run.
     ''' </summary>
     Public Function RunCommand(ByVal CmdArg As ResultBuffer) As Integer
-        Dim CmdStr As New System.Text.StringBuilder
-        For Each ArgVal As TypedValue In CmdArg.AsArray
-            If TypeOf ArgVal.Value Is Point3d Then
-                Dim ArgPnt As Point3d = CType(ArgVal.Value, Point3d)
-                CmdStr.Append(ArgPnt.X.ToString(Globalization.CultureInfo.InvariantCulture) & "," &
-                              ArgPnt.Y.ToString(Globalization.CultureInfo.InvariantCulture) & "," &
-                              ArgPnt.Z.ToString(Globalization.CultureInfo.InvariantCulture))
-            ElseIf TypeOf ArgVal.Value Is ObjectId Then
-                CmdStr.Append("(handent """ & CType(ArgVal.Value, ObjectId).Handle.ToString & """)")
-            Else
-                CmdStr.Append(System.Convert.ToString(ArgVal.Value, Globalization.CultureInfo.InvariantCulture))
-            End If
-            CmdStr.Append(vbCr)
-        Next
-        ActEdt().Document.SendStringToExecute(CmdStr.ToString, True, False, False)
+        ActEdt().Command(CmdArg.AsArray.Select(Function(ArgVal) ArgVal.Value).ToArray())
         Return 5100
     End Function
 

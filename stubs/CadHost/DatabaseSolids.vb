@@ -358,20 +358,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        ''' <summary>Unite joins the areas (shared edges drop out, so faces that meet edge to edge make one
-        ''' outline); subtract adds the other's loops as holes; intersect keeps the loops common to both.</summary>
+        ''' <summary>Unite merges the areas (through Clipper2); subtract adds the other's loops as holes;
+        ''' intersect keeps the loops common to both.</summary>
         Public Sub BooleanOperation(operation As BooleanOperationType, otherRegion As Region)
             Touch()
             Select Case operation
                 Case BooleanOperationType.BoolUnite
-                    Dim All As New List(Of Seg)
-                    For Each L As List(Of Seg) In Loops
-                        All.AddRange(L)
-                    Next
-                    For Each L As List(Of Seg) In otherRegion.Loops
-                        All.AddRange(L)
-                    Next
-                    Loops = JoinLoops(CancelShared(All))
+                    Loops = Unite(Loops.Concat(otherRegion.Loops).ToList())
                 Case BooleanOperationType.BoolSubtract
                     For Each L As List(Of Seg) In otherRegion.Loops
                         Loops.Add(Oriented(L, False))
@@ -387,6 +380,35 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             otherRegion.Loops = New List(Of List(Of Seg))
         End Sub
 
+        ''' <summary>
+        ''' The union of the loops (outer ones counter-clockwise about the normal, holes clockwise),
+        ''' worked out by Clipper2 in the region's plane: arcs go in as chords of a quarter degree and
+        ''' the outline comes back as lines.
+        ''' </summary>
+        Private Function Unite(all As List(Of List(Of Seg))) As List(Of List(Of Seg))
+            If all.Count = 0 Then Return all
+            Dim O As Point3d = all(0)(0).P0
+            Dim Ax As Vector3d = OcsXAxis(Normal), Ay As Vector3d = Normal.CrossProduct(Ax)
+            Dim Paths As New Clipper2Lib.PathsD()
+            For Each L As List(Of Seg) In all
+                Dim P As New Clipper2Lib.PathD()
+                For Each X As Seg In L
+                    Dim K As Integer = If(X.IsArc, Math.Max(4, CInt(Math.Ceiling(Math.Abs(X.Sw) / (Math.PI / 720)))), 1)
+                    For I As Integer = 0 To K - 1
+                        Dim V As Vector3d = X.At(I / K) - O
+                        P.Add(New Clipper2Lib.PointD(V.DotProduct(Ax), V.DotProduct(Ay)))
+                    Next
+                Next
+                Paths.Add(P)
+            Next
+            Dim Result As New List(Of List(Of Seg))
+            For Each P As Clipper2Lib.PathD In Clipper2Lib.Clipper.Union(Paths, New Clipper2Lib.PathsD(), Clipper2Lib.FillRule.NonZero, 6)
+                Dim Pts As List(Of Point3d) = P.Select(Function(q) O + Ax * q.x + Ay * q.y).ToList()
+                Result.Add(Enumerable.Range(0, Pts.Count).Select(Function(i) Seg.Line(Pts(i), Pts((i + 1) Mod Pts.Count), i, i + 1)).ToList())
+            Next
+            Return Result
+        End Function
+
         Private Shared Function SameLoop(a As List(Of Seg), b As List(Of Seg)) As Boolean
             Return a.Count = b.Count AndAlso a.All(Function(x) b.Any(Function(y) y.P0.IsEqualTo(x.P0) AndAlso y.P1.IsEqualTo(x.P1)))
         End Function
@@ -398,7 +420,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 If Gone(I) Then Continue For
                 For J As Integer = I + 1 To all.Count - 1
                     If Gone(J) Then Continue For
-                    If all(I).P0.IsEqualTo(all(J).P1) AndAlso all(I).P1.IsEqualTo(all(J).P0) AndAlso all(I).IsArc = all(J).IsArc Then
+                    If all(I).P0.IsEqualTo(all(J).P1) AndAlso all(I).P1.IsEqualTo(all(J).P0) AndAlso all(I).IsArc = all(J).IsArc AndAlso
+                       (Not all(I).IsArc OrElse all(I).C.IsEqualTo(all(J).C)) Then
                         Gone(I) = True
                         Gone(J) = True
                         Exit For

@@ -518,7 +518,7 @@ Namespace Autodesk.AutoCAD.EditorInput
             While I < Tokens.Length
                 Dim Tok As String = Tokens(I)
                 Dim Pt As Point3d
-                Select Case Tok.ToUpperInvariant()
+                Select Case Tok.TrimStart("_"c, "."c).ToUpperInvariant()
                     Case "ALL"
                         Ids.AddRange(Selection.AllEntities(Db))
                     Case "L", "LAST"

@@ -80,11 +80,12 @@ Namespace Autodesk.AutoCAD.EditorInput
         ''' a global name), or an abbreviation that fits one keyword only. Nothing when none fits.
         ''' </summary>
         Friend Function Match(answer As String) As String
-            Dim Text As String = answer.Trim()
+            ' A leading "." is ignored, as the host ignores it ("._P" and "_.P" are "_P").
+            Dim Text As String = answer.Trim().TrimStart("."c)
             If Text.Length = 0 Then Return Nothing
             Dim Usable As List(Of Keyword) = Items.Where(Function(k) k.Enabled).ToList()
             If Text.StartsWith("_") AndAlso Text.Length > 1 Then
-                Dim GlobalText As String = Text.Substring(1)
+                Dim GlobalText As String = Text.Substring(1).TrimStart("."c)
                 Dim ByGlobal As Keyword = Usable.FirstOrDefault(Function(k) String.Equals(k.GlobalName, GlobalText, StringComparison.OrdinalIgnoreCase))
                 If ByGlobal IsNot Nothing Then Return ByGlobal.GlobalName
                 Dim GlobalPrefix As List(Of Keyword) = Usable.Where(Function(k) k.GlobalName.StartsWith(GlobalText, StringComparison.OrdinalIgnoreCase)).ToList()

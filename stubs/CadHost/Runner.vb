@@ -137,8 +137,11 @@ Namespace CadHost
         Private Sub RunCommand(typed As String)
             Dim Name As String = typed.TrimStart("_"c, "."c)
             Dim Method As MethodInfo = Nothing
+            Dim Host As Action = HostCommands.Lookup(Name)
             If Commands.TryGetValue(Name, Method) Then
                 RunGuarded(Name, Sub() Method.Invoke(Target(Method), Nothing))
+            ElseIf Host IsNot Nothing Then
+                RunGuarded(Name, Host)
             ElseIf String.Equals(Name, "LIST", StringComparison.OrdinalIgnoreCase) Then
                 RunGuarded("LIST", AddressOf ListEntities)
             ElseIf String.Equals(Name, "NEW", StringComparison.OrdinalIgnoreCase) Then
@@ -148,9 +151,22 @@ Namespace CadHost
             End If
         End Sub
 
+        ''' <summary>Runs a command at once with the answers given (Editor.Command); answers it leaves are dropped.</summary>
+        Friend Sub RunNow(name As String, answers As IList(Of String))
+            Dim Before As Integer = Pending.Count
+            For I As Integer = answers.Count - 1 To 0 Step -1
+                Pending.AddFirst(answers(I))
+            Next
+            RunCommand(name)
+            While Pending.Count > Before
+                Pending.RemoveFirst()
+            End While
+        End Sub
+
         ' Runs a command between its start and end events; an error ends it as the host reports one.
         Private Function RunGuarded(name As String, body As Action, Optional isCommand As Boolean = True) As Boolean
             Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim Outer As String = _CurrentCommand
             _CurrentCommand = If(isCommand, name.ToUpperInvariant(), "")
             If isCommand Then Doc.OnCommandWillStart(_CurrentCommand)
             Try
@@ -164,7 +180,7 @@ Namespace CadHost
                 End While
                 Write("; error: " & Inner.GetType().Name & ": " & Inner.Message & vbLf)
             Finally
-                _CurrentCommand = ""
+                _CurrentCommand = Outer
             End Try
             Return False
         End Function
