@@ -1,0 +1,69 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+
+''' <summary>The jobs that run host commands (FILLET, -BOUNDARY, LINE, ARC, ERASE) or unite regions, each behind its licence check.</summary>
+Public Class HostCommandJobsTests
+
+    <Fact>
+    Public Sub VertexFilletRoundsPlanAndSlopedCorners()
+        NewDrawing()
+        Dim Sq As String = Pline(True, 0, 0, 100, 0, 100, 100, 0, 100)
+        Dim Fig As String = Pline3d(False, 200, 0, 0, 300, 0, 10, 300, 100, 30)
+        Behind(Job("FigCmdUtils.VertexFillet"), "all", "5", "0.01")
+        Dim Pl As Polyline = ByHandle(Sq)
+        Assert.Equal(8, Pl.NumberOfVertices)
+        Assert.Contains(New Point3d(95, 0, 0), Rounded(Pl))
+        Assert.Contains(New Point3d(100, 5, 0), Rounded(Pl))
+        Assert.Equal(4, Enumerable.Range(0, 8).Count(Function(i) Math.Abs(Pl.GetBulgeAt(i) - Math.Tan(Math.PI / 8)) < 0.000001))
+        ' The sloped corner's arc lies in the plane of its two segments, at the radius from its centre.
+        Dim Pts As List(Of Point3d) = Vertices(ByHandle(Fig))
+        Dim Cnr As New Point3d(300, 0, 10)
+        Dim U1 As Vector3d = (New Point3d(200, 0, 0) - Cnr).GetNormal(), U2 As Vector3d = (New Point3d(300, 100, 30) - Cnr).GetNormal()
+        Dim Nrm As Vector3d = U1.CrossProduct(U2).GetNormal()
+        Dim Half As Double = Math.Acos(U1.DotProduct(U2)) / 2
+        Dim Cen As Point3d = Cnr + (U1 + U2).GetNormal() * (5 / Math.Sin(Half))
+        Assert.True(Pts.Count > 5)
+        Assert.All(Pts, Sub(p) Near(0, (p - Cnr).DotProduct(Nrm), 0.000001))
+        Assert.All(Pts.Skip(1).Take(Pts.Count - 2), Sub(p) Near(5, p.DistanceTo(Cen), 0.000001))
+    End Sub
+
+    <Fact>
+    Public Sub ThiessenPolygonsCloseOneCellAroundEachPoint()
+        NewWithPoints("1,51,49,0", "2,50,85,0", "3,17,61,0", "4,29,22,0", "5,71,22,0", "6,83,61,0")
+        Dim Bnd As String = Pline(True, 0, 0, 100, 0, 100, 100, 0, 100)
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "DrwThePol", "DrwPol", "Yes")
+        Behind(Job("DrwCmdUtils.ThiessenPolygons"), Bnd, "All")
+        Dim Cells As List(Of Polyline) = OfType(Of Polyline)().Where(Function(p) p.Handle.ToString() <> Bnd).ToList()
+        Assert.Equal(6, Cells.Count)
+        Assert.All(Cells, Sub(c) Assert.True(c.Closed AndAlso c.XData IsNot Nothing))
+        Near(10000, Cells.Sum(Function(c) c.Area), 0.000001)
+        ' The Voronoi lines are gone once the cells are traced.
+        Assert.Empty(OfType(Of Line)())
+    End Sub
+
+    <Fact>
+    Public Sub DrawTangentArcGoesOnFromThePickedEnd()
+        NewDrawing()
+        Dim Ln As String = Add(New Line(New Point3d(5, 5, 0), New Point3d(15, 5, 0)))
+        Behind(Job("CrvCmdUtils.DrawTangent"), "Arc", "14.9,5", "25,15")
+        Dim A As Arc = OfType(Of Arc)().Single()
+        Assert.Equal(New Point3d(15, 15, 0), New Point3d(Math.Round(A.Center.X, 9), Math.Round(A.Center.Y, 9), 0))
+        Near(10, A.Radius, 0.000000001)
+        ' The copy drawn to set the tangent is erased; the picked line stays.
+        Assert.Equal(Ln, OfType(Of Line)().Single().Handle.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub BufferZoneOfAnLShapeIsOneOutlineOfItsArea()
+        NewDrawing()
+        Dim H As String = Pline(False, 10, 10, 110, 10, 110, 60)
+        Behind(Job("DrwCmdUtils.BufferZone"), H, "5")
+        Dim Outs As List(Of Polyline) = OfType(Of Polyline)().Where(Function(p) p.Handle.ToString() <> H).ToList()
+        Assert.Single(Outs)
+        Assert.True(Outs(0).Closed)
+        ' Bands 2d by 100 and 50, less the square where they overlap, a quarter disc at the
+        ' corner and a half disc at each end.
+        Near(10 * 150 - 25 + 1.25 * Math.PI * 25, Outs(0).Area, 0.01)
+    End Sub
+
+End Class
