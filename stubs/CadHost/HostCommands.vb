@@ -276,7 +276,7 @@ Namespace CadHost
                             Dim Half As Double = Math.Acos(Math.Max(-1.0, Math.Min(1.0, V1.GetNormal().DotProduct(V2.GetNormal())))) / 2
                             Dim Cut As Double = rad / Math.Tan(Half)
                             If Cut <= V1.Length AndAlso Cut <= V2.Length Then
-                                ' Turning left (the previous side clockwise of the next) bulges positive.
+                                ' A left turn bulges positive.
                                 Pts.Add(P + V1.GetNormal() * Cut)
                                 Bul.Add(-Math.Sign(Turn) * Math.Tan((Math.PI - 2 * Half) / 4))
                                 Pts.Add(P + V2.GetNormal() * Cut)
