@@ -265,6 +265,25 @@ Partial Module FigCmdUtils
 
                   If pdr.Value > 0.0 Then
 
+                    ' The vertices from the start pick to the end pick, by their horizontal
+                    ' distance along the figure, are raised by the value.
+                    Using oTrx As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
+                      Dim eEnt As Entity = per.ObjectId.GetObject(OpenMode.ForWrite)
+                      Dim vrts As List(Of Vertex3d) = GenFigures.GetData(eEnt)
+                      Dim eCur As Curve = SupExtCurve.Flattened(eEnt)
+                      Dim dis1 As Double = eCur.GetDistAtPoint(eCur.GetClosestPointTo(SupExtPoint3d.Flattened(ppr1.Value, 0.0), False))
+                      Dim dis2 As Double = eCur.GetDistAtPoint(eCur.GetClosestPointTo(SupExtPoint3d.Flattened(ppr2.Value, 0.0), False))
+                      For Each v As Vertex3d In vrts
+                        Dim dis As Double = eCur.GetDistAtPoint(SupExtPoint3d.Flattened(v.Point, 0.0))
+                        If dis >= Math.Min(dis1, dis2) - 0.001 And dis <= Math.Max(dis1, dis2) + 0.001 Then
+                          v.Point = New Point3d(v.Point.X, v.Point.Y, v.Point.Z + pdr.Value)
+                        End If
+                      Next 'v
+                      GenFigures.SetData(eEnt, vrts)
+                      eCur.Dispose()
+                      Call oTrx.Commit()
+                    End Using 'oTrx
+
                   Else
                     Call SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> Value Zero, Nothing to Do !!!", True)
 
@@ -276,6 +295,7 @@ Partial Module FigCmdUtils
         ' Clears the triangle markers. This runs only once a start point has been given.
         Call SupExtEditor.DrawClear(SupExtEditor.ActEdt())
       End If
+      Call Application.SetSystemVariable("OSMODE", osmode)
     End If
   End Sub
 

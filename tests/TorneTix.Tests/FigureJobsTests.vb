@@ -385,6 +385,16 @@ Public Class FigureJobsTests
     End Sub
 
     <Fact>
+    Public Sub VertexEditRaisesTheVerticesFromPickToPickAndPutsOsnapBack()
+        NewDrawing()
+        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("OSMODE", CShort(35))
+        Dim H As String = Pline3d(False, 0, 0, 1, 10, 0, 2, 20, 0, 3, 30, 0, 4)
+        Behind(Job("FigCmdUtils.VertexEdit"), H, "20,0,3", "10,0,2", "Vertical", "1.5")
+        Assert.Equal({1.0, 3.5, 4.5, 4.0}, Rounded(ByHandle(H)).Select(Function(p) p.Z).ToArray())
+        Assert.Equal(35, CInt(Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("OSMODE")))
+    End Sub
+
+    <Fact>
     Public Sub VertexInsertByDistanceAddsAVertexOnTheFigure()
         NewDrawing()
         Dim H As String = Pline3d(False, 0, 0, 0, 20, 0, 10)
