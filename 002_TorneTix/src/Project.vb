@@ -130,8 +130,9 @@ Public Module Project
     ' determine if this function was called in the context of AutoCAD
     If ProductType(ActEdt()) = ProductEnum.AutoCAD Then
       Try
-        ' If CGEOCS cannot be read, the name falls back to the xrecord that DwgCodeSet writes.
+        ' If CGEOCS cannot be read or is empty, the name falls back to the xrecord that DwgCodeSet writes.
         RetStr = Application.GetSystemVariable("CGEOCS").ToString()
+        If RetStr = "" Then RetStr = EvaluateDwgXrecord()
       Catch excGen As Exception
         RetStr = EvaluateDwgXrecord()
       End Try

@@ -15,12 +15,20 @@ Friend NotInheritable Class PrjKit
     Public Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "prjjobs_" & Process.GetCurrentProcess().Id)
 
     ''' <summary>
-    ''' A new drawing in the coordinate system given ("" for none). The host reads the drawing's
-    ''' system from CGEOCS, as the plug-in's DwgCodeGet does.
+    ''' A new drawing in the coordinate system given ("" for none), assigned as a user assigns it
+    ''' with PrjDwgSys: the name typed, the box left, OK pressed.
     ''' </summary>
     Public Shared Function Drawing(system As String) As Document
         Dim Doc As Document = NewDrawing()
-        Application.SetSystemVariable("CGEOCS", system)
+        If system = "" Then Return Doc
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjDwgSysSet),
+            Sub(f)
+                Find(Of TextBox)(f, "SysNam").Text = system
+                f.GetType().GetMethod("SysNam_Validated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, Nothing})
+                Find(Of CheckBox)(f, "DrwExt").Checked = False
+                Find(Of CheckBox)(f, "ZomExt").Checked = False
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
         Return Doc
     End Function
 
@@ -128,11 +136,6 @@ End Class
 
 ''' <summary>The projection jobs (Prj*), each run as its command runs it behind the licence check.</summary>
 Public Class ProjectionJobsTests
-    Implements IDisposable
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Application.SetSystemVariable("CGEOCS", "")
-    End Sub
 
     Private Shared Sub Near(expected As Double, actual As Double, tol As Double)
         Assert.True(Math.Abs(expected - actual) <= tol, "expected " & expected & " got " & actual)
@@ -201,6 +204,20 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub AcTurnsALatLonIntoTheSystemThatPrjDwgSysSet()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.KeepSettings("PrjAltCrd", {"AltSys"}, {"LL84"},
+            Sub()
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjAltCrd", "AltSys", "LL84")
+                Behind(AddressOf PrjCmdUtils.AltCrdEntry, "45", "-93")
+            End Sub)
+        ' What AC sends answers the next prompt: here it arrives at the command line.
+        Dim Sent As String() = Run("").Split(ChrW(10)).First(Function(l) l.StartsWith("Command: ") AndAlso l.Contains(",")).Substring(9).Split(","c)
+        Near(500000.0, CDbl(Sent(0)), 0.005)
+        Near(4982950.4, CDbl(Sent(1)), 0.005)
+    End Sub
+
+    <Fact>
     Public Sub PrjCnvLlcConvertsTypedLatLonsIntoAPointFile()
         PrjKit.Drawing("UTM84-15N")
         Dim OutFil As String = PrjKit.TempPath("cnvllc.csv")
@@ -238,6 +255,7 @@ Public Class ProjectionJobsTests
             Assert.NotNull(Buf)
             Assert.Equal("TX83-CF", CStr(Buf.AsArray()(1).Value))
         End Using
+        Assert.Equal("TX83-CF", Project.DwgCodeGet())
     End Sub
 
     <Fact>
@@ -319,6 +337,7 @@ Public Class ProjectionJobsTests
         Using Buf As ResultBuffer = SupExtDatabase.XRecordGet(SupExtDatabase.ActDbs, "MapWorks", "ProjCode")
             Assert.Equal("UTM83-14", CStr(Buf.AsArray()(1).Value))
         End Using
+        Assert.Equal("UTM83-14", Project.DwgCodeGet())
     End Sub
 
     <Fact>
