@@ -65,6 +65,9 @@ Public Class ImgThumbReview
             End Using
         End If
     End Sub
+    Private Sub LstRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LstRef.Click
+        Call FillGrid()
+    End Sub
     Private Sub ImgInf_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImgInf.CheckedChanged
         InfLyo.Visible = ImgInf.Checked
     End Sub

@@ -47,7 +47,7 @@ Friend Module NetCmdUtils
                         If CrdVal.Length >= 2 Then StrObj.RimLoc = New Point2d(ToNum(CrdVal(1)), ToNum(CrdVal(0)))
                     End If
                     Dim CirNod As XmlNode = Child(StrNod, "CircStruct")
-                    If CirNod IsNot Nothing Then StrObj.StrDia = AttNumber(CirNod, "diameter")
+                    If CirNod IsNot Nothing Then StrObj.StrDia = AttNumber(CirNod, "diameter") : StrObj.TypNam = "Cylinder"
                     StrObj.InvInn = StrObj.SmpElv : StrObj.InvOut = StrObj.SmpElv
                     For Each InvNod As XmlNode In StrNod.ChildNodes
                         If InvNod.LocalName <> "Invert" Then Continue For
@@ -67,6 +67,7 @@ Friend Module NetCmdUtils
                     Dim CirNod As XmlNode = Child(PipNod, "CircPipe")
                     If CirNod IsNot Nothing Then
                         PipObj.PipSiz = AttNumber(CirNod, "diameter")
+                        PipObj.TypNam = "Cylinder"
                         PipObj.PipMat = AttText(CirNod, "material", "")
                         PipObj.PipThk = AttNumber(CirNod, "thickness")
                     End If

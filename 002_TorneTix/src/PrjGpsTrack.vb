@@ -51,6 +51,7 @@ Public Class PrjGpsTrack
         If Debugger.IsAttached = False Then Me.Text = "MapWorks " & Me.Text
 
         AddHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        AddHandler Application.SystemVariableChanged, AddressOf SysVarChanged
 
         ' This clips the button to an inset of 4 pixels per side, so a 21x21 button shows a 13x13
         ' area at (4, 4).

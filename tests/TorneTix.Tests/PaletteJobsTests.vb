@@ -241,6 +241,47 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGpsTrkTakesUpTheSystemThatPrjDwgSysSets()
+        NewDrawing()
+        AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
+        Dim Ctl As New PrjGpsTrack
+        AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
+        AppCommand.GpsTrk.Visible = True
+        Try
+            PrjKit.Drawing("UTM84-15N")
+            Assert.Equal("UTM84-15N", GetType(PrjGpsTrack).GetField("DwgSys", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Ctl))
+        Finally
+            AppCommand.GpsTrk.Visible = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ImgThmRevRefreshListsAPhotoAddedToTheFolder()
+        NewDrawing()
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "thumbs")
+        Directory.CreateDirectory(Dir)
+        Dim Photo = Sub(name As String)
+                        Using Bmp As New System.Drawing.Bitmap(40, 30)
+                            Bmp.Save(Path.Combine(Dir, name), System.Drawing.Imaging.ImageFormat.Jpeg)
+                        End Using
+                    End Sub
+        Photo("a.jpg")
+        File.Delete(Path.Combine(Dir, "b.jpg"))
+        PrjKit.KeepSettings("ImgThmRev", {"LstFol"}, {"C:"},
+            Sub()
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "ImgThmRev", "LstFol", Dir)
+                InPalette("ImgThmRev", New ImgThumbReview,
+                          Sub(c)
+                              Dim Grd As DataGridView = Find(Of DataGridView)(c, "FilGrd")
+                              Assert.Equal(1, Grd.RowCount)
+                              Photo("b.jpg")
+                              FigDrawing.Tool(c, "LstRef").PerformClick()
+                              Assert.Equal({"a.jpg", "b.jpg"}, Grd.Rows.Cast(Of DataGridViewRow)().Select(Function(r) Path.GetFileName(CStr(r.Tag))).ToArray())
+                          End Sub)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ParRedTxtDrawsTheCoursesReadFromALegalDescription()
         NewDrawing()
         PtDialog(New ParLegReader,
@@ -254,13 +295,16 @@ Public Class PaletteJobsTests
                      Enumerable.Range(0, 5).Select(Function(i) New Point2d(Math.Round(Pln.GetPoint2dAt(i).X, 6), Math.Round(Pln.GetPoint2dAt(i).Y, 6))).ToArray())
     End Sub
 
-    ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2.
+    ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2, and MH2
+    ' through P2 to MH3.
     Private Shared Function PipeXml() As String
         Dim Fil As String = PrjKit.TempPath("pipes.xml")
         File.WriteAllText(Fil, "<LandXML><PipeNetworks><PipeNetwork name=""SAN""><Structs>" &
             "<Struct name=""MH1"" elevRim=""100"" elevSump=""94""><Center>2000 1000</Center><CircStruct diameter=""4""/><Invert elev=""95"" flowDir=""Out"" refPipe=""P1""/></Struct>" &
             "<Struct name=""MH2"" elevRim=""99"" elevSump=""93""><Center>2100 1000</Center><CircStruct diameter=""4""/><Invert elev=""94.5"" flowDir=""In"" refPipe=""P1""/></Struct>" &
-            "</Structs><Pipes><Pipe name=""P1"" refStart=""MH1"" refEnd=""MH2""><CircPipe diameter=""0.5"" material=""PVC""/></Pipe></Pipes></PipeNetwork></PipeNetworks></LandXML>")
+            "<Struct name=""MH3"" elevRim=""98"" elevSump=""92""><Center>2200 1000</Center><CircStruct diameter=""4""/></Struct>" &
+            "</Structs><Pipes><Pipe name=""P1"" refStart=""MH1"" refEnd=""MH2""><CircPipe diameter=""0.5"" material=""PVC""/></Pipe>" &
+            "<Pipe name=""P2"" refStart=""MH2"" refEnd=""MH3""><CircPipe diameter=""0.5""/></Pipe></Pipes></PipeNetwork></PipeNetworks></LandXML>")
         Return Fil
     End Function
 
@@ -275,30 +319,21 @@ Public Class PaletteJobsTests
         ImportPipes()
         Dim Ents As List(Of Entity) = CivEntities()
         Dim Str As List(Of BlockReference) = Ents.OfType(Of BlockReference)().ToList()
-        Assert.Equal({"MH1", "MH2"}, Str.Select(Function(b) SupExtEntity.GetExtended(b)("NAME")).ToArray())
-        Assert.Equal({New Point3d(1000, 2000, 0), New Point3d(1000, 2100, 0)}, Str.Select(Function(b) b.Position).ToArray())
-        Dim Pip As Mline = Ents.OfType(Of Mline)().Single()
+        Assert.Equal({"MH1", "MH2", "MH3"}, Str.Select(Function(b) SupExtEntity.GetExtended(b)("NAME")).ToArray())
+        Assert.Equal({New Point3d(1000, 2000, 0), New Point3d(1000, 2100, 0), New Point3d(1000, 2200, 0)}, Str.Select(Function(b) b.Position).ToArray())
+        Dim Pip As Mline = Ents.OfType(Of Mline)().First()
         Assert.Equal(New Point3d(1000, 2100, 0), Pip.VertexAt(1))
         Dim Dat As Dictionary(Of String, String) = SupExtEntity.GetExtended(Pip)
         Assert.Equal({"P1", "95", "94.5", "PVC"}, {Dat("NAME"), Dat("BEGELV"), Dat("ENDELV"), Dat("PIPMAT")})
     End Sub
 
     <Fact>
-    Public Sub PipDrwSolDrawsSolidsForTheCylinderStructuresAndPipes()
+    Public Sub PipDrwSolDrawsSolidsForTheRoundStructuresAndPipesOfAnImportedNetwork()
         ImportPipes()
-        CivTrans(Function()
-                     For Each Ent As Entity In CivEntities()
-                         Ent.UpgradeOpen()
-                         Dim Dat As Dictionary(Of String, String) = SupExtEntity.GetExtended(Ent)
-                         Dat("TYPNAM") = "Cylinder"
-                         SupExtEntity.SetExtended(Ent, Dat, "DSMW_XDATA")
-                     Next
-                     Return 0
-                 End Function)
         PrjKit.KeepSettings("PipDrwSol", {"DrwOpt", "DelOpt"}, {"Solids", "Yes"},
             Sub() Behind(AddressOf PipCmdUtils.Draw3DGeom, "all", "Solids", "Yes"))
         Dim Sol As List(Of Solid3d) = CivEntities().OfType(Of Solid3d)().ToList()
-        Assert.Equal({"PS3", "PS3", "PP3"}, Sol.Select(Function(s) CivXdata(s, "DSMW_PIPE3D")(1)).ToArray())
+        Assert.Equal({"PP3", "PP3", "PS3", "PS3", "PS3"}, Sol.Select(Function(s) CivXdata(s, "DSMW_PIPE3D")(1)).OrderBy(Function(t) t).ToArray())
     End Sub
 
     <Fact>
