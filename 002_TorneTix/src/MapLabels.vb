@@ -985,6 +985,8 @@ Public Module MapLabels
                     ' Only closed figures are labelled; open ones are passed over.
                     Dim TstPnt As Point3d = Centroid(FigEnt.Points(0), CentroidMethod.Standard)
                     AddFigLab(ActDbs.Textsize, TstPnt, FigOid, LblAreTpl)
+                Else
+                    NotDon = True
                 End If
                 FigEnt.Dispose()
             Next

@@ -84,6 +84,7 @@ Public Class FigLinkOffsets
         SelOne.AddAllowedClass(GetType(Polyline3d), True)
         PrpEnt = ActEdt().GetEntity(SelOne)
         If PrpEnt.Status = PromptStatus.OK Then
+            IsInit = True
             WrkGrd.Rows.Clear()
             FigOid = PrpEnt.ObjectId
             Dim AcrDbs As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
@@ -144,6 +145,7 @@ Public Class FigLinkOffsets
                 End If
 
                 'INITIALIZE SCREEN
+                IsInit = False
                 AddSur.Enabled = True
                 FigSav.Enabled = True
                 OfsLbl.Enabled = True

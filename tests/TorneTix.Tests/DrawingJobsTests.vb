@@ -291,11 +291,11 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
-    Public Sub AreaLabelShowsAClosedFiguresAreaInFeetAndAcres()
+    Public Sub AreaLabelShowsAClosedFiguresAreaInFeetAndAcresAndWarnsOfAnOpenOne()
         NewDrawing()
         Dim H As String = Pline(True, 0, 0, 100, 0, 100, 100, 0, 100)
         Pline(False, 200, 0, 300, 0)
-        Behind(Job("MapLabels.PlnLabAdd"), "all")
+        Assert.Contains("DS> One or more figures were not closed (and not labeled) !!!", Behind(Job("MapLabels.PlnLabAdd"), "all"))
         Dim Lab As MText = OfType(Of MText)().Single()
         Assert.Equal(New Point3d(50, 50, 0), Lab.Location)
         Assert.True(Lab.Text.Contains("10000 SQ FT") AndAlso Lab.Text.Contains("0.230 AC"), Lab.Text & " / " & Lab.Contents)

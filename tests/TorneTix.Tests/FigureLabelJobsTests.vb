@@ -62,7 +62,7 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
-    Public Sub LinkOffsetsDrawsTheOffsetAndLinksItToTheFigure()
+    Public Sub LinkOffsetsDrawsTheOffsetLinksItToTheFigureAndReloadsItForEditing()
         NewDrawing()
         Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
         ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
@@ -83,6 +83,18 @@ Public Class FigureLabelJobsTests
         Dim Link As Object() = XValues(ByHandle(H), "DSMW_FEALNKOFS")
         Assert.Equal({"DSMW_FEALNKOFS", "1.0", "N", 1, 5.0, 1.0}, Link.Take(6).Select(Function(v) If(TypeOf v Is Short, CInt(v), v)).ToArray())
         Assert.Equal(Ofs.Handle.ToString(), Link(6).ToString())
+        ' Opened again, the figure brings back its offset; the edited row replaces it.
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
+                    Sub(f)
+                        Tool(f, "FigLod").PerformClick()
+                        Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                        Assert.Equal({5.0, 1.0}, {CDbl(Grd(0, 0).Value), CDbl(Grd(1, 0).Value)})
+                        Grd(0, 0).Value = 8.0
+                        Tool(f, "FigSav").PerformClick()
+                        f.Close()
+                    End Sub, {H})
+        Dim Moved As Entity = Entities().Single(Function(e) e.Handle.ToString() <> H)
+        Assert.All(Rounded(Moved), Sub(p) Assert.Equal(8.0, Math.Abs(p.Y)))
     End Sub
 
     <Fact>
