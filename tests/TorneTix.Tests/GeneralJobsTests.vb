@@ -179,13 +179,17 @@ Public Class GeneralJobsTests
     End Sub
 
     <Fact>
-    Public Sub ImgGpsUpdRewritesThePhotoLinkedToACameraBlock()
+    Public Sub ImgGpsUpdBacksUpAndSavesThePhotoLinkedToACameraBlock()
+        ' Mono's image library writes no EXIF tags into a JPEG it saves, so the GPS tags the job
+        ' sets do not reach the file here (see README). What runs is checked: the linked photo is
+        ' found, kept as .bak and saved again, and a photo that is missing is reported.
         PrjKit.Drawing("UTM84-15N")
         Dim Jpg As String = PrjKit.TempPath("camera.jpg")
         Using Bmp As New System.Drawing.Bitmap(8, 8)
             Bmp.Save(Jpg, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
         File.Delete(Jpg & ".bak")
+        Dim Old As Byte() = File.ReadAllBytes(Jpg)
         Dim DefId As ObjectId
         Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
             Dim Tbl As BlockTable = CType(Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite), BlockTable)
@@ -196,9 +200,16 @@ Public Class GeneralJobsTests
         Dim Cam As New BlockReference(New Point3d(500000, 4982950.4, 0), DefId)
         Cam.Hyperlinks.Add(New HyperLink With {.Name = Jpg})
         PrjKit.Add(Cam)
+        Dim Lost As New BlockReference(New Point3d(500010, 4982950.4, 0), DefId)
+        Lost.Hyperlinks.Add(New HyperLink With {.Name = PrjKit.TempPath("gone.jpg")})
+        PrjKit.Add(Lost)
         Dim Out As String = Behind(AddressOf ImgCmdUtils.GpsUpdate, "all")
         Assert.Contains("Total of (1) Images Updated", Out)
-        Assert.True(File.Exists(Jpg & ".bak"))
+        Assert.Contains("gone.jpg) No File Found", Out)
+        Assert.Equal(Old, File.ReadAllBytes(Jpg & ".bak"))
+        Using Img As System.Drawing.Image = System.Drawing.Image.FromFile(Jpg)
+            Assert.Equal(System.Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
+        End Using
     End Sub
 
     <Fact>
