@@ -101,9 +101,8 @@ Public Class DrawingJobsTests
 
     <Fact>
     Public Sub UnitConvertPrintsTheFactorFromTheAlternateUnits()
-        NewDrawing()
         ' A drawing in a metric system (units 6, metres); feet (2) are the alternate.
-        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CGEOCS", "UTM84-15N")
+        PrjKit.Drawing("UTM84-15N")
         Has(Behind(Job("GenCmdUtils.UnitConvert"), "2", "10"), "Resulting Scale Factor: 0.3048")
     End Sub
 

@@ -9,11 +9,6 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
 ''' it behind the licence check.
 ''' </summary>
 Public Class MapMoreJobsTests
-    Implements IDisposable
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Application.SetSystemVariable("CGEOCS", "")
-    End Sub
 
     Private Shared Sub Near(expected As Double, actual As Double, tol As Double)
         Assert.True(Math.Abs(expected - actual) <= tol, "expected " & expected & " got " & actual)
@@ -22,7 +17,7 @@ Public Class MapMoreJobsTests
     <Fact>
     Public Sub PrjAltUdpStoresAPointsCoordinatesInTheAlternateSystem()
         PointDrawing.NewWithPoints("1,500000,4982950,250,PIN")
-        Application.SetSystemVariable("CGEOCS", "UTM84-15N")
+        PrjKit.Assign("UTM84-15N")
         Dim Pnt As SurveyPoint = Nothing
         PrjKit.KeepSettings("PrjAltUdp", {"AltSys", "IncElv"}, {"", "No"},
             Sub() Behind(AddressOf PrjCmdUtils.AltPointUdp, "ll84", "No", "All"))

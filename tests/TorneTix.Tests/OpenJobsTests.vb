@@ -160,45 +160,39 @@ Public Class OpenJobsTests
 
     <Fact>
     Public Sub UpdSelLnkRewritesACoordinateLabel()
-        NewDrawing()
+        PrjKit.Drawing("UTM84-15N")
         Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
-        Dim Saved As Object = Application.GetSystemVariable("CGEOCS")
-        Application.SetSystemVariable("CGEOCS", "UTM84-15N")
         Dim Label As BlockReference = Nothing
-        Try
-            Using Tr As Transaction = Db.TransactionManager.StartTransaction()
-                Dim Apps As RegAppTable = CType(Tr.GetObject(Db.RegAppTableId, OpenMode.ForWrite), RegAppTable)
-                If Not Apps.Has("DSMW_UPDATE") Then
-                    Dim App As New RegAppTableRecord With {.Name = "DSMW_UPDATE"}
-                    Apps.Add(App)
-                    Tr.AddNewlyCreatedDBObject(App, True)
-                End If
-                Dim Blocks As BlockTable = CType(Tr.GetObject(Db.BlockTableId, OpenMode.ForWrite), BlockTable)
-                Dim Def As New BlockTableRecord With {.Name = "TTX_LABEL"}
-                Dim DefId As ObjectId = Blocks.Add(Def)
-                Tr.AddNewlyCreatedDBObject(Def, True)
-                Dim Ms As BlockTableRecord = CType(Tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Db), OpenMode.ForWrite), BlockTableRecord)
-                ' A label at easting 500000 on zone 15's central meridian (93 W), northing of 45 N.
-                Label = New BlockReference(New Point3d(500000, 4982950.4, 0), DefId)
-                Ms.AppendEntity(Label)
-                Tr.AddNewlyCreatedDBObject(Label, True)
-                Dim Att As New AttributeReference(Label.Position, "old", "TEXT", Db.Textstyle)
-                Label.AttributeCollection.AppendAttribute(Att)
-                Tr.AddNewlyCreatedDBObject(Att, True)
-                Label.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "AC1"),
-                                               New TypedValue(1000, "LL84"), New TypedValue(1000, "<XD> <YD>"))
-                Tr.Commit()
-            End Using
-            Dim Output As String = Run("UpdSelLnk")
-            Assert.Contains("DS> Updating (1) Objects ... Done.", Output)
-            Using Tr As Transaction = Db.TransactionManager.StartTransaction()
-                Dim Att As AttributeReference = CType(Tr.GetObject(CType(Tr.GetObject(Label.ObjectId, OpenMode.ForRead), BlockReference).AttributeCollection(0), OpenMode.ForRead), AttributeReference)
-                Assert.Equal("-93.00 45.00", Att.TextString)
-                Tr.Commit()
-            End Using
-        Finally
-            Application.SetSystemVariable("CGEOCS", Saved)
-        End Try
+        Using Tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim Apps As RegAppTable = CType(Tr.GetObject(Db.RegAppTableId, OpenMode.ForWrite), RegAppTable)
+            If Not Apps.Has("DSMW_UPDATE") Then
+                Dim App As New RegAppTableRecord With {.Name = "DSMW_UPDATE"}
+                Apps.Add(App)
+                Tr.AddNewlyCreatedDBObject(App, True)
+            End If
+            Dim Blocks As BlockTable = CType(Tr.GetObject(Db.BlockTableId, OpenMode.ForWrite), BlockTable)
+            Dim Def As New BlockTableRecord With {.Name = "TTX_LABEL"}
+            Dim DefId As ObjectId = Blocks.Add(Def)
+            Tr.AddNewlyCreatedDBObject(Def, True)
+            Dim Ms As BlockTableRecord = CType(Tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Db), OpenMode.ForWrite), BlockTableRecord)
+            ' A label at easting 500000 on zone 15's central meridian (93 W), northing of 45 N.
+            Label = New BlockReference(New Point3d(500000, 4982950.4, 0), DefId)
+            Ms.AppendEntity(Label)
+            Tr.AddNewlyCreatedDBObject(Label, True)
+            Dim Att As New AttributeReference(Label.Position, "old", "TEXT", Db.Textstyle)
+            Label.AttributeCollection.AppendAttribute(Att)
+            Tr.AddNewlyCreatedDBObject(Att, True)
+            Label.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "AC1"),
+                                           New TypedValue(1000, "LL84"), New TypedValue(1000, "<XD> <YD>"))
+            Tr.Commit()
+        End Using
+        Dim Output As String = Run("UpdSelLnk")
+        Assert.Contains("DS> Updating (1) Objects ... Done.", Output)
+        Using Tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim Att As AttributeReference = CType(Tr.GetObject(CType(Tr.GetObject(Label.ObjectId, OpenMode.ForRead), BlockReference).AttributeCollection(0), OpenMode.ForRead), AttributeReference)
+            Assert.Equal("-93.00 45.00", Att.TextString)
+            Tr.Commit()
+        End Using
     End Sub
 
     <Fact>

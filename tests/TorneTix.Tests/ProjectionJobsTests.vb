@@ -20,7 +20,12 @@ Friend NotInheritable Class PrjKit
     ''' </summary>
     Public Shared Function Drawing(system As String) As Document
         Dim Doc As Document = NewDrawing()
-        If system = "" Then Return Doc
+        If system <> "" Then Assign(system)
+        Return Doc
+    End Function
+
+    ''' <summary>Assigns the system to the current drawing through PrjDwgSys.</summary>
+    Public Shared Sub Assign(system As String)
         ShownDialog(Sub() Application.ShowModalDialog(New PrjDwgSysSet),
             Sub(f)
                 Find(Of TextBox)(f, "SysNam").Text = system
@@ -29,8 +34,7 @@ Friend NotInheritable Class PrjKit
                 Find(Of CheckBox)(f, "ZomExt").Checked = False
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub)
-        Return Doc
-    End Function
+    End Sub
 
     ''' <summary>Adds the entity to model space and gives its handle (as the prompts take it).</summary>
     Public Shared Function Add(ent As Entity) As String
