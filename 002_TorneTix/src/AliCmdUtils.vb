@@ -514,6 +514,13 @@ Friend Module AliCmdUtils
                             Dim strTrans As String = ""
                             ' Easting comes first because the command line reads X,Y.
                             strTrans = strTrans & Est1Dbl.ToString & "," & Nth1Dbl.ToString
+                            ' SO3 adds the elevation at the station from the alignment's profile
+                            ' (a curve of station X and elevation Y) where it has one, else 0.
+                            If NumDim = 3 Then
+                                Dim Elv1Dbl As Double = 0
+                                If curAli.VerOid.IsValid Then Elv1Dbl = DirectCast(curAli.VerOid.GetObject(OpenMode.ForRead), Curve).GetClosestPointTo(New Point3d(prrSta.Value, 0, 0), Vector3d.YAxis, False).Y
+                                strTrans = strTrans & "," & Elv1Dbl.ToString
+                            End If
                             ' The carriage return acts as Enter and submits the coordinate.
                             strTrans = strTrans & ControlChars.Cr
                             SupExtEditor.SendCommand(SupExtEditor.ActEdt, strTrans, False, True, True)

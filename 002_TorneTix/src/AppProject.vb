@@ -37,6 +37,7 @@ Public Class AppProject
         End If
 
         AddHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         AddHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocToBeDestroyed
         AddHandler Application.SystemVariableChanged, AddressOf SysVarChanged
 

@@ -63,7 +63,7 @@ Module DrwCmdUtils
               dAng2Rot = 360 - dAzimuth + 90
           End Select
 
-          Dim p3dRotated As List(Of acGeo.Point3d) = Rotated(p3dIntPnts, p3dIntPnts.Item(0), dAng2Rot)
+          Dim p3dRotated As List(Of acGeo.Point3d) = Rotated(p3dIntPnts, p3dIntPnts.Item(0), -dAng2Rot)
 
           Dim p3dMin As New acGeo.Point3d
           Dim p3dMax As New acGeo.Point3d
@@ -98,7 +98,7 @@ Module DrwCmdUtils
           p3dTrend1.Add(New acGeo.Point3d(p3dMax.X, dY2, 0))
 
           ' The line is rotated back by the same angle about the same base point.
-          Dim p3dTrend2 As List(Of acGeo.Point3d) = Rotated(p3dTrend1, p3dIntPnts.Item(0), -dAng2Rot)
+          Dim p3dTrend2 As List(Of acGeo.Point3d) = Rotated(p3dTrend1, p3dIntPnts.Item(0), dAng2Rot)
 
           p3dBasePnt1 = p3dTrend2.Item(0)
           p3dBasePnt2 = p3dTrend2.Item(p3dTrend2.Count - 1)

@@ -5,7 +5,7 @@ Public Class GenSymMan
 
     Private IsInit As Boolean = True
     Private ObjKey As String = "GenSymMan"
-    Private SymFol As String = CStr(DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "SymFol", ""))
+    Private SymFol As String = CStr(DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "SymFol", MapDefault.GenSymFol))
 
     Private Sub FilGrd_CellContentDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles FilGrd.CellContentDoubleClick
         Dim InsNam As String

@@ -364,7 +364,7 @@ Public Class MapSetClass
     End Set
   End Property
 
-  <Description("Font name for all html based report text."), Category("HtmlParms"), DisplayName("Font Name")> _
+  <Description("Font size for all html based report text."), Category("HtmlParms"), DisplayName("Font Size")> _
   Public Property HtmFntSizValue() As String
     Get
       Return VarHtmFntSiz

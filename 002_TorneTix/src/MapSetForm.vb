@@ -99,6 +99,8 @@ Public Class MapSetForm
 
         dReg.RegPutValue("MapWorks", "AppPntSet", "DesReg", DesReg.Checked)
         dReg.RegPutValue("MapWorks", "AppPntSet", "PntFmt", AutTog.Checked)
+        Points.DesReg = DesReg.Checked
+        Points.PntFmt = AutTog.Checked
 
         'write output files
         Dim desKey As String
@@ -242,6 +244,8 @@ Public Class MapSetForm
         ' Assigned after SetObj is filled so the grid shows the loaded values rather than class
         ' defaults.
         PrpGrd.SelectedObject = SetObj
+        DesReg.Checked = dReg.RegGetValue("MapWorks", "AppPntSet", "DesReg", False)
+        AutTog.Checked = dReg.RegGetValue("MapWorks", "AppPntSet", "PntFmt", False)
 
         If Points.DesDic.Count > 0 Then
             For Each DesEly As KeyValuePair(Of String, String) In Points.DesDic

@@ -274,15 +274,15 @@ Partial Public Class PntAddTraverse
                     CmpLoc = TrvPts.LocationOf(CmpNum.Text)
 
                     'Calculate results
-                    CloNor.Text = Format(EndLoc.Y - BegLoc.Y, FormatStr(6, False))
-                    CloEas.Text = Format(EndLoc.X - BegLoc.X, FormatStr(6, False))
-                    CloElv.Text = Format(EndLoc.Z - BegLoc.Z, FormatStr(6, False))
-                    CloAzi.Text = FmtDmsAng(Azimuth(EndLoc, BegLoc), 0)
-                    CloErr.Text = Format(Distance(EndLoc, BegLoc, False), FormatStr(6, False))
+                    CloNor.Text = Format(EndLoc.Y - CmpLoc.Y, FormatStr(6, False))
+                    CloEas.Text = Format(EndLoc.X - CmpLoc.X, FormatStr(6, False))
+                    CloElv.Text = Format(EndLoc.Z - CmpLoc.Z, FormatStr(6, False))
+                    CloAzi.Text = FmtDmsAng(Azimuth(EndLoc, CmpLoc), 0)
+                    CloErr.Text = Format(Distance(EndLoc, CmpLoc, False), FormatStr(6, False))
                     CloDis.Text = Format(DisGrd, FormatStr(3, False))
 
                     'Find natural distance
-                    DisNat = Distance(EndLoc, BegLoc, False)
+                    DisNat = Distance(EndLoc, CmpLoc, False)
 
                     'Calculate ratios
                     If DisNat > 0 Then
@@ -296,7 +296,7 @@ Partial Public Class PntAddTraverse
                             CloRat.Text = "1/" & Format(CloRst, "#,###,###")
                         End If
                     Else
-                        ' The end point coincides with the begin point, so there is no misclosure
+                        ' The end point coincides with the compare point, so there is no misclosure
                         ' to divide by.
                         CloRat.Text = "1/Infinity"
                     End If

@@ -304,10 +304,9 @@ Partial Public Module PntCmdUtils
                                 ' direction of the geometry.
                                 lpNearPt = ActEdt.Snap("_NEA", loPnt.Location)
                                 lpEndPt = ActEdt.Snap("_END", lpNearPt)
-                                liStrAng = AngleMath(lpNearPt, lpEndPt)
-                                ' The relative angle is added before conversion, so the sum is
-                                ' treated as degrees. For example, geometry at 30 plus 90 sets the
-                                ' symbol to 120 degrees in radians.
+                                liStrAng = AngleMath(lpNearPt, lpEndPt).ToDegrees
+                                ' The relative angle is added in degrees: geometry at 30 plus 90
+                                ' sets the symbol to 120 degrees.
                                 liStrAng = liStrAng + loDblRes.Value
                                 Points.SetRotation(loPnt, liStrAng.ToRadians)
                             End If

@@ -411,6 +411,30 @@ Public Class PntEditSpread
             WrkGrd.Rows(I).Selected = True
         Next
     End Sub
+    ''' <summary>
+    ''' Selects the rows of points that share a location with another row (northing and easting
+    ''' equal at the drawing's LUPREC decimals, as PntEdtDup compares them).
+    ''' </summary>
+    Private Sub SelDup_Click(ByVal sender As Object, e As System.EventArgs) Handles SelDup.Click
+        Dim LocKey As Func(Of Integer, String) = Function(I) Math.Round(CDbl(WrkGrd(NorCol, I).Value), ActDbs.Luprec) & "¦" & Math.Round(CDbl(WrkGrd(EasCol, I).Value), ActDbs.Luprec)
+        Dim KeyLst As List(Of String) = Enumerable.Range(0, WrkGrd.RowCount).Select(LocKey).ToList
+        For I As Integer = 0 To WrkGrd.RowCount - 1
+            If KeyLst.IndexOf(KeyLst(I)) <> KeyLst.LastIndexOf(KeyLst(I)) Then WrkGrd.Rows(I).Selected = True
+        Next
+    End Sub
+    ''' <summary>
+    ''' Asks for the Begin and End numbers at the command line, then selects the rows in that range
+    ''' as the "Select Number Range" action does.
+    ''' </summary>
+    Private Sub SelRng_Click(ByVal sender As Object, e As System.EventArgs) Handles SelRng.Click
+        Call FormHide(ActEdt, Me, False)
+        Dim BegRes As PromptIntegerResult = ActEdt.GetInteger(vbLf & "DS> Begin Number:")
+        Dim EndRes As PromptIntegerResult = If(BegRes.Status = PromptStatus.OK, ActEdt.GetInteger(vbLf & "DS> End Number:"), BegRes)
+        Call FormShow(ActEdt, Me, False)
+        If EndRes.Status <> PromptStatus.OK Then Exit Sub
+        ActLst.Text = "Select Number Range" : ValOne.Text = BegRes.Value : ValTwo.Text = EndRes.Value
+        Call CmdBeg_Click(Nothing, Nothing)
+    End Sub
     Private Sub SelNon_Click(ByVal sender As Object, e As System.EventArgs) Handles SelNon.Click
         For I As Integer = 0 To WrkGrd.RowCount - 1
             WrkGrd.Rows(I).Selected = False

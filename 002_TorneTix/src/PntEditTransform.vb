@@ -407,6 +407,10 @@ Public Class PntEditTransform
         SendToBrowser(ResGrd)
     End Sub
 
+    Private Sub TbrMtx_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrMtx.Click
+        SupExtDataGrid.SendToMtext(ResGrd)
+    End Sub
+
     Private Sub TbrTbl_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrTbl.Click
         SendToTable(ResGrd)
     End Sub

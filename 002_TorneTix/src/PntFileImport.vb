@@ -253,6 +253,12 @@ Public Class PntFileImport
         Call GenDataGrid.MoveRowsToTop(Me.PrcGrd)
     End Sub
 
+    Private Sub TbrBot_Click(ByVal sender As System.Object, _
+        ByVal e As System.EventArgs) Handles TbrBot.Click
+
+        Call GenDataGrid.MoveRowsToBottom(Me.PrcGrd)
+    End Sub
+
     Private Sub WinPik_Click(ByVal sender As System.Object, _
         ByVal e As System.EventArgs) Handles WinPik.Click
 

@@ -21,12 +21,12 @@ Public Module Points
   ''' </summary>
   Public DesDic As New Dictionary(Of String, String)
   'Module Level Variables
-  Private PntFmt As Boolean = False
+  Friend PntFmt As Boolean = GenRegistry.RegGetValue("MapWorks", "AppPntSet", "PntFmt", False)
   ''' <summary>
   ''' Switches FullDescParse between plain, case-sensitive Replace and case-insensitive regular
   ''' expressions.
   ''' </summary>
-  Private DesReg As Boolean = False
+  Friend DesReg As Boolean = GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", False)
   'Module Constants
   Public Const PntGrpTmp As String = "TempPointGroup"
 

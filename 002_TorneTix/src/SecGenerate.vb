@@ -128,7 +128,9 @@ Partial Public Class SecGenerate
                 CenBeg.Text = Format(AliInf.BegSta, AliStaFmt)
                 ' Without this app id no rows are loaded, even for a valid alignment.
                 If HasAppId(ActDbs(), "DSMW_SECSRC") Then
-                    Dim CurIds As List(Of ObjectId) = ComSections.GetAllSectionIds(AliInf.HorOid)
+                    ' Ordered by station, so the rows load sorted and Accept builds the sections in
+                    ' station order.
+                    Dim CurIds As List(Of ObjectId) = ComSections.GetAllSectionIds(AliInf.HorOid).OrderBy(Function(SecId) ComSections.GetSectionInfo(SecId.GetObject(OpenMode.ForRead), False).StaVal).ToList()
                     If CurIds.Count > 0 Then
                         Dim LastGoodSta As Double = 0
                         ProgressInit(ActEdt(), "Evaluating", CurIds.Count)
@@ -146,8 +148,7 @@ Partial Public Class SecGenerate
                                 End If
                             End If
                             SecGrd.Rows.Add(True, LastGoodSta, CurInf.SerNam, CurInf.BegOfs, CurInf.EndOfs, CurInf.MinElv, CurInf.MaxElv)   'load the grid
-                            ' Accept reads the series ObjectId back from this Tag; the Tag travels
-                            ' with its row through the sort.
+                            ' Accept reads the series ObjectId back from this Tag.
                             SecGrd.Item(0, SecGrd.RowCount - 1).Tag = CurId             'tag the item with the series Objectid
                             StaLst.CheckAdd(LastGoodSta)
                             ProgressBump(ActEdt())
@@ -162,8 +163,6 @@ Partial Public Class SecGenerate
                 Accept.Enabled = True
             End If
             AcTrans.Commit()
-            ' Sorted after loading; Accept works from row indices in this sorted order.
-            SecGrd.Sort(SecGrd.Columns(1), System.ComponentModel.ListSortDirection.Ascending)
             CalcRange()
         End Using
     End Sub

@@ -69,6 +69,17 @@ Public NotInheritable Class SupExtDataGrid
         End Using
     End Sub
 
+    ''' <summary>Writes the grid as an mtext at a point the user gives: its column headers, then its rows (columns at tab stops).</summary>
+    Public Shared Sub SendToMtext(ByVal DatGrd As DataGridView)
+        Dim ColLst As List(Of DataGridViewColumn) = DatGrd.Columns.Cast(Of DataGridViewColumn).Where(Function(C) C.Visible).OrderBy(Function(C) C.DisplayIndex).ToList
+        If ColLst.Count = 0 Then Exit Sub
+        Dim RepLin As New List(Of String) From {String.Join(ControlChars.Tab, ColLst.Select(Function(C) C.HeaderText))}
+        For Each DatRow As DataGridViewRow In DatGrd.Rows
+            If Not DatRow.IsNewRow Then RepLin.Add(String.Join(ControlChars.Tab, ColLst.Select(Function(C) CStr(If(DatRow.Cells(C.Index).FormattedValue, "")))))
+        Next
+        SupExtWebBrowser.LinesToMtext(RepLin)
+    End Sub
+
     ''' <summary>
     ''' Asks on the command line where the grid goes (Browser, Clipboard, Excel, Table or Word)
     ''' and sends it there; Enter or Escape sends it nowhere.

@@ -223,6 +223,11 @@ Public NotInheritable Class SupExtWebBrowser
     Public Shared Sub SendToMtext(ByVal WebWin As WebBrowser)
         Dim RepLin As List(Of String) = ReportLines(WebWin)
         If RepLin.Count = 0 Then Exit Sub
+        LinesToMtext(RepLin)
+    End Sub
+
+    ''' <summary>Writes the lines as an mtext in model space, at a point the user gives (tabs at tab stops).</summary>
+    Friend Shared Sub LinesToMtext(ByVal RepLin As List(Of String))
         Dim Edt As Editor = SupExtEditor.ActEdt()
         Dim PntRes As PromptPointResult = Edt.GetPoint(New PromptPointOptions(vbLf & "DS> Report Insertion Point:"))
         If PntRes.Status <> PromptStatus.OK Then Exit Sub

@@ -371,6 +371,12 @@ Public Class SurDataReport
 
     End Sub
 
+    Private Sub ShoHlp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
+
+        SupExtEditor.ShowHelp(SupExtEditor.ActEdt, ObjKey)
+
+    End Sub
+
     Private Sub TbrWrd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrWrd.Click
 
         SupExtWebBrowser.SendToWord(WebWin)

@@ -123,7 +123,7 @@ Public Class SurGridRecon
         End If
         Call FormShow(ActEdt, Me, False)
     End Sub
-    Private Sub CelHgt_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CelHgt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles CelHgt.Validated
         If GenStrings.ToDouble(CelHgt.Text) > 0 Then
             ' The row count includes both edge nodes, and CInt rounds instead of truncating. A
             ' range of 10 with height 2.5 gives 5 rows, and with height 3 it gives 4.
@@ -132,7 +132,7 @@ Public Class SurGridRecon
             NumRow.Text = ""
         End If
     End Sub
-    Private Sub CelWid_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CelWid_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles CelWid.Validated
         If GenStrings.ToDouble(CelWid.Text) > 0 Then
             ' Columns follow the same rule as rows. A width of zero or less clears the count.
             NumCol.Text = CStr(CInt(((MaxPnt.X - MinPnt.X) / GenStrings.ToDouble(CelWid.Text)) + 1))

@@ -124,7 +124,7 @@ Public Class SurSpotAnno
         End If
     End Sub
 
-    Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
         DrawClear(ActEdt)
         Close()
     End Sub
