@@ -324,6 +324,9 @@ Namespace DotNetSupp
             Dim Mov As New List(Of DataGridViewRow)
             For Each I As Integer In Idx : Mov.Add(Grd.Rows(I)) : Next
             Dim Dst As Integer = Target(Idx.First, Idx.Last, Last)
+            ' The current cell is let go first: Mono's grid fails moving it off a row being removed.
+            Dim ColIdx As Integer = If(Grd.CurrentCell Is Nothing, FirstVisible(Grd), Grd.CurrentCell.ColumnIndex)
+            Grd.CurrentCell = Nothing
             For Each Row As DataGridViewRow In Mov : Grd.Rows.Remove(Row) : Next
             Dst = Math.Max(0, Math.Min(Dst, Grd.Rows.Count - If(Grd.AllowUserToAddRows, 1, 0)))
             Grd.ClearSelection()
@@ -331,7 +334,7 @@ Namespace DotNetSupp
                 Grd.Rows.Insert(Dst + K, Mov(K))
                 Mov(K).Selected = True
             Next
-            Grd.CurrentCell = Mov(0).Cells(If(Grd.CurrentCell Is Nothing, FirstVisible(Grd), Grd.CurrentCell.ColumnIndex))
+            Grd.CurrentCell = Mov(0).Cells(ColIdx)
             Mov(0).Selected = True
             For Each Row As DataGridViewRow In Mov : Row.Selected = True : Next
         End Sub

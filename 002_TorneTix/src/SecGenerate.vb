@@ -130,7 +130,7 @@ Partial Public Class SecGenerate
                 If HasAppId(ActDbs(), "DSMW_SECSRC") Then
                     ' Ordered by station, so the rows load sorted and Accept builds the sections in
                     ' station order.
-                    Dim CurIds As List(Of ObjectId) = ComSections.GetAllSectionIds(AliInf.HorOid).OrderBy(Function(SecId) ComSections.GetSectionInfo(SecId.GetObject(OpenMode.ForRead), False).StaVal).ToList()
+                    Dim CurIds As List(Of ObjectId) = ComSections.GetAllSectionIds(AliInf.HorOid).OrderBy(Function(SecId) ComSections.GetSectionInfo(SecId.GetObject(OpenMode.ForRead), True).StaVal).ToList()
                     If CurIds.Count > 0 Then
                         Dim LastGoodSta As Double = 0
                         ProgressInit(ActEdt(), "Evaluating", CurIds.Count)

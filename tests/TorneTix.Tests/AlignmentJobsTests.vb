@@ -245,6 +245,14 @@ Public Class AlignmentJobsTests
     End Sub
 
     <Fact>
+    Public Sub SO3SendsThePointWithItsElevation()
+        Dim Ali As String = EastLine()
+        Behind(Sub() CivJob("AliCmdUtils", "StaOffTrans", CShort(3)), Ali, "1075", "4")
+        ' The alignment has no profile, so the elevation is 0.
+        Assert.Contains("Command: 75,-4,0", Run("LIST", ""))
+    End Sub
+
+    <Fact>
     Public Sub AliTagRelTiesAPolylineToTheAlignmentAsAFigure()
         Dim Ali As String = EastLine()
         Dim Edge As String = CivPline(False, 0, 10, 200, 10)

@@ -26,6 +26,25 @@ Public Class CivilMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddTrvMeasuresTheClosureOnTheComparePoint()
+        NewWithPoints("1,100,100,10,CP")
+        Dim Res As New List(Of Double)
+        PtDialog(New PntAddTraverse,
+                 Sub(f)
+                     Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "1", "TR", "AZ", "", "90.0000", "", "50", "", "", "5", "", "", "", "", "", "", "IP")
+                     Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "5", "TR", "AZ", "", "0.0000", "", "30", "", "", "6", "", "", "", "", "", "", "IP")
+                     CivItem(f, "CalCrd").PerformClick()
+                     Find(Of TabControl)(f, "TabPag").SelectedTab = Find(Of TabPage)(f, "TabClo")
+                     f.BegNum.Text = "1" : f.EndNum.Text = "6" : f.CmpNum.Text = "5"
+                     CivItem(f, "CloLup").PerformClick()
+                     f.CloCal.PerformClick()
+                     Res.AddRange({Val(f.CloNor.Text), Val(f.CloEas.Text), Val(f.CloErr.Text)})
+                 End Sub)
+        ' The end point 6 lies 30 north of the compare point 5.
+        Assert.Equal({30.0, 0.0, 30.0}, Res)
+    End Sub
+
+    <Fact>
     Public Sub PntAddDifAddsAPointAtTheSurfaceMinusPointDifference()
         NewWithPoints()
         Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints(), "Ground"))

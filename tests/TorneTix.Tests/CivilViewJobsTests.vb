@@ -266,21 +266,24 @@ Public Class CivilViewJobsTests
     End Function
 
     <Fact>
-    Public Sub SecGenVueDrawsAViewOfTheStationsSections()
+    Public Sub SecGenVueListsTheSectionsByStationAndDrawsTheirViews()
         NewDrawing()
         Dim Ali As String = CivAlign("CL", 1000, 0, 20, 200, 20)
+        Section(Ali, 150)
         Section(Ali, 50)
-        ' One section only: Mono sorts the dialog's rows by their shown stations ("10+50.00") as
-        ' numbers, which fails for two rows and so closes every form.
+        Dim Listed As New List(Of Double)
         PtDialog(New SecGenerate,
                  Sub(f)
+                     Listed.AddRange(Find(Of DataGridView)(f, "SecGrd").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CDbl(r.Cells(1).Value)))
                      Grid(f, "1")
                      Find(Of TextBox)(f, "GrdLft").Text = "-20"
                      Find(Of TextBox)(f, "GrdRgt").Text = "30"
                      Find(Of Button)(f, "Accept").PerformClick()
                  End Sub)
         Dim Views As List(Of BlockTableRecord) = Blocks("CL ")
-        Assert.Equal({"CL 10+50.00"}, Views.Select(Function(b) b.Name))
+        ' The sections list in station order and each gets its view.
+        Assert.Equal({1050.0, 1150.0}, Listed)
+        Assert.Equal({"CL 10+50.00", "CL 11+50.00"}, Views.Select(Function(b) b.Name))
         ' Offset and elevation of each vertex, left of the alignment negative.
         Dim Line As Polyline = CivTrans(Function() Views(0).Cast(Of ObjectId)().Select(Function(i) i.GetObject(OpenMode.ForRead)).OfType(Of Polyline)().Single())
         Assert.Equal({"-20,101", "0,99", "30,102"}, Vertices(Line))

@@ -16,6 +16,21 @@ Public Class DrawingJobsTests
         Assert.Equal(New Point3d(8, 6, 0), Rounded(Fit)(1))
     End Sub
 
+    <Fact>
+    Public Sub BestFitLineLevelsAScatterAlongItsTrend()
+        NewDrawing()
+        Dim Ys As Double() = {10, 22, 28, 42, 48}
+        For I As Integer = 0 To 4
+            Add(New DBPoint(New Point3d(10 + 10 * I, Ys(I), 0)))
+        Next
+        Behind(Job("DrwCmdUtils.BestFitLine"), "all")
+        Dim Fit As Point3d() = Rounded(OfType(Of Polyline)().Single())
+        ' The least-squares slope of the points is 0.96, and the line spans them from x 10 to 50.
+        Near(0.96, (Fit(1).Y - Fit(0).Y) / (Fit(1).X - Fit(0).X), 0.01)
+        Near(10, Fit(0).X, 1)
+        Near(50, Fit(1).X, 1)
+    End Sub
+
 
     <Fact>
     Public Sub PolylineMidwaySamplesTheLineHalfwayBetweenTwo()

@@ -88,11 +88,14 @@ Public Class EntityDataJobsTests
     Public Sub EntDatLabLabelsObjectsFromTheirFields()
         NewDrawing()
         Dim Hnd As String = WithData("TYPE=EP;WIDTH=12", 0, 0, 100, 0)
+        Dim Help As String = ""
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New EntDataLabel),
                    Sub(f)
                        Find(Of TextBox)(f, "DatTpl").Text = "[TYPE] w=[WIDTH]"
+                       Help = Capture(Sub() CivPress(f, "LabBar", "ShoHlp"))
                        CivPress(f, "LabBar", "Accept")
                    End Sub, Hnd)
+        Assert.Contains("Help [EntDatLab]", Help)
         Dim Lab As MText = CivEntities().OfType(Of MText)().Single()
         Assert.Equal("EP w=12", Lab.Contents)
         CivNear(50, Lab.Location.X)

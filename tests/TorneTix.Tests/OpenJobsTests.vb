@@ -55,6 +55,31 @@ Public Class OpenJobsTests
     End Sub
 
     <Fact>
+    Public Sub AppSetDiaShowsAndAppliesThePointSwitchesItStored()
+        For Each Key As String In {"DesReg", "PntFmt"}
+            DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", Key, True)
+        Next
+        Points.DesDic.Clear() : Points.DesDic.Add("TC", "TOP CURB")
+        Dim Ticked As Boolean() = Nothing
+        ShownDialog(Sub() Run("AppSetDia"),
+                    Sub(f)
+                        Ticked = {Find(Of CheckBox)(f, "DesReg").Checked, Find(Of CheckBox)(f, "AutTog").Checked}
+                        Find(Of Button)(f, "Accept").PerformClick()
+                    End Sub)
+        Try
+            Assert.Equal({True, True}, Ticked)
+            ' Regular expressions ignore case, so "tc" is replaced too.
+            Assert.Equal("TOP CURB 5", Points.FullDescParse("tc 5"))
+            Assert.Equal("Font Size", System.ComponentModel.TypeDescriptor.GetProperties(GetType(MapSetClass))("HtmFntSizValue").DisplayName)
+        Finally
+            Points.DesDic.Clear()
+            For Each Key As String In {"DesReg", "PntFmt"}
+                DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", Key, False)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AboutTorneTixShowsMachineKeyAndNoLicensedModule()
         Dim Mac As String = "", Modules As Integer = -1, Checked As Integer = -1
         Dim Shown As Type = ShownDialog(Sub() Run("AboutTorneTix"),

@@ -45,6 +45,35 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub DwgPrjTreTurnsOnAgainWhenADrawingOpens()
+        NewDrawing()
+        InPalette("DwgPrjTre", New AppProject,
+                  Sub(c)
+                      ' As the last drawing's closing left it.
+                      c.Enabled = False
+                      NewDrawing()
+                      Assert.True(c.Enabled)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GenSymManOpensTheSymbolFolderOfTheSettings()
+        Dim Before As String = MapDefault.GenSymFol
+        Dim Fol As String = Path.Combine(Path.GetTempPath(), "ttx_symbols")
+        Directory.CreateDirectory(Path.Combine(Fol, "Trees"))
+        MapDefault.GenSymFol = Fol
+        Try
+            InPalette("GenSymMan", New GenSymMan,
+                      Sub(c)
+                          Assert.Equal(Fol, CivItem(c, "StaLab").Text)
+                          Assert.Equal("Trees", CivItem(c, "FolLst").Text)
+                      End Sub)
+        Finally
+            MapDefault.GenSymFol = Before
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SecVueSelShowsTheRangesOfTheChosenSectionView()
         NewDrawing()
         For Each Vue As String In {"CL 1+00", "CL 2+00"}

@@ -282,6 +282,14 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntEdtRotTurnsPointsToTheGeometryPlusTheRelativeDegrees()
+        NewWithPoints("1,0,0,0,A")
+        ' The host stand-in snaps to nothing, so the geometry is the point itself: 270 degrees.
+        Behind(Sub() PntCmdUtils.Rotate(), "All", "Yes", "45")
+        CivNear(315 * Math.PI / 180, CivEntities().OfType(Of BlockReference)().Single().Rotation)
+    End Sub
+
+    <Fact>
     Public Sub PntInqStaPrintsCountRangeAndNextNumber()
         NewWithPoints("1,0,0,1,A", "2,10,20,3,B", "5,5,5,2,C")
         Dim Out As String = Behind(Sub() PntCmdUtils.Status())
@@ -343,6 +351,21 @@ Public Class PointJobsTests
                                             Find(Of Button)(F, "Accept").PerformClick()
                                         End Sub)
         Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntFilImpMovesTheSelectedFileToTheBottom()
+        NewWithPoints()
+        Dim Order As String() = Nothing
+        PtDialog(New PntFileImport(),
+                 Sub(F)
+                     Dim Grd As DataGridView = Find(Of DataGridView)(F, "PrcGrd")
+                     For Each Nam As String In {"a.txt", "b.txt", "c.txt"} : Grd.Rows.Add(Nam, PtFolder) : Next
+                     Grd.ClearSelection() : Grd.Rows(0).Selected = True
+                     PtPart(Of ToolStripButton)(F, "TbrBot").PerformClick()
+                     Order = Grd.Rows.Cast(Of DataGridViewRow)().Select(Function(R) CStr(R.Cells(0).Value)).ToArray()
+                 End Sub)
+        Assert.Equal({"b.txt", "c.txt", "a.txt"}, Order)
     End Sub
 
     <Fact>
@@ -541,9 +564,14 @@ Public Class PointJobsTests
                         Find(Of Control)(F, "TrnRef").Text = "1"
                         Find(Of Control)(F, "TrnTar").Text = "9"
                         Find(Of Button)(F, "TrnPrc").PerformClick()
+                        PtPart(Of ToolStripButton)(F, "TbrMtx").PerformClick()
                         Find(Of Button)(F, "Accept").PerformClick()
-                    End Sub)
+                    End Sub, {"0,200"})
         Assert.Equal({"1 100,50,0 A", "2 110,50,1 B", "9 100,50,3 TARGET"}, PtAll())
+        ' Send To Mtext wrote the results: a header line and one line a point.
+        Dim Mtx As String = CivEntities().OfType(Of MText)().Single().Contents
+        Assert.StartsWith("Point^IOld North^I", Mtx)
+        Assert.Equal(3, Mtx.Split({"\P"}, StringSplitOptions.None).Length)
     End Sub
 
     <Fact>
@@ -655,6 +683,25 @@ Public Class PointJobsTests
                         PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
                     End Sub)
         Assert.Equal({"1 0,0,5 A", "2 1,0,16.25 BX"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtSprSelectsDuplicateLocationsAndANumberRange()
+        NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,0,0,7,C", "4,2,0,0,D")
+        Dim Dup As String() = Nothing, Rng As String() = Nothing
+        PtDialog(New PntEditSpread(),
+                    Sub(F)
+                        Dim Grd As DataGridView = Find(Of DataGridView)(F, "WrkGrd")
+                        Dim Picked As Func(Of String()) = Function() Grd.Rows.Cast(Of DataGridViewRow).Where(Function(R) R.Selected).Select(Function(R) CStr(R.Cells(0).Value)).OrderBy(Function(S) S).ToArray()
+                        Grd.ClearSelection()
+                        PtPart(Of ToolStripMenuItem)(F, "SelDup").PerformClick()
+                        Dup = Picked()
+                        Grd.ClearSelection()
+                        PtPart(Of ToolStripMenuItem)(F, "SelRng").PerformClick()
+                        Rng = Picked()
+                    End Sub, {"2", "3"})
+        Assert.Equal({"1", "3"}, Dup)
+        Assert.Equal({"2", "3"}, Rng)
     End Sub
 
     <Fact>

@@ -572,9 +572,11 @@ Public Class SurfaceJobsTests
         Dim OutFil As String = Path.Combine(SdScratch(), "cells.asc")
         SdShown(Sub() AcApp.ShowModalDialog(New SurGridRecon),
                 Sub(f)
+                    ' The cell size is typed once the points are chosen; leaving the boxes sets the counts.
+                    Find(Of Button)(f, "ObjSel").PerformClick()
                     Find(Of TextBox)(f, "CelWid").Text = "10"
                     Find(Of TextBox)(f, "CelHgt").Text = "10"
-                    Find(Of Button)(f, "ObjSel").PerformClick()
+                    f.ValidateChildren()
                     Find(Of TextBox)(f, "TarFil").Text = OutFil
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub, {"all"})
@@ -666,6 +668,7 @@ Public Class SurfaceJobsTests
     <Fact>
     Public Sub SurDatRep_ReportsFaceSlopesAndAreas()
         NewDrawing()
+        Dim Help As String = ""
         SdDrawPlaneFaces()
         SdShown(Sub() AcApp.ShowModalDialog(New SurDataReport),
                 Sub(f)
@@ -676,8 +679,10 @@ Public Class SurfaceJobsTests
                     SdItem(f, "ObjSel").PerformClick()
                     SdItem(f, "RepGen").PerformClick()
                     SdItem(f, "TbrMtx").PerformClick()
+                    Help = Capture(Sub() SdItem(f, "ShoHlp").PerformClick())
                     f.Close()
                 End Sub, {"all", "0,0"})
+        Assert.Contains("Help [SurDatRep]", Help)
         ' The plane rises 0.1 in x and 0.05 in y: every face slopes sqrt(0.0125) = 11.18 %.
         Dim Report As String = SdOfType(Of MText)().Single().Contents
         Assert.Contains("Maximum Slope:^I11.18", Report)
