@@ -33,6 +33,16 @@ Namespace CadHost
 
         <STAThread()>
         Public Function Main(args As String()) As Integer
+            ' The host is no managed program: the plug-in runs where there is no entry assembly, so
+            ' that My.Application.Info describes the plug-in (its DLL and folder), as in the host.
+            If Assembly.GetEntryAssembly() IsNot Nothing Then
+                Dim Domain As AppDomain = AppDomain.CreateDomain("CadHost", Nothing, AppDomain.CurrentDomain.SetupInformation)
+                Domain.SetData("args", args)
+                Domain.DoCallBack(Sub() AppDomain.CurrentDomain.SetData("exit", Main(CType(AppDomain.CurrentDomain.GetData("args"), String()))))
+                Dim ExitCode As Integer = CInt(Domain.GetData("exit"))
+                AppDomain.Unload(Domain)
+                Return ExitCode
+            End If
             If args.Length < 1 Then
                 Console.Error.WriteLine("usage: CadHost.exe <plug-in dll> [more plug-in dlls]")
                 Return 2

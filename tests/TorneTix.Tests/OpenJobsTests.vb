@@ -35,11 +35,12 @@ Public Class OpenJobsTests
     <Fact>
     Public Sub AppSetDiaOpensSettingsAndAcceptStoresThem()
         Dim Before As Boolean = CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", False))
-        Dim Title As String = ""
+        Dim Title As String = "", PntFol As String = ""
         Dim Output As String = ""
         Dim Shown As Type = ShownDialog(Sub() Output = Run("AppSetDia"),
                                         Sub(f)
                                             Title = f.Text
+                                            PntFol = CType(Find(Of PropertyGrid)(f, "PrpGrd").SelectedObject, MapSetClass).GenPntFolValue
                                             Find(Of CheckBox)(f, "DesReg").Checked = Not Before
                                             Find(Of Button)(f, "Accept").PerformClick()
                                         End Sub)
@@ -48,6 +49,8 @@ Public Class OpenJobsTests
             Assert.DoesNotContain("; error", Output)
             Assert.StartsWith("MapWorks ", Title)
             Assert.Contains("(Units: ", Title)
+            ' The point folder is the one shipped beside TorneTix.dll, as the host starts it.
+            Assert.Equal(Path.GetDirectoryName(GetType(AppStartup).Assembly.Location) & "\Data\Points", PntFol)
             Assert.Equal(Not Before, CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", Before)))
         Finally
             DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", "DesReg", Before)
@@ -56,10 +59,11 @@ Public Class OpenJobsTests
 
     <Fact>
     Public Sub AboutTorneTixShowsMachineKeyAndNoLicensedModule()
-        Dim Mac As String = "", Modules As Integer = -1, Checked As Integer = -1
+        Dim Mac As String = "", AsmNam As String = "", Modules As Integer = -1, Checked As Integer = -1
         Dim Shown As Type = ShownDialog(Sub() Run("AboutTorneTix"),
                                         Sub(f)
                                             Mac = Find(Of Label)(f, "PriMac").Text
+                                            AsmNam = Find(Of Label)(f, "AsmNam").Text
                                             Dim ModLst As CheckedListBox = Find(Of CheckedListBox)(f, "ModLst")
                                             Modules = ModLst.Items.Count
                                             Checked = ModLst.CheckedItems.Count
@@ -67,6 +71,7 @@ Public Class OpenJobsTests
                                         End Sub)
         Assert.Equal(GetType(AppAbout), Shown)
         Assert.Equal(GetMacAddress(), Mac)
+        Assert.Equal("TorneTix.dll", AsmNam)
         Assert.Equal(7, Modules)
         Assert.Equal(0, Checked)
     End Sub

@@ -6,42 +6,16 @@ Imports TorneTix
 ''' <summary>
 ''' A drawing holding survey points, set up as the program sets it up: the point symbol
 ''' (MapDefault.PntSymNam, MWPOINT) is loaded by Points.Add from the drawing of that name in the
-''' point folder setting (MapDefault.GenPntFol, by default Data\Points beside TorneTix.dll). The
-''' build does not place one there, so the fixture writes the same plain symbol (a circle with
-''' POINT, ELEV and DESC attributes) into a temp folder and points the setting there.
+''' point folder setting (MapDefault.GenPntFol, by default Data\Points beside TorneTix.dll, where
+''' the build ships it). Files the tests write go in a temp folder.
 ''' </summary>
 Friend Module PointDrawing
 
     Public ReadOnly PtFolder As String = Path.Combine(Path.GetTempPath(), "TorneTix_PointJobs")
 
-    Private Sub WriteSymbol()
-        Directory.CreateDirectory(PtFolder)
-        Dim SymFil As String = Path.Combine(PtFolder, MapDefault.PntSymNam & ".dwg")
-        If Not File.Exists(SymFil) Then
-            Using Dbs As New Database(True, True)
-                Using Trn As Transaction = Dbs.TransactionManager.StartTransaction()
-                    Dim Mdl As BlockTableRecord = CType(Trn.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Dbs), OpenMode.ForWrite), BlockTableRecord)
-                    Dim Cir As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
-                    Mdl.AppendEntity(Cir) : Trn.AddNewlyCreatedDBObject(Cir, True)
-                    Dim Row As Integer = 0
-                    For Each Tag As String In {"POINT", "ELEV", "DESC"}
-                        Dim Att As New AttributeDefinition(New Point3d(1, Row, 0), "", Tag, Tag, ObjectId.Null)
-                        Att.Height = 1
-                        Mdl.AppendEntity(Att) : Trn.AddNewlyCreatedDBObject(Att, True)
-                        Row -= 1
-                    Next
-                    Trn.Commit()
-                End Using
-                Dbs.SaveAs(SymFil, DwgVersion.Current)
-            End Using
-        End If
-        MapDefault.GenPntFol = PtFolder
-    End Sub
-
     ''' <summary>A new drawing with the points "name,x,y,z,desc" added through Points.Add.</summary>
     Public Sub NewWithPoints(ParamArray pnts As String())
         NewDrawing()
-        WriteSymbol()
         PtAddPoints("", pnts)
     End Sub
 
@@ -343,6 +317,8 @@ Public Class PointJobsTests
                                             Find(Of Button)(F, "Accept").PerformClick()
                                         End Sub)
         Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
+        ' Each point is an insert of the symbol shipped in Data\Points beside TorneTix.dll.
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(Run("LIST", "all"), " INSERT .*Name=""MWPOINT""").Count)
     End Sub
 
     <Fact>
