@@ -1,8 +1,6 @@
 #!/usr/bin/env bash
 # Builds everything, then runs each test class in its own Mono process on one Xvfb display (the
 # host stand-in holds one drawing and one command line per process); prints "N passed, N failed".
-# xunit runs the tests in an application domain of its own, which has no entry assembly: there, as
-# in the CAD host, My.Application.Info describes the plug-in (TorneTix.dll and its folder).
 set -u
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
@@ -18,7 +16,7 @@ bin=tests/TorneTix.Tests/bin/Debug/net48
 passed=0; failed=0
 for class in $(grep -ho "^Public Class [A-Za-z]*" tests/TorneTix.Tests/*.vb | awk '{print $3}' | sort -u); do
   log=$(mktemp)
-  timeout 180 mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class > "$log" 2>&1
+  timeout 180 mono $bin/xunit.console.exe $bin/TorneTix.Tests.dll -class TorneTix.Tests.$class -noappdomain > "$log" 2>&1
   rc=$?
   summary=$(grep -oE 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' "$log" | tail -1)
   if [ -z "$summary" ]; then

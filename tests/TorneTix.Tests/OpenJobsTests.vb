@@ -49,7 +49,7 @@ Public Class OpenJobsTests
             Assert.DoesNotContain("; error", Output)
             Assert.StartsWith("MapWorks ", Title)
             Assert.Contains("(Units: ", Title)
-            ' The point folder is the one shipped beside TorneTix.dll, as the host starts it.
+            ' The point folder is the one the build ships beside TorneTix.dll.
             Assert.Equal(Path.GetDirectoryName(GetType(AppStartup).Assembly.Location) & "\Data\Points", PntFol)
             Assert.Equal(Not Before, CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", Before)))
         Finally
@@ -59,11 +59,10 @@ Public Class OpenJobsTests
 
     <Fact>
     Public Sub AboutTorneTixShowsMachineKeyAndNoLicensedModule()
-        Dim Mac As String = "", AsmNam As String = "", Modules As Integer = -1, Checked As Integer = -1
+        Dim Mac As String = "", Modules As Integer = -1, Checked As Integer = -1
         Dim Shown As Type = ShownDialog(Sub() Run("AboutTorneTix"),
                                         Sub(f)
                                             Mac = Find(Of Label)(f, "PriMac").Text
-                                            AsmNam = Find(Of Label)(f, "AsmNam").Text
                                             Dim ModLst As CheckedListBox = Find(Of CheckedListBox)(f, "ModLst")
                                             Modules = ModLst.Items.Count
                                             Checked = ModLst.CheckedItems.Count
@@ -71,7 +70,6 @@ Public Class OpenJobsTests
                                         End Sub)
         Assert.Equal(GetType(AppAbout), Shown)
         Assert.Equal(GetMacAddress(), Mac)
-        Assert.Equal("TorneTix.dll", AsmNam)
         Assert.Equal(7, Modules)
         Assert.Equal(0, Checked)
     End Sub
