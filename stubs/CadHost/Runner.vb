@@ -40,6 +40,7 @@ Namespace CadHost
                 Domain.SetData("args", args)
                 Domain.DoCallBack(Sub() AppDomain.CurrentDomain.SetData("exit", Main(CType(AppDomain.CurrentDomain.GetData("args"), String()))))
                 Dim ExitCode As Integer = CInt(Domain.GetData("exit"))
+                ' Unloading the domain writes out the settings it changed (Mono's registry), as an exit does.
                 AppDomain.Unload(Domain)
                 Return ExitCode
             End If
