@@ -6,7 +6,11 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 if [ -z "${TORNETIX_TEST_DISPLAY:-}" ]; then
   dotnet build TorneTix.sln -nologo -v q || exit 1
-  TORNETIX_TEST_DISPLAY=1 exec xvfb-run -a bash tests/run.sh
+  # The tests keep their settings (Mono's registry) in a home of their own, made fresh for this
+  # run, so the user's settings stay as they were.
+  home=$(mktemp -d)
+  TORNETIX_TEST_DISPLAY=1 HOME="$home" xvfb-run -a bash tests/run.sh
+  rc=$?; rm -rf "$home"; exit $rc
 fi
 bin=tests/TorneTix.Tests/bin/Debug/net48
 passed=0; failed=0

@@ -35,11 +35,12 @@ Public Class OpenJobsTests
     <Fact>
     Public Sub AppSetDiaOpensSettingsAndAcceptStoresThem()
         Dim Before As Boolean = CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", False))
-        Dim Title As String = ""
+        Dim Title As String = "", PntFol As String = ""
         Dim Output As String = ""
         Dim Shown As Type = ShownDialog(Sub() Output = Run("AppSetDia"),
                                         Sub(f)
                                             Title = f.Text
+                                            PntFol = CType(Find(Of PropertyGrid)(f, "PrpGrd").SelectedObject, MapSetClass).GenPntFolValue
                                             Find(Of CheckBox)(f, "DesReg").Checked = Not Before
                                             Find(Of Button)(f, "Accept").PerformClick()
                                         End Sub)
@@ -48,6 +49,8 @@ Public Class OpenJobsTests
             Assert.DoesNotContain("; error", Output)
             Assert.StartsWith("MapWorks ", Title)
             Assert.Contains("(Units: ", Title)
+            ' The point folder is the one the build ships beside TorneTix.dll.
+            Assert.Equal(Path.GetDirectoryName(GetType(AppStartup).Assembly.Location) & "\Data\Points", PntFol)
             Assert.Equal(Not Before, CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", Before)))
         Finally
             DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", "DesReg", Before)
