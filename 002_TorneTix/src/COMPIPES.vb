@@ -310,19 +310,27 @@ Friend Module ComPipes
     Public Function PipesSelect(CurEdt As AcEd.Editor) As List(Of AcDb.ObjectId)
         Dim SelSet As New List(Of AcDb.ObjectId)()
         Dim oSelFils As New List(Of AcDb.TypedValue)()
-        ' The comma list matches either entity type.
-        oSelFils.Add(New AcDb.TypedValue(0, "AECC_PIPE,AECC_GRAPH_PROFILE_NETWORK_PART"))
+        ' The plug-in's pipes are mlines carrying DSMW_UPDATE xdata keyed as 2D pipes.
+        oSelFils.Add(New AcDb.TypedValue(0, "MLINE"))
+        oSelFils.Add(New AcDb.TypedValue(1001, "DSMW_UPDATE"))
         Dim oSelFilt As New AcEd.SelectionFilter(oSelFils.ToArray)
         Dim oSelRes As AcEd.PromptSelectionResult = ActEdt.GetSelection(oSelFilt)
         If oSelRes.Status = AcEd.PromptStatus.OK Then
             Using Trn As AcDb.Transaction = ActDbs.TransactionManager.StartTransaction
                 For Each ObjId As AcDb.ObjectId In oSelRes.Value.GetObjectIds
                     Dim DbObj As AcDb.Entity = ObjId.GetObject(AcDb.OpenMode.ForRead)
+                    If UpdateKey(DbObj) = Pip2Ds Then SelSet.Add(ObjId)
                 Next
                 Trn.Commit()
             End Using
         End If
         Return SelSet
+    End Function
+    'Returns the key of an object's DSMW_UPDATE xdata
+    Private Function UpdateKey(DbObj As AcDb.Entity) As String
+        Dim XtdBuf As AcDb.ResultBuffer = DbObj.GetXDataForApplication("DSMW_UPDATE")
+        If XtdBuf Is Nothing OrElse XtdBuf.AsArray.Length < 2 Then Return ""
+        Return CStr(XtdBuf.AsArray(1).Value)
     End Function
     'Adds 2D Structure graphics and Xdata to a structure network group
     ''' <summary> Adds a structure circle, a block reference to it and attaches extended data. </summary> <history> </history>
@@ -454,7 +462,19 @@ Friend Module ComPipes
     'Returns a list of structure objects
     Public Function StructuresSelect(CurEdt As AcEd.Editor) As List(Of AcDb.ObjectId)
         Dim SelSet As New List(Of AcDb.ObjectId)()
-
+        ' The plug-in's structures are inserts carrying DSMW_UPDATE xdata keyed as 2D structures.
+        Dim oSelFils As New List(Of AcDb.TypedValue)()
+        oSelFils.Add(New AcDb.TypedValue(0, "INSERT"))
+        oSelFils.Add(New AcDb.TypedValue(1001, "DSMW_UPDATE"))
+        Dim oSelRes As AcEd.PromptSelectionResult = ActEdt.GetSelection(New AcEd.SelectionFilter(oSelFils.ToArray))
+        If oSelRes.Status = AcEd.PromptStatus.OK Then
+            Using Trn As AcDb.Transaction = ActDbs.TransactionManager.StartTransaction
+                For Each ObjId As AcDb.ObjectId In oSelRes.Value.GetObjectIds
+                    If UpdateKey(ObjId.GetObject(AcDb.OpenMode.ForRead)) = Str2Ds Then SelSet.Add(ObjId)
+                Next
+                Trn.Commit()
+            End Using
+        End If
         Return SelSet
     End Function
     'Removes pipe 3d graphics for a list of pipes

@@ -88,6 +88,7 @@ Public Module PipCmdUtils
                         oMli = aPipes(iMli).GetObject(OpenMode.ForRead)
                         Beg3d = oMli.VertexAt(0)
                         End3d = oMli.VertexAt(1)
+                        allSegments.Add(New Segment(Beg3d, End3d))
                     Next
 
                     ' Only the first joined chain is used; any other chains from the join are
@@ -102,9 +103,19 @@ Public Module PipCmdUtils
                         For iMli = 0 To aPipes.Count - 1
                             oMli = aPipes(iMli).GetObject(OpenMode.ForRead)
                             ' Only vertices 0 and 1 are read, so each pipe is treated as a
-                            ' single straight leg with zero bulge.
-                            Beg3d = oMli.VertexAt(0)
-                            End3d = oMli.VertexAt(1)
+                            ' single straight leg with zero bulge. The elevations are the pipe's
+                            ' invert (as the 3D pipe of PipeAdd3D sits on it) moved to the chosen
+                            ' level of the pipe wall.
+                            Dim oPip As NetPipe = ComPipes.PipeGetInfo(oMli)
+                            Dim dLvl As Double = 0.0
+                            Select Case sPri
+                                Case "B" : dLvl = -oPip.PipThk
+                                Case "C" : dLvl = oPip.PipSiz - oPip.PipThk
+                                Case "O" : dLvl = 2 * (oPip.PipSiz - oPip.PipThk)
+                                Case "T" : dLvl = 2 * oPip.PipSiz - oPip.PipThk
+                            End Select
+                            Beg3d = SupExtPoint2d.To3D(oPip.BegPnt, oPip.BegElv + dLvl)
+                            End3d = SupExtPoint2d.To3D(oPip.EndPnt, oPip.EndElv + dLvl)
                             Dim mlnSeg As Segment = New Segment(Beg3d, End3d, 0.0)
                             Dim segPos As Integer = newSeg.Compare2d(mlnSeg)
                             If segPos = -1 Then
@@ -145,6 +156,9 @@ Public Module PipCmdUtils
                             End If
                         Next
                     Next
+
+                    'Draw the connected feature line
+                    If aVer.Count > 1 Then SupExtBlockRec.Add3dPolyline(ActSpc, Vertex3dList.Points(aVer))
                     acTrGen.Commit()
                 End Using
             End If
@@ -306,6 +320,9 @@ Public Module PipCmdUtils
                             If NewDia.Status = PromptStatus.OK Then
                                 For Each oRem As ObjectId In aRem
                                     RegPutValue("MapWorks", "PipSegPrp", "NewDia", NewDia.Value)
+                                    ' The pipe size is kept as the mline scale (PipeAdd2D).
+                                    Dim oMli As Mline = oRem.GetObject(OpenMode.ForWrite)
+                                    oMli.Scale = NewDia.Value
                                 Next
                             End If
                         Case "SLOPE"
@@ -336,6 +353,18 @@ Public Module PipCmdUtils
                                     Dim dSlp As Double = GenDouble.DivideBy(NewSlp.Value, 100)
 
                                     For Each oRem As ObjectId In aRem
+                                        ' The fixed end keeps its elevation and the other end
+                                        ' moves to the slope (rise over plan length).
+                                        Dim oMli As Mline = oRem.GetObject(OpenMode.ForWrite)
+                                        Dim oPip As NetPipe = ComPipes.PipeGetInfo(oMli)
+                                        Dim dLen As Double = oPip.BegPnt.GetDistanceTo(oPip.EndPnt)
+                                        Dim ExtDat As Dictionary(Of String, String) = SupExtEntity.GetExtended(oMli, "DSMW_XDATA")
+                                        If SlpFix.StringResult = "Begin" Then
+                                            ExtDat("ENDELV") = (oPip.BegElv + dSlp * dLen).ToString
+                                        Else
+                                            ExtDat("BEGELV") = (oPip.EndElv - dSlp * dLen).ToString
+                                        End If
+                                        SupExtEntity.SetExtended(oMli, ExtDat, "DSMW_XDATA")
                                     Next
                                 End If
                             End If
@@ -371,7 +400,46 @@ Public Module StrCmdUtils
             Dim UseMth As PromptResult = ActEdt.GetKeywords(K)
 
             If UseMth.Status = PromptStatus.OK Then
+                RegPutValue("MapWorks", "PipStrRen", "UseMth", UseMth.StringResult)
+
+                'Station orders the structures along a picked line, Picked keeps the pick order
+                Dim oAli As ObjectId = ObjectId.Null
+                If UseMth.StringResult = "Station" Then
+                    Dim E As New PromptEntityOptions(vbCrLf & "DS> Select Alignment: ")
+                    E.SetRejectMessage(vbLf & "DS> Selection Error !")
+                    E.AddAllowedClass(GetType(Curve), False)
+                    Dim oEnt As PromptEntityResult = ActEdt.GetEntity(E)
+                    If oEnt.Status <> PromptStatus.OK Then Exit Sub
+                    oAli = oEnt.ObjectId
+                End If
+
+                'Names are the prefix and a number counting up from the start
+                Dim P As New PromptStringOptions(vbCrLf & "DS> Prefix: ")
+                P.DefaultValue = RegGetValue("MapWorks", "PipStrRen", "StrPre", "MH")
+                Dim StrPre As PromptResult = ActEdt.GetString(P)
+                If StrPre.Status <> PromptStatus.OK Then Exit Sub
+                Dim N As New PromptIntegerOptions(vbCrLf & "DS> Starting Number: ")
+                N.DefaultValue = RegGetValue("MapWorks", "PipStrRen", "StrBeg", 1)
+                Dim StrBeg As PromptIntegerResult = ActEdt.GetInteger(N)
+                If StrBeg.Status <> PromptStatus.OK Then Exit Sub
+                RegPutValue("MapWorks", "PipStrRen", "StrPre", StrPre.StringResult)
+                RegPutValue("MapWorks", "PipStrRen", "StrBeg", StrBeg.Value)
+
                 Using acTrGen As Transaction = ActDbs.TransactionManager.StartTransaction
+                    If Not oAli.IsNull Then
+                        Dim oCrv As Curve = oAli.GetObject(OpenMode.ForRead)
+                        aStr = aStr.OrderBy(Function(o) oCrv.GetDistAtPoint(oCrv.GetClosestPointTo(CType(o.GetObject(OpenMode.ForRead), BlockReference).Position, False))).ToList
+                    End If
+                    Dim iNum As Integer = StrBeg.Value
+                    For Each oStr As ObjectId In aStr
+                        Dim oBlk As BlockReference = oStr.GetObject(OpenMode.ForWrite)
+                        Dim sNam As String = StrPre.StringResult & iNum.ToString
+                        SupExtBlockRef.SetAttributes(oBlk, New Dictionary(Of String, String) From {{"NAME", sNam}})
+                        Dim ExtDat As Dictionary(Of String, String) = SupExtEntity.GetExtended(oBlk, "DSMW_XDATA")
+                        ExtDat("NAME") = sNam
+                        SupExtEntity.SetExtended(oBlk, ExtDat, "DSMW_XDATA")
+                        iNum += 1
+                    Next
                     acTrGen.Commit()
                 End Using
             End If

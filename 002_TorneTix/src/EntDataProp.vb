@@ -14,6 +14,41 @@ Public Class EntDataProp
   Private ObjKey As String = "EntDatPrp"
 #End Region
 
+#Region "Properties"
+  ''' <summary>
+  ''' The value of a listed object property as text.
+  ''' </summary>
+  Private Function PropertyGet(ByVal Enty As Entity, ByVal PrpNam As String) As String
+    Select Case PrpNam
+      Case "Color" : Return Enty.ColorIndex.ToString
+      Case "Elevation" : Return SupExtEntity.GetElevation(Enty).ToString
+      Case "EndPointZ" : Return CType(Enty, Curve).EndPoint.Z.ToString
+      Case "Length2D" : Return SupExtCurve.Length2D(Enty).ToString
+      Case "Length3D" : Return SupExtCurve.Length3D(Enty).ToString
+      Case "NodeZ" : Return CType(Enty, DBPoint).Position.Z.ToString
+      Case "StartPointZ" : Return CType(Enty, Curve).StartPoint.Z.ToString
+      Case Else : Return CStr(CallByName(Enty, PrpNam, CallType.Get))
+    End Select
+  End Function
+
+  ''' <summary>
+  ''' Sets a listed object property from text; False for the lengths, which are only read.
+  ''' </summary>
+  Private Function PropertySet(ByVal Enty As Entity, ByVal PrpNam As String, ByVal PrpVal As String) As Boolean
+    Select Case PrpNam
+      Case "Color" : Enty.ColorIndex = CInt(DotNetSupp.GenStrings.ToDouble(PrpVal))
+      Case "Layer", "Linetype" : CallByName(Enty, PrpNam, CallType.Let, PrpVal)
+      Case "Elevation" : SupExtEntity.SetElevation(Enty, DotNetSupp.GenStrings.ToDouble(PrpVal))
+      Case "EndPointZ" : CallByName(Enty, "EndPoint", CallType.Let, SupExtPoint3d.Flattened(CType(Enty, Curve).EndPoint, DotNetSupp.GenStrings.ToDouble(PrpVal)))
+      Case "Length2D", "Length3D" : Return False
+      Case "NodeZ" : CType(Enty, DBPoint).Position = SupExtPoint3d.Flattened(CType(Enty, DBPoint).Position, DotNetSupp.GenStrings.ToDouble(PrpVal))
+      Case "StartPointZ" : CallByName(Enty, "StartPoint", CallType.Let, SupExtPoint3d.Flattened(CType(Enty, Curve).StartPoint, DotNetSupp.GenStrings.ToDouble(PrpVal)))
+      Case Else : CallByName(Enty, PrpNam, CallType.Let, DotNetSupp.GenStrings.ToDouble(PrpVal))
+    End Select
+    Return True
+  End Function
+#End Region
+
 #Region "Events"
   Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
     ' At least one mapping row is needed. With an empty grid the dialog stays open.
@@ -26,6 +61,24 @@ Public Class EntDataProp
         SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Processing:", OidLst.Count)
         For Each Oid As ObjectId In OidLst
           Dim Enty As Entity = Oid.GetObject(OpenMode.ForWrite)
+          Dim DatDic As Dictionary(Of String, String) = EntityData.GetDataDict(Oid, TblNam.Text)
+
+          For Each GrdRow As DataGridViewRow In WrkGrd.Rows
+            Dim FldNam As String = CStr(GrdRow.Cells("DatFld").Value)
+            Dim PrpNam As String = CStr(GrdRow.Cells("ObjPrp").Value)
+            If String.IsNullOrEmpty(FldNam) OrElse String.IsNullOrEmpty(PrpNam) Then Continue For
+            ' An object without the property (a line has no radius) is left as it is.
+            Try
+              If DatPrp.Checked Then
+                If DatDic.ContainsKey(FldNam) AndAlso PropertySet(Enty, PrpNam, DatDic(FldNam)) Then Dirty = True
+              Else
+                DatDic(FldNam) = PropertyGet(Enty, PrpNam)
+                Dirty = True
+              End If
+            Catch ex As System.Exception
+            End Try
+          Next
+          If PrpDat.Checked AndAlso Dirty Then EntityData.SetDataDict(Oid, TblNam.Text, DatDic)
 
           SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
         Next

@@ -116,6 +116,71 @@ Partial Module FigCmdUtils
 
     Call SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt(), "")
 
+    Dim peo As New PromptEntityOptions(vbLf & "DS> Select Figure:")
+    Call peo.SetRejectMessage(vbLf & "DS> Selection Error !")
+    Call peo.AddAllowedClass(GetType(Polyline), True)
+    Call peo.AddAllowedClass(GetType(Polyline2d), True)
+    Call peo.AddAllowedClass(GetType(Polyline3d), True)
+    Dim per As PromptEntityResult = SupExtEditor.ActEdt().GetEntity(peo)
+
+    If per.Status = PromptStatus.OK Then
+
+      ' mark the vertices, a pointer at the first one shows the direction of the figure
+      Using oTrx As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
+
+        Dim pts As List(Of Point3d) = Vertex3dList.Points(GenFigures.GetData(per.ObjectId.GetObject(OpenMode.ForRead)))
+
+        Call SupExtEditor.DrawPointer(SupExtEditor.ActEdt(), pts(0), SupExtMath.Azimuth(pts(0), pts(1)), 8)
+
+        For i As Integer = 1 To pts.Count - 1
+          Call SupExtEditor.DrawDot(SupExtEditor.ActEdt(), pts(i), 8)
+        Next
+
+        Call oTrx.Commit()
+
+      End Using 'oTrx
+
+      ' each pick removes the vertex nearest it, until Enter or cancel
+      Do
+
+        Dim ppo As New PromptPointOptions(vbCrLf & "DS> Vertex to Delete: ")
+        ppo.AllowNone = True
+        Dim ppr As PromptPointResult = SupExtEditor.ActEdt().GetPoint(ppo)
+
+        If ppr.Status <> PromptStatus.OK Then Exit Do
+
+        Using oTrx As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
+
+          Dim eEnt As Entity = per.ObjectId.GetObject(OpenMode.ForWrite)
+          Dim vrts As List(Of Vertex3d) = GenFigures.GetData(eEnt)
+
+          ' a figure keeps at least two vertices
+          If vrts.Count > 2 Then
+
+            Dim iIdx As Integer = 0
+            Dim pPik As Point3d = SupExtPoint3d.Flattened(ppr.Value, 0.0)
+
+            For i As Integer = 1 To vrts.Count - 1
+              If SupExtPoint3d.Flattened(vrts(i).Point, 0.0).DistanceTo(pPik) < SupExtPoint3d.Flattened(vrts(iIdx).Point, 0.0).DistanceTo(pPik) Then iIdx = i
+            Next
+
+            Call vrts.RemoveAt(iIdx)
+
+            Call GenFigures.SetData(eEnt, vrts)
+
+          End If
+
+          Call oTrx.Commit()
+
+        End Using 'oTrx
+
+      Loop
+
+      ' Removes the pointer and dots drawn when the figure was selected.
+      Call SupExtEditor.DrawClear(SupExtEditor.ActEdt())
+
+    End If 'per
+
   End Sub
 
   Public Sub VertexDensify()

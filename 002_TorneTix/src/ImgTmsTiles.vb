@@ -23,7 +23,7 @@ Partial Public Class ImgTmsTiles
 
     Dim MsgCol As Brush = Brushes.Black
 
-    Dim ObjKey As String
+    Dim ObjKey As String = "ImgTmsTil"
 
     Public Sub New()
         InitializeComponent()

@@ -16,7 +16,7 @@ Public Class ParShapeWrite
     '
     '  Module level declarations
     '
-    Private ObjKey As String
+    Private ObjKey As String = "ParShpWrt"
     Private OvrExt As Extents3d
     ''' <summary>
     ''' DatDic is filled in Shown and read in Accept, one entry per parcel name.

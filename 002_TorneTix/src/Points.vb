@@ -824,8 +824,11 @@ End Function
             End If
         Next
 
-        ' GIVE VALUE...
+        ' GIVE VALUE, NO LOWER THAN THE NUMBER SET IN THE DRAWING...
         GetNext = CInt(InsCnt + 1)
+        Using NxtBuf As ResultBuffer = SupExtDatabase.XRecordGet(SupExtDatabase.ActDbs, "MapWorks", "PntNext")
+            If NxtBuf IsNot Nothing Then GetNext = Math.Max(GetNext, CInt(NxtBuf.AsArray()(0).Value))
+        End Using
     End Function
 
     Public Function GetNumbers() As List(Of Integer)
@@ -1265,7 +1268,9 @@ End Function
     End Sub
 
     Public Sub SetNext(ByVal SetVal As Integer)
-
+        Using NxtBuf As New ResultBuffer(New TypedValue(1071, SetVal))
+            SupExtDatabase.XRecordSet(SupExtDatabase.ActDbs, "MapWorks", "PntNext", NxtBuf)
+        End Using
     End Sub
 
     Public Sub SetElevation(ByRef SvyPnt As SurveyPoint, ByVal NewElv As Double)

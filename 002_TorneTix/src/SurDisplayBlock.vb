@@ -1,5 +1,6 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports DotNetSupp.GenForms
 Imports DotNetSupp.GenRegistry
 
@@ -17,12 +18,66 @@ Public Class SurDisplayBlock
         Dim Bte As BlockTable = Adb.BlockTableId.GetObject(OpenMode.ForWrite)
         Dim Ent As BlockTableRecord = Trn.GetObject(Bte(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
+        ' Each ticked layer is emptied first where asked; a blank layer name is the current layer.
+        For Each EmpTog As CheckBox In New CheckBox() {PntEmp, FacEmp, BdrEmp, MinEmp, MajEmp}
+          Dim EmpLay As TextBox = CType(OptLyo.GetControlFromPosition(2, OptLyo.GetRow(EmpTog)), TextBox)
+          If EmpTog.Checked AndAlso EmpLay.Text <> "" Then SupExtDatabase.LayerEmpty(Adb, EmpLay.Text)
+        Next
+
+        For Each SurNam As String In SurLst.SelectedItems
+          Surfaces.Activate(SurNam)
+          Dim SurPts As List(Of Point3d) = Surfaces.GetPoints(SurNam)
+          If PntTog.Checked Then
+            For Each SurPnt As Point3d In SurPts
+              AddOnLayer(Trn, Ent, New DBPoint(SurPnt), PntLay.Text)
+            Next
+          End If
+          If FacTog.Checked Then
+            For Each SurTri As Triangle In Surfaces.GetTriangles(SurNam)
+              AddOnLayer(Trn, Ent, New Face(SurTri.PointA, SurTri.PointB, SurTri.PointC, True, True, True, True), FacLay.Text)
+            Next
+          End If
+          If BdrTog.Checked Then
+            Dim BdrPts As List(Of Point3d) = Surfaces.OuterBorder(Surfaces.GetObjectId(SurNam))
+            If BdrPts.Count > 1 Then AddOnLayer(Trn, Ent, New Polyline3d(Poly3dType.SimplePoly, SupExtPntCollection.ToCollection(BdrPts), True), BdrLay.Text)
+          End If
+          If (MinTog.Checked OrElse MajTog.Checked) AndAlso SurPts.Count > 0 Then
+            ' Contours at every drawing interval between the lowest and highest point; every fifth
+            ' is major, as the surfaces draw theirs.
+            Dim ConInt As Double = MapDefault.SurDrwInt
+            Dim MinElv As Double = SurPts.Min(Function(p) p.Z), MaxElv As Double = SurPts.Max(Function(p) p.Z)
+            For LvlIdx As Long = CLng(Math.Ceiling(MinElv / ConInt)) To CLng(Math.Floor(MaxElv / ConInt))
+              Dim IsMaj As Boolean = (LvlIdx Mod 5 = 0)
+              If Not If(IsMaj, MajTog.Checked, MinTog.Checked) Then Continue For
+              For Each ConPts As List(Of Point3d) In Surfaces.Contours(SurNam, LvlIdx * ConInt)
+                If ConPts.Count < 2 Then Continue For
+                Dim ConPln As New Polyline
+                For PntIdx As Integer = 0 To ConPts.Count - 1
+                  ConPln.AddVertexAt(PntIdx, SupExtPoint3d.To2D(ConPts(PntIdx)), 0, 0, 0)
+                Next
+                ConPln.Elevation = LvlIdx * ConInt
+                AddOnLayer(Trn, Ent, ConPln, If(IsMaj, MajLay.Text, MinLay.Text))
+              Next
+            Next
+          End If
+        Next
+
         Trn.Commit()
       End Using
       Me.Close()
     Else
       MsgBox("No Surface Selected", MsgBoxStyle.Exclamation, Text)
     End If
+  End Sub
+
+  ''' <summary>
+  ''' Adds an entity to model space on the named layer (the current one when blank).
+  ''' </summary>
+  Private Sub AddOnLayer(ByVal Trn As Transaction, ByVal ModSpc As BlockTableRecord, ByVal NewEnt As Entity, ByVal LayNam As String)
+    NewEnt.SetDatabaseDefaults()
+    NewEnt.LayerId = SupExtDatabase.LayerAdd(ModSpc.Database, LayNam, -1)
+    ModSpc.AppendEntity(NewEnt)
+    Trn.AddNewlyCreatedDBObject(NewEnt, True)
   End Sub
 
   Private Sub Cancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Cancel.Click
@@ -48,6 +103,11 @@ Public Class SurDisplayBlock
     ' Restores the width saved on closing; the designer width is the default when no value is
     ' stored.
     SplCon.SplitterDistance = RegGetValue("MapWorks", ObjKey, "SplCon", SplCon.Panel1.Width)
+    Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+      SurLst.Items.AddRange(SupExtDictionary.KeyArray(Surfaces.GetNameDict()))
+      Trn.Commit()
+    End Using
+    If SurLst.Items.Count > 0 Then SurLst.SelectedIndex = 0
     ' Lets the form see Escape before the focused control, so KeyDown can close the dialog from
     ' any field.
     Me.KeyPreview = True

@@ -40,7 +40,7 @@ Public Class SurLidarEdit
   Private CurDic As New Dictionary(Of Integer, LidarPoint)
   Private OidDic As New Dictionary(Of ObjectId, Integer)
   Private IntDic As New Dictionary(Of Integer, ObjectId)
-  Private ObjKey As String
+  Private ObjKey As String = "SurLidEdt"
 #End Region
 
 #Region " Cobox Processing "

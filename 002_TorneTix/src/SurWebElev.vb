@@ -25,7 +25,7 @@ Public Class SurWebElev
     ''' <summary>
     ''' Registry section key for saved settings, and the help topic key.
     ''' </summary>
-    Private ObjKey As String
+    Private ObjKey As String = "SurWebElv"
 
 #End Region
 

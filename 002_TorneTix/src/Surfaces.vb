@@ -635,6 +635,8 @@ Public Module Surfaces
                 ' are skipped.
                 If ExtContains(CloudSupport.CldImportFilters, Path.GetExtension(FilNam)) Then
                     Using Cld As New CloudFile
+                        ' Every class is kept, as the other readers keep every point.
+                        Cld.ClassLimits = Enumerable.Range(0, 256).Select(Function(ClsIdx) CByte(ClsIdx)).ToList
                         Cld.Import(FilNam, False)
                         QuickCollect.AddRange(Cld.Points)
                     End Using
