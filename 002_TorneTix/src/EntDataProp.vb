@@ -37,7 +37,8 @@ Public Class EntDataProp
   Private Function PropertySet(ByVal Enty As Entity, ByVal PrpNam As String, ByVal PrpVal As String) As Boolean
     Select Case PrpNam
       Case "Color" : Enty.ColorIndex = CInt(DotNetSupp.GenStrings.ToDouble(PrpVal))
-      Case "Layer", "Linetype" : CallByName(Enty, PrpNam, CallType.Let, PrpVal)
+      Case "Layer" : Enty.LayerId = SupExtDatabase.LayerAdd(Enty.Database, PrpVal, -1)
+      Case "Linetype" : Enty.LinetypeId = SupExtDatabase.LtypeAdd(Enty.Database, PrpVal)
       Case "Elevation" : SupExtEntity.SetElevation(Enty, DotNetSupp.GenStrings.ToDouble(PrpVal))
       Case "EndPointZ" : CallByName(Enty, "EndPoint", CallType.Let, SupExtPoint3d.Flattened(CType(Enty, Curve).EndPoint, DotNetSupp.GenStrings.ToDouble(PrpVal)))
       Case "Length2D", "Length3D" : Return False

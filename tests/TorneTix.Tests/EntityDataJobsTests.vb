@@ -108,4 +108,25 @@ Public Class EntityDataJobsTests
         Assert.Contains("DS> 1 Qualifying Objects Found.", Behind(Sub() EntDataCmds.Highlight(), "Absent", "all"))
     End Sub
 
+
+    ' The EntDatPrp dialog run on the object with one grid row (field, property), either way.
+    Private Sub Exchange(hnd As String, field As String, prop As String, toProps As Boolean)
+        PtDialog(New EntDataProp,
+                 Sub(f)
+                     PtPart(Of ToolStripButton)(f, "SelObj").PerformClick()
+                     Find(Of DataGridView)(f, "WrkGrd").Rows.Add(field, prop)
+                     Find(Of RadioButton)(f, If(toProps, "DatPrp", "PrpDat")).Checked = True
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub, {hnd})
+    End Sub
+
+    <Fact>
+    Public Sub EntDatPrpCopiesFieldsToPropertiesAndPropertiesToFields()
+        NewDrawing()
+        Dim Hnd As String = WithData("LAY=ROADS;LEN=0", 0, 0, 30, 40)
+        Exchange(Hnd, "LAY", "Layer", True)
+        Exchange(Hnd, "LEN", "Length2D", False)
+        Assert.Equal("ROADS", CivByHandle(Hnd).Layer)
+        Assert.Equal("LAY=ROADS;LEN=50", DataOf(CivByHandle(Hnd)))
+    End Sub
 End Class

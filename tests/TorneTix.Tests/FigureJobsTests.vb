@@ -527,6 +527,14 @@ Public Class FigureJobsTests
         Assert.All(Parts, Sub(p) Near(200, p.Area, 0.000001))
     End Sub
 
+
+    <Fact>
+    Public Sub VertexDeleteRemovesTheVertexNearestEachPick()
+        NewDrawing()
+        Dim H As String = Pline3d(False, 0, 0, 1, 10, 0, 2, 20, 0, 3, 30, 0, 4)
+        Behind(Job("FigCmdUtils.VertexDelete"), H, "11,1", "29,-1", "")
+        Assert.Equal({New Point3d(0, 0, 1), New Point3d(20, 0, 3)}, Rounded(ByHandle(H)))
+    End Sub
 End Class
 
 ''' <summary>The arc rules the figure and curve jobs rest on (TorneTix.ExtCircularArc).</summary>

@@ -257,4 +257,25 @@ Public Class OpenJobsTests
         Assert.Contains("DS> No Updateable Objects Found !!!", Run("UpdSelLnk"))
     End Sub
 
+
+    <Fact>
+    Public Sub DsmwMakeTinBuildsASurfaceFromALasFileOfEveryClass()
+        NewDrawing()
+        Dim LasFil As String = Path.Combine(Path.GetTempPath(), "ttx_open_grid.las")
+        Behind(Sub()
+                   Using Wrt As New LidarWriter With {.CommandEcho = False}
+                       For X As Integer = 0 To 20 Step 10
+                           For Y As Integer = 0 To 20 Step 10
+                               Wrt.SetPoint(X, Y, 100 + 0.1 * X + 0.2 * Y)
+                               Wrt.SetClass(If(X = 10, 6, 2))
+                               Wrt.AddPoint()
+                           Next
+                       Next
+                       Assert.True(Wrt.SaveAs(LasFil))
+                   End Using
+               End Sub)
+        Assert.EndsWith("T", Run("(dsmw_maketin '(""" & LasFil & """) ""TTXLAS"" '(-5 -5) '(25 25))").Trim())
+        Assert.True(Surfaces.Activate("TTXLAS"))
+        Assert.Equal(8, Surfaces.GetTriangles("TTXLAS").Count)
+    End Sub
 End Class

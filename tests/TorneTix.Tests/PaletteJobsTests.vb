@@ -320,4 +320,51 @@ Public Class PaletteJobsTests
         Assert.Equal({"1 0,0,0 EX", "2 10,0,0 FENCE", "3 10,10,0 FENCE"}, PtAll())
     End Sub
 
+
+    ' Two pipes in a chain, MH1 (1000,2000) to MH2 (1000,2100) to MH3 (1100,2100), imported as PipNetImp imports them.
+    Private Shared Sub ImportChain()
+        NewDrawing()
+        Dim Fil As String = PrjKit.TempPath("chain.xml")
+        File.WriteAllText(Fil, "<LandXML><PipeNetworks><PipeNetwork name=""SAN""><Structs>" &
+            "<Struct name=""MH1"" elevRim=""100"" elevSump=""94""><Center>2000 1000</Center><CircStruct diameter=""4""/><Invert elev=""95"" flowDir=""Out"" refPipe=""P1""/></Struct>" &
+            "<Struct name=""MH2"" elevRim=""99"" elevSump=""93""><Center>2100 1000</Center><CircStruct diameter=""4""/><Invert elev=""94.5"" flowDir=""In"" refPipe=""P1""/><Invert elev=""94.2"" flowDir=""Out"" refPipe=""P2""/></Struct>" &
+            "<Struct name=""MH3"" elevRim=""98"" elevSump=""92""><Center>2100 1100</Center><CircStruct diameter=""4""/><Invert elev=""93.8"" flowDir=""In"" refPipe=""P2""/></Struct>" &
+            "</Structs><Pipes><Pipe name=""P1"" refStart=""MH1"" refEnd=""MH2""><CircPipe diameter=""0.5""/></Pipe>" &
+            "<Pipe name=""P2"" refStart=""MH2"" refEnd=""MH3""><CircPipe diameter=""0.5""/></Pipe></Pipes></PipeNetwork></PipeNetworks></LandXML>")
+        CivDialogs(Sub() Capture(PrjKit.Job("NetCmdUtils.Import")), Sub(f) CivAnswerFile(f, Fil))
+    End Sub
+
+    <Fact>
+    Public Sub PipConFeaDrawsTheChainOfPipesAtTheirInverts()
+        ImportChain()
+        PrjKit.KeepSettings("PipConFea", {"PriOpt"}, {"Invert"}, Sub() Behind(AddressOf PipCmdUtils.Connect, "all", "Invert"))
+        Dim Pts As List(Of Point3d) = Vertices(CivEntities().OfType(Of Polyline3d)().Single())
+        Assert.Equal({93.8, 94.2, 94.5, 95.0}, Pts.Select(Function(p) Math.Round(p.Z, 6)).OrderBy(Function(z) z))
+        Assert.Equal({New Point2d(1000, 2000), New Point2d(1100, 2100)}, {Pts.First(), Pts.Last()}.Select(Function(p) New Point2d(Math.Round(p.X, 3), Math.Round(p.Y, 3))).OrderBy(Function(p) p.X))
+    End Sub
+
+    <Fact>
+    Public Sub PipSegPrpSetsTheDiameterAndTheSlopeFromTheFixedEnd()
+        ImportChain()
+        PrjKit.KeepSettings("PipSegPrp", {"PriOpt", "NewDia", "NewSlp", "SlpFix"}, {"Diameter", "12", "1", "Begin"},
+            Sub()
+                Behind(AddressOf PipCmdUtils.SegmentProps, "all", "Diameter", "0.8")
+                Behind(AddressOf PipCmdUtils.SegmentProps, "all", "Slope", "2", "End")
+            End Sub)
+        Dim Pip As List(Of Mline) = CivEntities().OfType(Of Mline)().ToList()
+        Assert.All(Pip, Sub(m) Assert.Equal(0.8, m.Scale))
+        ' End fixed: the begin is 2% of the 100 long pipe below the end.
+        Assert.Equal({"92.5", "91.8"}, Pip.Select(Function(m) SupExtEntity.GetExtended(m)("BEGELV")))
+    End Sub
+
+    <Fact>
+    Public Sub PipStrRenNumbersTheStructuresByStationAlongTheLine()
+        ImportChain()
+        Dim Ali As String = PtEntity(New Line(New Point3d(1100, 2100, 0), New Point3d(1000, 2000, 0)))
+        PrjKit.KeepSettings("PipStrRen", {"UseMth", "StrPre", "StrBeg"}, {"Station", "MH", "1"},
+            Sub() Behind(AddressOf StrCmdUtils.Rename, "all", "Station", Ali, "SS", "10"))
+        Dim Str As List(Of BlockReference) = CivEntities().OfType(Of BlockReference)().ToList()
+        Assert.Equal({"SS12", "SS11", "SS10"}, Str.Select(Function(b) SupExtEntity.GetExtended(b)("NAME")))
+        Assert.Equal({"SS12", "SS11", "SS10"}, Str.Select(Function(b) CivTrans(Function() SupExtBlockRef.GetAttributes(b)("NAME"))))
+    End Sub
 End Class

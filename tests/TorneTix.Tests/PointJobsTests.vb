@@ -775,4 +775,13 @@ Public Class PointJobsTests
         Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, Rows)
     End Sub
 
+
+    <Fact>
+    Public Sub PntSetNxtKeepsTheSetNumberUntilThePointsPassIt()
+        NewWithPoints("1,0,0,0,A", "2,10,0,0,B", "3,20,0,0,C", "4,30,0,0,D")
+        Behind(Sub() PntCmdUtils.SetNext(), "25")
+        Assert.Contains("Next Point Number: 25", Behind(Sub() PntCmdUtils.Status()))
+        PtAddPoints("", "40,40,0,0,E")
+        Assert.Contains("Next Point Number: 41", Behind(Sub() PntCmdUtils.Status()))
+    End Sub
 End Class

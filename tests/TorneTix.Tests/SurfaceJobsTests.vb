@@ -761,4 +761,28 @@ Public Class SurfaceJobsTests
         Assert.Equal(SdPlane(3, 38), Back.ElevationAt(New Point3d(3, 38, 0)), 4)
     End Sub
 
+
+    <Fact>
+    Public Sub SurDisBlk_DrawsTheTickedPartsOnTheirLayersAfterEmptyingThem()
+        SdPlaneTin("Ground")
+        Dim Stale As New DBPoint(New Point3d(500, 500, 0))
+        Behind(Sub() Stale.LayerId = SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "SPOTS", -1))
+        SdAdd(Stale)
+        PtDialog(New SurDisplayBlock,
+                 Sub(f)
+                     Find(Of CheckBox)(f, "PntTog").Checked = True
+                     Find(Of TextBox)(f, "PntLay").Text = "SPOTS"
+                     Find(Of CheckBox)(f, "PntEmp").Checked = True
+                     Find(Of CheckBox)(f, "BdrTog").Checked = True
+                     Find(Of CheckBox)(f, "MajTog").Checked = True
+                     Find(Of TextBox)(f, "MajLay").Text = "MAJOR"
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        Dim Ents As List(Of Entity) = SdEntities()
+        Dim Order As Func(Of Point3d, Double) = Function(p) p.X * 1000 + p.Y
+        Assert.Equal(SdPlanePoints().OrderBy(Order), Ents.OfType(Of DBPoint)().Where(Function(p) p.Layer = "SPOTS").Select(Function(p) p.Position).OrderBy(Order))
+        Assert.True(Ents.OfType(Of Polyline3d)().Single().Closed)
+        ' The plane rises from 100 to 106: the major contour (every fifth of the 1 interval) is 105.
+        Assert.Equal({105.0}, Ents.OfType(Of Polyline)().Where(Function(p) p.Layer = "MAJOR").Select(Function(p) p.Elevation).Distinct())
+    End Sub
 End Class
