@@ -19,9 +19,9 @@ Public Class SurDisplayBlock
         Dim Ent As BlockTableRecord = Trn.GetObject(Bte(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
         ' Each ticked layer is emptied first where asked; a blank layer name is the current layer.
-        For Each EmpTog As CheckBox In New CheckBox() {PntEmp, FacEmp, BdrEmp, MinEmp, MajEmp}
-          Dim EmpLay As TextBox = CType(OptLyo.GetControlFromPosition(2, OptLyo.GetRow(EmpTog)), TextBox)
-          If EmpTog.Checked AndAlso EmpLay.Text <> "" Then SupExtDatabase.LayerEmpty(Adb, EmpLay.Text)
+        Dim EmpLay As New Dictionary(Of CheckBox, TextBox) From {{PntEmp, PntLay}, {FacEmp, FacLay}, {BdrEmp, BdrLay}, {MinEmp, MinLay}, {MajEmp, MajLay}}
+        For Each EmpPar As KeyValuePair(Of CheckBox, TextBox) In EmpLay
+          If EmpPar.Key.Checked AndAlso EmpPar.Value.Text <> "" Then SupExtDatabase.LayerEmpty(Adb, EmpPar.Value.Text)
         Next
 
         For Each SurNam As String In SurLst.SelectedItems
