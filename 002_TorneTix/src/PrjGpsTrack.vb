@@ -65,7 +65,7 @@ Public Class PrjGpsTrack
 
         Dim I As Integer, CurStr As String
         For Each CurStr In IO.Ports.SerialPort.GetPortNames
-            ComLst.Items.Add(CurStr.Substring(0, 4))
+            ComLst.Items.Add(CurStr.Substring(0))
         Next
 
         BauRat.Text = RegGetValue("MapWorks", ObjKey, "BauRat", "4800")

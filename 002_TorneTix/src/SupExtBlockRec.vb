@@ -352,14 +352,13 @@ Public Module SupExtBlockRec
 
 #Region "Block definitions"
 
-    ''' <summary>Erases the record's entities, but for those in KepIds (all of them when it is Nothing).</summary>
-    Public Sub EmptyContents(ByVal BlkRec As BlockTableRecord, Optional ByVal KepIds As IEnumerable(Of ObjectId) = Nothing)
-        Dim KepSet As New HashSet(Of ObjectId)
-        If KepIds IsNot Nothing Then KepSet.UnionWith(KepIds)
+    ''' <summary>Erases the record's entities of the types named in EntTyps (e.g. "DBText"; all of them when it is Nothing).</summary>
+    Public Sub EmptyContents(ByVal BlkRec As BlockTableRecord, Optional ByVal EntTyps As IEnumerable(Of String) = Nothing)
         Dim Trn As Transaction = BlkRec.Database.TransactionManager.TopTransaction
         For Each EntOid As ObjectId In BlkRec.Cast(Of ObjectId).ToList
-            If KepSet.Contains(EntOid) OrElse EntOid.IsErased Then Continue For
-            Trn.GetObject(EntOid, OpenMode.ForWrite).Erase()
+            If EntOid.IsErased Then Continue For
+            Dim EntObj As DBObject = Trn.GetObject(EntOid, OpenMode.ForWrite)
+            If EntTyps Is Nothing OrElse EntTyps.Contains(EntObj.GetType.Name) Then EntObj.Erase()
         Next
     End Sub
 

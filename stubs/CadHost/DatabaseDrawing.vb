@@ -617,6 +617,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                     BringRecord(SrcDb.TextStyleTableSlot, TextStyleTableSlot, Name)
                     C.SetTextStyleOf(New ObjectId(DirectCast(TextStyleTableSlot.Obj, SymbolTable).Find(Name)))
                 End If
+                If src.HasFields Then
+                    Dim Fd As New Field(DirectCast(src.FieldSlot.Obj, Field).GetFieldCode(), True)
+                    Hook(Fd)
+                    C.FieldSlot = Fd.Slot
+                End If
                 Dim Br As BlockReference = TryCast(C, BlockReference)
                 If Br IsNot Nothing AndAlso Br.BlockSlot IsNot Nothing Then
                     Br.BlockSlot = CopyBlock(DirectCast(Br.BlockSlot.Obj, BlockTableRecord)).Slot
@@ -675,6 +680,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             For Each S As IdSlot In Model.Live()
                 Blk.AppendEntity(CopyEntity(DirectCast(S.Obj, Entity)))
             Next
+            Blk.DynamicNames = Model.DynamicNames.ToList()
             Return Blk.ObjectId
         End Function
 

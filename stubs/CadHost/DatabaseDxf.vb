@@ -1153,6 +1153,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                             K += 1
                         End While
                         X.Data = Rb
+                    Case "FIELD"
+                        ' a field of the object its owner handle (330) names; its code in 2, the rest of a long one in 3
+                        Dim Fd As New Field(Val(Rec, 2, "") & String.Concat(Rec.Where(Function(p) p.Code = 3).Select(Function(p) p.Value)), True)
+                        Db.Hook(Fd)
+                        Dim Own As DBObject = Nothing
+                        If _byHandle.TryGetValue(Val(Rec, 330, ""), Own) Then Own.FieldSlot = Fd.Slot : Fd.OwnerSlot = Own.Slot
+                    Case "BLOCKROTATIONPARAMETER", "BLOCKLINEARPARAMETER", "BLOCKPOINTPARAMETER"
+                        ' a dynamic property the drawing declares, by its name (305), for when it is inserted as a block; a point gives X and Y
+                        Dim Nm As String = Val(Rec, 305, "")
+                        Dim Model As BlockTableRecord = DirectCast(Db.ModelSpaceId.Slot.Obj, BlockTableRecord)
+                        If Rec(0).Value = "BLOCKPOINTPARAMETER" Then Model.DynamicNames.AddRange({Nm & " X", Nm & " Y"}) Else Model.DynamicNames.Add(Nm)
                     Case "GROUP"
                         Dim G As New Group(Val(Rec, 300, ""), Int(Rec, 71, 1) <> 0)
                         Db.Hook(G)

@@ -1021,14 +1021,32 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public ReadOnly Property IsDynamicBlock As Boolean
             Get
-                Return False
+                Return BlockSlot IsNot Nothing AndAlso BlockSlot.Obj IsNot Nothing AndAlso DirectCast(BlockSlot.Obj, BlockTableRecord).IsDynamicBlock
             End Get
         End Property
+        Private _dynamic As DynamicBlockReferencePropertyCollection
+        ''' <summary>The block's dynamic properties, kept with this insert (each starts at 0).</summary>
         Public ReadOnly Property DynamicBlockReferencePropertyCollection As DynamicBlockReferencePropertyCollection
             Get
-                Return New DynamicBlockReferencePropertyCollection()
+                If _dynamic Is Nothing Then
+                    _dynamic = New DynamicBlockReferencePropertyCollection()
+                    If IsDynamicBlock Then _dynamic.AddRange(DirectCast(BlockSlot.Obj, BlockTableRecord).DynamicNames.Select(Function(n) New DynamicBlockReferenceProperty(Me, n)))
+                End If
+                Return _dynamic
             End Get
         End Property
+        ''' <summary>A property set gives the insert its own anonymous copy of the block, as the host does.</summary>
+        Friend Sub OwnBlock()
+            Dim Blk As BlockTableRecord = DirectCast(BlockSlot.Obj, BlockTableRecord)
+            If Blk.IsAnonymous OrElse Slot Is Nothing Then Return
+            Dim Copy As New BlockTableRecord() With {.Name = "*U", .Origin = Blk.Origin, .DynamicNames = Blk.DynamicNames}
+            DirectCast(Slot.Db.BlockTableSlot.Obj, BlockTable).Add(Copy)
+            For Each S As IdSlot In Blk.Live()
+                Copy.AppendEntity(DirectCast(S.Obj.Clone(), Entity))
+            Next
+            Touch()
+            BlockSlot = Copy.Slot
+        End Sub
         Public Overridable ReadOnly Property Name As String
             Get
                 Return If(BlockSlot Is Nothing OrElse BlockSlot.Obj Is Nothing, "", DirectCast(BlockSlot.Obj, BlockTableRecord).Name)
@@ -1142,8 +1160,22 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     Public Class DynamicBlockReferenceProperty
+        Private ReadOnly _owner As BlockReference
+        Private _value As Object = 0.0
+        Friend Sub New(owner As BlockReference, name As String)
+            _owner = owner
+            PropertyName = name
+        End Sub
         Public Property PropertyName As String = ""
         Public Property Value As Object
+            Get
+                Return _value
+            End Get
+            Set(value As Object)
+                _owner.OwnBlock()
+                _value = value
+            End Set
+        End Property
         Public Property [ReadOnly] As Boolean
         Public Property Description As String = ""
     End Class
@@ -1239,6 +1271,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             FieldLength = attDef.FieldLength
             Position = attDef.Position
             AlignmentPoint = attDef.AlignmentPoint
+            If attDef.HasFields Then
+                ' the definition's field goes with the attribute (in the definition's drawing)
+                Dim Fd As New Field(DirectCast(attDef.FieldSlot.Obj, Field).GetFieldCode(), True)
+                attDef.Database.Hook(Fd)
+                FieldSlot = Fd.Slot
+            End If
             TransformBy(blockTransform)
         End Sub
         Public Sub SetAttributeFromBlock(blockTransform As Matrix3d)

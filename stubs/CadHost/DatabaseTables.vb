@@ -167,9 +167,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return PathName.Length > 0
             End Get
         End Property
+        ''' <summary>The dynamic properties the block declares (read from its drawing file).</summary>
+        Friend DynamicNames As New List(Of String)
         Public ReadOnly Property IsDynamicBlock As Boolean
             Get
-                Return False
+                Return DynamicNames.Count > 0
             End Get
         End Property
         Public Property LayoutId As ObjectId

@@ -68,7 +68,11 @@ Namespace Autodesk.AutoCAD.EditorInput
             End Set
         End Property
 
+        ''' <summary>The temporary vectors drawn since the last regen (start, end, colour), as a screen shows them.</summary>
+        Public ReadOnly Property DrawnVectors As New List(Of Tuple(Of Point3d, Point3d, Integer))
+
         Public Sub Regen()
+            DrawnVectors.Clear()
         End Sub
 
         ''' <summary>Shows "Command:" again after output from outside a command.</summary>
@@ -93,8 +97,9 @@ Namespace Autodesk.AutoCAD.EditorInput
             System.Windows.Forms.Application.DoEvents()
         End Sub
 
-        ''' <summary>Draws a temporary vector on screen: nothing to draw here.</summary>
+        ''' <summary>Draws a temporary vector on screen: kept until the next regen.</summary>
         Public Sub DrawVector(from As Point3d, [to] As Point3d, color As Integer, drawHighlighted As Boolean)
+            DrawnVectors.Add(Tuple.Create(from, [to], color))
         End Sub
 
         Public Sub TurnForcedPickOn()

@@ -134,6 +134,22 @@ End Module
 Public Class FigureJobsTests
 
     <Fact>
+    Public Sub MarkDrawsMarkersAtTheCentroidsAndTheElevationCrossings()
+        NewDrawing()
+        Pline(True, 0, 0, 10, 0, 10, 10, 0, 10)
+        Dim Edt As Autodesk.AutoCAD.EditorInput.Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
+        ' Plus signs: each marker is two strokes crossing at its point.
+        Dim Marks As Func(Of Point3d()) = Function() Edt.DrawnVectors.Select(Function(v) New Point3d(Math.Round((v.Item1.X + v.Item2.X) / 2, 6), Math.Round((v.Item1.Y + v.Item2.Y) / 2, 6), Math.Round(v.Item1.Z, 6))).Distinct().ToArray()
+        Behind(Job("FigCmdUtils.Mark"), "all", "Type", "Point", "10")
+        Behind(Job("FigCmdUtils.Mark"), "all", "Centroids")
+        Assert.Equal({New Point3d(5, 5, 0)}, Marks())
+        ' A new run clears the last markers; a flat figure has no crossing.
+        Pline3d(False, 0, 0, 100, 10, 0, 110, 20, 0, 100)
+        Behind(Job("FigCmdUtils.Mark"), "all", "Elevation", "105")
+        Assert.Equal({New Point3d(5, 0, 105), New Point3d(15, 0, 105)}, Marks())
+    End Sub
+
+    <Fact>
     Public Sub AreaSlideMovesTheSideToMeetTheTargetArea()
         NewDrawing()
         Dim H As String = Pline(True, 0, 0, 100, 0, 100, 100, 0, 100)

@@ -118,6 +118,26 @@ Public Class SupportDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub LabCrvOneLabelsThePickedArcThroughTheDynamicBlock()
+        NewDrawing()
+        CivAdd(New Arc(Point3d.Origin, 10, 0, Math.PI / 2))
+        Behind(AddressOf MapLabels.CrvLabOne, "8.6602540,5")
+        Dim Lab As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
+        ' The insert keeps the chord it was given and its own copy of the block shows the curve.
+        CivNear(14.1421, CDbl(SupExtBlockRef.GetProperties(Lab)("Distance")))
+        Dim Parts As New DBObjectCollection()
+        Lab.Explode(Parts)
+        Assert.Equal("", String.Concat(Parts.OfType(Of DBText)().Select(Function(t) t.TextString)))
+    End Sub
+
+    <Fact>
+    Public Sub LabCrdPntShowsTheInsertedPointsCoordinates()
+        NewDrawing()
+        Behind(AddressOf MapLabels.CoordBlock, "1234.5,678.25", "")
+        Assert.Equal({"EASTING=1234.500", "NORTHING=678.250"}, CivAttributes(Inserts("LabCrdBlk").Single()))
+    End Sub
+
+    <Fact>
     Public Sub PntInqTblListsTheGroupsPointsInTheStandardTemplate()
         NewWithPoints()
         PtAddPoints("TOPO", "1,100,200,10,EP", "2,110,205,11,CL")
