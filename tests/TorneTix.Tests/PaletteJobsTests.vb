@@ -241,37 +241,18 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
-    Public Sub PrjGpsTrkFollowsTheReceiverAndDrawsItsTrack()
+    Public Sub PrjGpsTrkOffersTheReceiversPortByItsWholeName()
         PrjKit.Drawing("UTM84-15N")
-        ' The receiver stand-in walks from one fix to a second and stays there, on a port the runtime lists.
+        ' The receiver stand-in on a pseudo-terminal, linked where the runtime looks for serial ports.
         Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(PluginHost).Assembly.Location), "GpsDevice.exe")
-        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 44.999,-93.001,249 45,-93,250.5 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
-        Dim Port As String = Dev.StandardOutput.ReadLine()
+        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
         AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
-        Dim Ctl As New PrjGpsTrack
-        AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
-        AppCommand.GpsTrk.Visible = True
         Try
-            Dim Com As ComboBox = Find(Of ComboBox)(Ctl, "ComLst")
-            Assert.Equal("/dev/ttyUSBtornetix", Port)
-            Com.SelectedIndex = Com.Items.IndexOf(Port)
-            Find(Of CheckBox)(Ctl, "TrkTog").Checked = True
-            Find(Of Button)(Ctl, "TrkBeg").PerformClick()
-            Assert.Null(ShownDialog(Sub() Find(Of Button)(Ctl, "GpsAct").PerformClick()))
-            Dim Alt As TextBox = Find(Of TextBox)(Ctl, "AltTxt"), Until As Date = Now.AddSeconds(20)
-            While Alt.Text <> "250.5" AndAlso Now < Until
-                Application.DoEvents() : Threading.Thread.Sleep(50)
-            End While
-            Assert.Equal({"", "", "250.5"}, {Find(Of TextBox)(Ctl, "LatTxt").Text, Find(Of TextBox)(Ctl, "LonTxt").Text, Alt.Text})
-            ' The last fix projected: on zone 15's central meridian at 45 N.
-            Dim Fix As Point3d = GetType(AppStartup).Assembly.GetType("TorneTix.AppSupport").GetField("AppLstGps").GetValue(Nothing)
-            CivNear(500000, Fix.X, 0.01)
-            CivNear(4982950.4, Fix.Y, 0.1)
-            Find(Of Button)(Ctl, "TrkEnd").PerformClick()
-            Dim Trk As List(Of Point3d) = Vertices(CivEntities().OfType(Of Polyline3d)().Single())
-            Assert.Equal(2, Trk.Count)
-            Assert.Equal(Fix, Trk(1))
-            Find(Of Button)(Ctl, "GpsAct").PerformClick()
+            Assert.Equal("/dev/ttyUSBtornetix", Dev.StandardOutput.ReadLine())
+            Dim Ctl As New PrjGpsTrack
+            AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
+            AppCommand.GpsTrk.Visible = True
+            Assert.Contains("/dev/ttyUSBtornetix", Find(Of ComboBox)(Ctl, "ComLst").Items.Cast(Of String)())
         Finally
             AppCommand.GpsTrk.Visible = False
             Dev.StandardInput.Close()

@@ -127,7 +127,7 @@ Public Class SupportDataJobsTests
         CivNear(14.1421, CDbl(SupExtBlockRef.GetProperties(Lab)("Distance")))
         Dim Parts As New DBObjectCollection()
         Lab.Explode(Parts)
-        Assert.Equal("", String.Concat(Parts.OfType(Of DBText)().Select(Function(t) t.TextString)))
+        Assert.Equal("R=10.00L=15.71D=90°00'00""", String.Concat(Parts.OfType(Of DBText)().Select(Function(t) t.TextString)))
     End Sub
 
     <Fact>
