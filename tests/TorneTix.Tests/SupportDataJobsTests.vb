@@ -125,9 +125,22 @@ Public Class SupportDataJobsTests
         Dim Lab As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
         ' The insert keeps the chord it was given and its own copy of the block shows the curve.
         CivNear(14.1421, CDbl(SupExtBlockRef.GetProperties(Lab)("Distance")))
+        Assert.Equal("R=10.00L=15.71D=90°00'00""", CurveText(Lab))
+    End Sub
+
+    ' The text a curve label shows: one DBText a character, around the curve.
+    Private Shared Function CurveText(lab As BlockReference) As String
         Dim Parts As New DBObjectCollection()
-        Lab.Explode(Parts)
-        Assert.Equal("R=10.00L=15.71D=90°00'00""", String.Concat(Parts.OfType(Of DBText)().Select(Function(t) t.TextString)))
+        lab.Explode(Parts)
+        Return String.Concat(Parts.OfType(Of DBText)().Select(Function(t) t.TextString))
+    End Function
+
+    <Fact>
+    Public Sub LabCrvPikLabelsEachPickedCurveWithItsOwnText()
+        NewDrawing()
+        ' Two quarter circles about the origin, each picked start, end, then on the curve.
+        Behind(AddressOf MapLabels.CrvLabPik, "10,0", "0,10", "7.0710678,7.0710678", "20,0", "0,20", "14.1421356,14.1421356")
+        Assert.Equal({"R=10.00L=15.71D=90°00'00""", "R=20.00L=31.42D=90°00'00"""}, CivEntities().OfType(Of BlockReference)().Select(AddressOf CurveText))
     End Sub
 
     <Fact>
