@@ -285,6 +285,26 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGpsTrkOffersTheReceiversPortByItsWholeName()
+        PrjKit.Drawing("UTM84-15N")
+        ' The receiver stand-in on a pseudo-terminal, linked where the runtime looks for serial ports.
+        Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(PluginHost).Assembly.Location), "GpsDevice.exe")
+        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+        AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
+        Try
+            Assert.Equal("/dev/ttyUSBtornetix", Dev.StandardOutput.ReadLine())
+            Dim Ctl As New PrjGpsTrack
+            AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
+            AppCommand.GpsTrk.Visible = True
+            Assert.Contains("/dev/ttyUSBtornetix", Find(Of ComboBox)(Ctl, "ComLst").Items.Cast(Of String)())
+        Finally
+            AppCommand.GpsTrk.Visible = False
+            Dev.StandardInput.Close()
+            Dev.WaitForExit(5000)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ImgThmRevRefreshListsAPhotoAddedToTheFolder()
         NewDrawing()
         Dim Dir As String = Path.Combine(PrjKit.Folder, "thumbs")
