@@ -284,6 +284,22 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub PipNetCnvTurnsAPolylineIntoPipesBuriedUnderTheOnlySurface()
+        SurDwg.SdPlaneTin("Ground")
+        Dim Pln As String = CivPline(False, 0, 0, 40, 0, 40, 40)
+        PrjKit.KeepSettings("NetCnvObj", {"DepDef", "SizDef", "DelSrc"}, {"3.00", "4.00", "False"},
+            Sub() PtDialog(New NetConvGeom,
+                           Sub(f)
+                               Assert.Equal("Ground", Find(Of ListBox)(f, "SurLst").Text)
+                               f.SelObj.PerformClick()
+                               f.Accept.PerformClick()
+                           End Sub, {Pln}))
+        ' The plane is 100 + 0.1x + 0.05y; each pipe lies 3 ft and half its 4 in size below the start vertex.
+        Dim Pip As List(Of Dictionary(Of String, String)) = CivEntities().OfType(Of Mline)().Select(Function(m) SupExtEntity.GetExtended(m)).ToList()
+        Assert.Equal({"96.833", "100.833"}, Pip.Select(Function(d) CDbl(d("BEGELV")).ToString("0.000")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub PipDrwSolDrawsSolidsForTheCylinderStructuresAndPipes()
         ImportPipes()
         CivTrans(Function()
