@@ -106,7 +106,7 @@ Partial Class SurShapeRead
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
+        Me.OutFrm.AutoSize = False
         Me.OutFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.SetColumnSpan(Me.OutFrm, 2)
         Me.OutFrm.Controls.Add(Me.OutLyo)
@@ -119,7 +119,7 @@ Partial Class SurShapeRead
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.FrmLyo.SetColumnSpan(Me.PrmFrm, 2)
         Me.PrmFrm.Controls.Add(Me.ShpLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill

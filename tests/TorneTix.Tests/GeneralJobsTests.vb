@@ -286,14 +286,7 @@ Public Class GeneralJobsTests
         PrjKit.Drawing("")
         Dim Recs As String() = SurDwg.SdPlanePoints().Select(Function(p) p.X & " " & p.Y & " 0|ELEV=" & p.Z).ToArray()
         Dim Fil As String = GjShape("spots.shp", ShapeType.Point, {"ELEV"}, Recs)
-        Dim Dlg As New SurShapeRead
-        ' Mono sizes the auto-sized option groups as tall as they are wide, which leaves the field
-        ' list 4 pixels high, and its ListBox then cannot select; they get their designed height.
-        For Each G As String In {"PrmFrm", "OutFrm"}
-            Find(Of GroupBox)(Dlg, G).AutoSize = False
-            Find(Of GroupBox)(Dlg, G).Height = 75
-        Next
-        GjShapeDialog(Dlg, Fil, Sub(f) Find(Of TextBox)(f, "SurNam").Text = "Spots")
+        GjShapeDialog(New SurShapeRead, Fil, Sub(f) Find(Of TextBox)(f, "SurNam").Text = "Spots")
         Dim Tin As TinSurface = SurDwg.SdStoredTin("Spots")
         Assert.Equal(25, Tin.Points.Count)
         Assert.Equal(SurDwg.SdPlane(13, 27), Tin.ElevationAt(New Point3d(13, 27, 0)), 6)
