@@ -560,9 +560,9 @@ Partial Class PntAddObjects
         'PntAddObjects
         '
         Me.AcceptButton = Me.Accept
-        Me.AutoSize = True
+        Me.AutoSize = False
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(152, 79)
+        Me.ClientSize = New System.Drawing.Size(201, 433)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

@@ -324,8 +324,6 @@ Public Class PaletteJobsTests
         PrjKit.KeepSettings("PntAddObj", {"PtsAlo", "PrcVtx", "PtsInt", "PntDes"}, {"True", "True", "False", ""},
             Sub() PtDialog(New PntAddObjects,
                            Sub(f)
-                               ' Mono's auto-size layout grows this form on each show until its paint fails.
-                               f.AutoSize = False
                                Find(Of CheckBox)(f, "PtsAlo").Checked = True
                                Find(Of RadioButton)(f, "PrcVtx").Checked = True
                                Find(Of CheckBox)(f, "PtsInt").Checked = False
