@@ -236,7 +236,8 @@ Namespace DotNetSupp
             Rtb.Clear()
             If String.IsNullOrEmpty(Html) Then Exit Sub
             Dim Src As String = Html.Replace(vbCr, "").Replace(vbLf, "")
-            Dim Bold As Integer = 0, Ital As Integer = 0, Undr As Integer = 0
+            ' The text of a page's head (its title), styles and scripts is not shown.
+            Dim Bold As Integer = 0, Ital As Integer = 0, Undr As Integer = 0, Hide As Integer = 0
             Dim BasFnt As Font = Rtb.Font
             For Each M As Match In Regex.Matches(Src, "<(/?)([a-zA-Z0-9]+)[^>]*>|[^<]+")
                 If M.Value.StartsWith("<") Then
@@ -248,8 +249,9 @@ Namespace DotNetSupp
                         Case "u" : Undr = Math.Max(0, Undr + Inc)
                         Case "br" : Rtb.AppendText(vbLf)
                         Case "p", "div" : If Cls Then Rtb.AppendText(vbLf)
+                        Case "head", "title", "style", "script" : Hide = Math.Max(0, Hide + Inc)
                     End Select
-                Else
+                ElseIf Hide = 0 Then
                     Dim Txt As String = WebUtility.HtmlDecode(M.Value)
                     Dim Sty As FontStyle = FontStyle.Regular
                     If Bold > 0 Then Sty = Sty Or FontStyle.Bold

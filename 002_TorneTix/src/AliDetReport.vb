@@ -453,12 +453,14 @@ Public Class AliDetReport
 
         SrcRep.Append("</body></html>")
         DocNam = SrcRep.ToString
+        ' Kept for the copy and export buttons, which send the report out.
+        SupExtWebBrowser.ReportKeep(WebWin, DocNam)
 
         WebWin.SuspendLayout()
         WebWin.DocumentText = SrcRep.ToString
-        ' Pumps messages until the browser has finished loading the new document, so later copy,
-        ' save or export calls see the finished report.
-        Do While WebWin.IsBusy : GenSystem.DoEvents() : Loop
+        ' Pumps messages until the browser has finished loading the new document. A browser with
+        ' no document (Mono's, which has no engine) never finishes; .NET's is not busy then.
+        Do While WebWin.IsBusy AndAlso WebWin.Document IsNot Nothing : GenSystem.DoEvents() : Loop
         WebWin.ResumeLayout()
         GenSystem.DoEvents()
 

@@ -544,10 +544,11 @@ Public Class FigDetReport
 
             '../Show the Results - stop the Background writer
             WebWin.SuspendLayout()
+            SupExtWebBrowser.ReportKeep(WebWin, HtmlTxt.ToString)
             WebWin.DocumentText = HtmlTxt.ToString
-            ' Messages are pumped until the new document finishes loading. Saving, copying and
-            ' exports then read the current report.
-            While WebWin.IsBusy
+            ' Messages are pumped until the new document finishes loading. A browser with no
+            ' document (Mono's, which has no engine) never finishes; .NET's is not busy then.
+            While WebWin.IsBusy AndAlso WebWin.Document IsNot Nothing
                 DotNetSupp.GenSystem.DoEvents()
             End While
             WebWin.ResumeLayout()

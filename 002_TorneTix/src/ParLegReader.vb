@@ -187,12 +187,18 @@ Partial Public Class ParLegReader
                         Using brwBro As New WebBrowser
                             brwBro.Navigate(fleFil)
 
-                            ' Pumps messages until the browser control stops loading the page.
-                            Do While brwBro.IsBusy = True
+                            ' Pumps messages until the browser control stops loading the page. A
+                            ' browser with no document (Mono's, which has no engine) loads nothing:
+                            ' the page is then read from its file, as ParLegWriter reads one.
+                            Do While brwBro.IsBusy = True AndAlso brwBro.Document IsNot Nothing
                                 DoEvents()
                             Loop
 
-                            DesRaw.Rtf = RichText(brwBro)
+                            If brwBro.Document IsNot Nothing Then
+                                DesRaw.Rtf = RichText(brwBro)
+                            Else
+                                SetHtml(DesRaw, File.ReadAllText(fleFil))
+                            End If
                         End Using
                     Case ".RTF"
                         If FileInUse(fleFil) = False Then

@@ -232,11 +232,13 @@ Public Class PrjAltList
                     HtmStr.Write(StrBld.ToString)
                     HtmStr.Close()
                 End Using
-                ' Navigate returns before the page has loaded. Pumping messages until IsBusy
-                ' clears lets the save, copy and send buttons act on the new report.
+                ' Navigate returns before the page has loaded, so messages are pumped until IsBusy
+                ' clears. A browser with no document (Mono's, which has no engine) never finishes;
+                ' .NET's is not busy then. The copy and send buttons read the report kept here.
+                SupExtWebBrowser.ReportKeep(WebWin, StrBld.ToString)
                 WebWin.SuspendLayout()
                 WebWin.Navigate(WebNam)
-                While WebWin.IsBusy
+                While WebWin.IsBusy AndAlso WebWin.Document IsNot Nothing
                     GenSystem.DoEvents()
                 End While
                 WebWin.ResumeLayout()

@@ -2,6 +2,7 @@ Imports System.Globalization
 Imports System.Net
 Imports System.Runtime.CompilerServices
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -29,6 +30,8 @@ Public NotInheritable Class SupExtWebBrowser
         Public Table As DataTable
         Public Footer As IDictionary(Of String, String)
         Public Html As String = ""
+        '   a page the dialog built itself: its rows as lines, in the page's order
+        Public Lines As List(Of String)
     End Class
 
     Private Shared ReadOnly ShnRep As New ConditionalWeakTable(Of WebBrowser, ReportParts)
@@ -154,11 +157,48 @@ Public NotInheritable Class SupExtWebBrowser
         WebWin.DocumentText = HtmStr.ToString
     End Sub
 
+    ''' <summary>
+    ''' Keeps a report page that the dialog built itself, for sending it out: its title, and its
+    ''' rows (each table row, its cells separated by tabs, and each line of text between the
+    ''' tables); the first row of header cells names the columns of its table.
+    ''' </summary>
+    Public Shared Sub ReportKeep(ByVal WebWin As WebBrowser, ByVal HtmStr As String)
+        Dim RegOpt As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Singleline
+        Dim RepPrt As New ReportParts With {.Html = HtmStr, .Lines = New List(Of String), .Table = New DataTable}
+        RepPrt.Title = WebUtility.HtmlDecode(Regex.Match(HtmStr, "<title>(.*?)</title>", RegOpt).Groups(1).Value).Trim
+        Dim BdyStr As String = Regex.Replace(HtmStr, "<title>.*?</title>|[\r\n]", " ", RegOpt)
+        BdyStr = Regex.Replace(BdyStr, "<th\b", ControlChars.VerticalTab & "$0", RegOpt)
+        BdyStr = Regex.Replace(BdyStr, "</t[dh]\s*>", ControlChars.Tab, RegOpt)
+        BdyStr = Regex.Replace(BdyStr, "</?(tr|table)\b[^>]*>|<(br|hr)\b[^>]*>", ControlChars.Lf, RegOpt)
+        BdyStr = WebUtility.HtmlDecode(Regex.Replace(BdyStr, "<[^>]*>", "")).Replace(ChrW(160), " ")
+        Dim HasHdr As Boolean = False
+        For Each RowStr As String In BdyStr.Split(ControlChars.Lf)
+            Dim IsHdr As Boolean = RowStr.Contains(ControlChars.VerticalTab)
+            Dim CelLst As String() = RowStr.Replace(ControlChars.VerticalTab, "").TrimEnd().Split(ControlChars.Tab).Select(Function(C) C.Trim).ToArray
+            If CelLst.All(Function(C) C.Length = 0) Then Continue For
+            RepPrt.Lines.Add(String.Join(ControlChars.Tab, CelLst))
+            Do While RepPrt.Table.Columns.Count < CelLst.Length
+                RepPrt.Table.Columns.Add("C" & RepPrt.Table.Columns.Count.ToString).Caption = " "
+            Loop
+            If IsHdr AndAlso Not HasHdr Then
+                For ColInd As Integer = 0 To CelLst.Length - 1
+                    RepPrt.Table.Columns(ColInd).Caption = CelLst(ColInd)
+                Next
+                HasHdr = True
+            Else
+                RepPrt.Table.Rows.Add(CelLst)
+            End If
+        Next
+        ShnRep.Remove(WebWin)
+        ShnRep.Add(WebWin, RepPrt)
+    End Sub
+
     '   the report shown in the browser as lines of text, table cells separated by tabs
     Private Shared Function ReportLines(ByVal WebWin As WebBrowser) As List(Of String)
         Dim RetLst As New List(Of String)
         Dim RepPrt As ReportParts = Nothing
         If Not ShnRep.TryGetValue(WebWin, RepPrt) Then Return RetLst
+        If RepPrt.Lines IsNot Nothing Then Return New List(Of String)({RepPrt.Title}.Concat(RepPrt.Lines))
         Dim NumDec As Integer = ReportDecimals(WebWin)
         Dim UseCom As Boolean = ReportCommas(WebWin)
         RetLst.Add(RepPrt.Title)

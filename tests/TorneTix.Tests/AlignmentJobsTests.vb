@@ -194,6 +194,23 @@ Public Class AlignmentJobsTests
     End Sub
 
     <Fact>
+    Public Sub AliDetRepCopiesTheCoursesAndLengthOfTheAlignment()
+        NewDrawing()
+        CivAlign("CL", 1000, 0, 0, 100, 0, 100, 50)
+        Dim Rep As String = ""
+        PtDialog(New AliDetReport,
+                 Sub(f)
+                     CivItem(f, "TbrCpy").PerformClick()
+                     Rep = Clipboard.GetText()
+                 End Sub)
+        ' Each vertex row (station, northing, easting) is followed by the course to the next.
+        Dim Lin As String() = Rep.Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal({"11+00.00" & vbTab & "0.00" & vbTab & "100.00", vbTab & vbTab & vbTab & "N 0°00'00"" E" & vbTab & "50.00", "11+50.00" & vbTab & "50.00" & vbTab & "100.00"}, Lin.SkipWhile(Function(l) Not l.StartsWith("11+00.00")).Take(3))
+        Assert.Contains(vbTab & vbTab & vbTab & "N 90°00'00"" E" & vbTab & "100.00", Lin)
+        Assert.Contains("Total Distance:" & vbTab & "150.00", Lin)
+    End Sub
+
+    <Fact>
     Public Sub AliMakPolAddsAPolylineForEachAlignment()
         Dim Ali As String = EastLine()
         Dim Out As String = Behind(Sub() CivJob("AliCmdUtils", "CreatePolys"), Ali)

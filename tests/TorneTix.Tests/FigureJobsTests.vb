@@ -420,6 +420,24 @@ Public Class FigureJobsTests
     End Sub
 
     <Fact>
+    Public Sub DetailReportCopiesTheCoursesAreaAndClosureOfAFigure()
+        NewDrawing()
+        Dim Fig As String = Pline(True, 0, 0, 30, 0, 30, 40)
+        Dim Rep As String = ""
+        PtDialog(NewForm("FigDetReport"),
+                 Sub(f)
+                     Tool(f, "FigSel").PerformClick()
+                     Tool(f, "TbrCpy").PerformClick()
+                     Rep = System.Windows.Forms.Clipboard.GetText()
+                 End Sub, {Fig})
+        ' The closing course's bearing is rounded to the second, which leaves a closure error under 0.001.
+        Dim Lin As String() = Rep.Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal({"Bearing" & vbTab & "Distance", "N 90°00'00"" E" & vbTab & "30.000", "N 0°00'00"" E" & vbTab & "40.000", "S 36°52'12"" W" & vbTab & "50.000",
+                      "Vertices:" & vbTab & "4", "Area:" & vbTab & "600.000", "Perimeter:" & vbTab & "120.000"}, Lin.Skip(4).Take(7))
+        Assert.Equal({"Closure Error:" & vbTab & "0.000", "Closure Ratio:" & vbTab & "1/1000000+"}, Lin.Skip(12))
+    End Sub
+
+    <Fact>
     Public Sub SummaryReportListsEachFiguresLengthsAndElevations()
         NewDrawing()
         Pline3d(False, 0, 0, 10, 30, 40, 20)
