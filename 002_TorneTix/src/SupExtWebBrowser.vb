@@ -160,7 +160,8 @@ Public NotInheritable Class SupExtWebBrowser
     ''' <summary>
     ''' Keeps a report page that the dialog built itself, for sending it out: its title, and its
     ''' rows (each table row, its cells separated by tabs, and each line of text between the
-    ''' tables); the first row of header cells names the columns of its table.
+    ''' tables, headings and paragraphs); the first row of header cells names the columns of its
+    ''' table.
     ''' </summary>
     Public Shared Sub ReportKeep(ByVal WebWin As WebBrowser, ByVal HtmStr As String)
         Dim RegOpt As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Singleline
@@ -169,7 +170,7 @@ Public NotInheritable Class SupExtWebBrowser
         Dim BdyStr As String = Regex.Replace(HtmStr, "<title>.*?</title>|[\r\n]", " ", RegOpt)
         BdyStr = Regex.Replace(BdyStr, "<th\b", ControlChars.VerticalTab & "$0", RegOpt)
         BdyStr = Regex.Replace(BdyStr, "</t[dh]\s*>", ControlChars.Tab, RegOpt)
-        BdyStr = Regex.Replace(BdyStr, "</?(tr|table)\b[^>]*>|<(br|hr)\b[^>]*>", ControlChars.Lf, RegOpt)
+        BdyStr = Regex.Replace(BdyStr, "</?(tr|table)\b[^>]*>|<(br|hr)\b[^>]*>|</(h\d|p|div)>", ControlChars.Lf, RegOpt)
         BdyStr = WebUtility.HtmlDecode(Regex.Replace(BdyStr, "<[^>]*>", "")).Replace(ChrW(160), " ")
         Dim HasHdr As Boolean = False
         For Each RowStr As String In BdyStr.Split(ControlChars.Lf)

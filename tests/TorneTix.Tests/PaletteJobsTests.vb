@@ -241,17 +241,26 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
-    Public Sub ParRedTxtDrawsTheCoursesReadFromALegalDescription()
+    Public Sub ParRedTxtReadsALegalDescriptionPageAndGivesItsCoursesClosureAndArea()
         NewDrawing()
-        PtDialog(New ParLegReader,
-                 Sub(f)
-                     Find(Of RichTextBox)(f, "DesRaw").Text = "N 00 00 00 E 100.00" & vbLf & "N 90 00 00 E 100.00" & vbLf & "S 00 00 00 E 100.00" & vbLf & "S 90 00 00 W 100.00"
-                     PtPart(Of ToolStripButton)(f, "PrcTxt").PerformClick()
-                     PtPart(Of ToolStripButton)(f, "DrwRes").PerformClick()
-                 End Sub)
-        Dim Pln As Polyline = CivEntities().OfType(Of Polyline)().Single()
-        Assert.Equal({New Point2d(10000, 5000), New Point2d(10000, 5100), New Point2d(10100, 5100), New Point2d(10100, 5000), New Point2d(10000, 5000)},
-                     Enumerable.Range(0, 5).Select(Function(i) New Point2d(Math.Round(Pln.GetPoint2dAt(i).X, 6), Math.Round(Pln.GetPoint2dAt(i).Y, 6))).ToArray())
+        Dim Fil As String = PrjKit.TempPath("lot1.htm")
+        File.WriteAllText(Fil, "<html><head><title>Lot 1</title></head><body>N 00 00 00 E 100.00<br>N 90 00 00 E 100.00<br>S 00 00 00 E 100.00<br>S 89 59 00 W 100.00</body></html>")
+        Dim Rep As String = "", Clo As String() = Nothing
+        Dim Out As String = CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New ParLegReader),
+                                       Sub(f)
+                                           If CivAnswerFile(f, Fil) Then Return
+                                           PtPart(Of ToolStripButton)(f, "DesOpn").PerformClick()
+                                           PtPart(Of ToolStripButton)(f, "DrwRes").PerformClick()
+                                           PtPart(Of ToolStripButton)(f, "ResCpy").PerformClick()
+                                           Rep = Clipboard.GetText()
+                                           Clo = {"CloErr", "CloRat"}.Select(Function(n) Find(Of Label)(f, n).Text).ToArray()
+                                       End Sub)
+        ' The last course, 1' short of due west, ends 100 x sin(1') = 0.0291 north of the point of beginning.
+        Dim Lin As String() = Rep.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal({"N000000E|100.00||5,100.00|10,000.00|", "N900000E|100.00||5,100.00|10,100.00|", "S000000E|100.00||5,000.00|10,100.00|", "S895900W|100.00||4,999.97|10,000.00|"},
+                     Lin.Skip(2).Select(Function(l) l.Replace(vbTab, "|")))
+        Assert.Equal({"0.0291", "1/13,751"}, Clo)
+        Assert.Contains("Polyline Drawn, Area: 10001.454, Length: 400.000", Out)
     End Sub
 
     ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2.

@@ -351,6 +351,32 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjAltLstCopiesTheVerticesInBothSystems()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Par As String = PrjKit.Add(PrjKit.Pline(True, 500000, 4982950, 500100, 4982950, 500100, 4983050))
+        Dim Rep As String = ""
+        PrjKit.KeepSettings("PrjAltCrd", {"AltSys"}, {"LL84"},
+            Sub() PrjKit.KeepSettings("PrjAltLst", {"ElvTog", "DegDms"}, {"False", "False"},
+                Sub()
+                    DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjAltCrd", "AltSys", "LL84")
+                    DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjAltLst", "ElvTog", False)
+                    DotNetSupp.GenRegistry.RegPutValue("MapWorks", "PrjAltLst", "DegDms", False)
+                    PtDialog(New PrjAltList,
+                             Sub(f)
+                                 PrjKit.ClickTool(f, "SelObj")
+                                 PrjKit.ClickTool(f, "TbrCpy")
+                                 Rep = Clipboard.GetText()
+                             End Sub, {Par})
+                End Sub))
+        ' 500000,4982950 is 44°59'59.987" N 93° W; 100 m east there is 0.00126879° of longitude.
+        Dim Lin As String() = Rep.Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal({"Vertex" & vbTab & "Northing" & vbTab & "Easting" & vbTab & "Latitude" & vbTab & "Longitude",
+                      "1" & vbTab & "4982950.00" & vbTab & "500000.00" & vbTab & "44.99999640" & vbTab & "-93.00000000",
+                      "2" & vbTab & "4982950.00" & vbTab & "500100.00" & vbTab & "44.99999639" & vbTab & "-92.99873121",
+                      "3" & vbTab & "4983050.00" & vbTab & "500100.00" & vbTab & "45.00089658" & vbTab & "-92.99873119"}, Lin.SkipWhile(Function(l) Not l.StartsWith("Vertex")))
+    End Sub
+
+    <Fact>
     Public Sub PrjAltSysRemembersTheAlternateSystemAndTemplates()
         PrjKit.Drawing("")
         PrjKit.KeepSettings("PrjAltCrd", {"AltSys", "PlnTpl"}, {"LL84", "N:<Y>\PE:<X>"},
