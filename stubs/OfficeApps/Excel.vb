@@ -1,4 +1,4 @@
-' Stand-in for the COM server Excel.Application: sheets of cells in memory, each written as a CSV file (OfficeApps\Excel under the temp folder) when it changes.
+' Stand-in for the COM server Excel.Application: sheets of cells in memory, each written as a CSV file (OfficeApps\Excel under the temp folder, a sub-folder for each added workbook) when it changes.
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
@@ -13,8 +13,9 @@ Namespace Excel
   <ComVisible(True), ProgId("Excel.Application")>
   Public Class Application
 
-    Private Shared ReadOnly _Sheets As New Sheets
+    Private Shared ReadOnly _Sheets As New Sheets(OutputFolder)
     Private Shared _Active As Worksheet
+    Private Shared _Books As Integer = 1
 
     ''' <summary>The folder the sheets are written to, one CSV file a sheet.</summary>
     Public Shared ReadOnly Property OutputFolder As String
@@ -29,13 +30,22 @@ Namespace Excel
       End SyncLock
     End Sub
 
-    ''' <summary>The sheets; with an index (name or 1-based number), that sheet.</summary>
+    ''' <summary>The active workbook's sheets; with an index (name or 1-based number), that sheet.</summary>
     Public ReadOnly Property Worksheets(Optional ByVal Index As Object = Nothing) As Object
       Get
-        If Index Is Nothing Then Return _Sheets
-        Return _Sheets(Index)
+        If Index Is Nothing Then Return _Active.Owner
+        Return _Active.Owner(Index)
       End Get
     End Property
+
+    Public ReadOnly Property Workbooks As Workbooks
+      Get
+        Return New Workbooks
+      End Get
+    End Property
+
+    ''' <summary>There is no window to show: the sheets are seen in their files.</summary>
+    Public Property Visible As Boolean
 
     Public ReadOnly Property ActiveSheet As Worksheet
       Get
@@ -66,11 +76,51 @@ Namespace Excel
       _Active = Sheet
     End Sub
 
+    Friend Shared Function NextBook() As String
+      SyncLock _Sheets
+        _Books += 1
+        Return "Book" & _Books
+      End SyncLock
+    End Function
+
+  End Class
+
+  Public Class Workbooks
+
+    ''' <summary>A new workbook (BookN, its sheets written to the sub-folder of that name) holding Sheet1, active.</summary>
+    Public Function Add() As Workbook
+      Return New Workbook(New Sheets(Path.Combine(Application.OutputFolder, Application.NextBook())))
+    End Function
+
+  End Class
+
+  Public Class Workbook
+
+    Private ReadOnly _Sheets As Sheets
+
+    Friend Sub New(ByVal Sheets As Sheets)
+      _Sheets = Sheets
+      _Sheets.Add()
+    End Sub
+
+    ''' <summary>The application's active sheet when it is one of this workbook's, else the first.</summary>
+    Public ReadOnly Property ActiveSheet As Worksheet
+      Get
+        If Application.CurrentSheet.Owner Is _Sheets Then Return Application.CurrentSheet
+        Return _Sheets(1)
+      End Get
+    End Property
+
   End Class
 
   Public Class Sheets
 
     Private ReadOnly _List As New List(Of Worksheet)
+    Friend ReadOnly Folder As String
+
+    Friend Sub New(ByVal Folder As String)
+      Me.Folder = Folder
+    End Sub
 
     Friend ReadOnly Property Count As Integer
       Get
@@ -114,13 +164,13 @@ Namespace Excel
 
   Public Class Worksheet
 
-    Private ReadOnly _Owner As Sheets
+    Friend ReadOnly Owner As Sheets
     Private _Name As String
     Friend ReadOnly Values As New Dictionary(Of Long, Object)   ' key: row * 65536 + column
     Friend Selected As Range
 
     Friend Sub New(ByVal Owner As Sheets, ByVal Name As String)
-      _Owner = Owner
+      Me.Owner = Owner
       _Name = Name
       Selected = New Range(Me, 1, 1, 1, 1)
     End Sub
@@ -131,7 +181,7 @@ Namespace Excel
         Return _Name
       End Get
       Set(ByVal value As String)
-        If String.IsNullOrEmpty(value) OrElse value.Length > 31 OrElse value.IndexOfAny("\/?*[]:".ToCharArray) >= 0 OrElse _Owner.NameTaken(value, Me) Then
+        If String.IsNullOrEmpty(value) OrElse value.Length > 31 OrElse value.IndexOfAny("\/?*[]:".ToCharArray) >= 0 OrElse Owner.NameTaken(value, Me) Then
           Throw New COMException("That name is already taken or not valid for a sheet", &H800A03EC)
         End If
         Dim Old As String = FileName()
@@ -188,7 +238,7 @@ Namespace Excel
     End Sub
 
     Private Function FileName() As String
-      Return Path.Combine(Application.OutputFolder, _Name & ".csv")
+      Return Path.Combine(Owner.Folder, _Name & ".csv")
     End Function
 
     ''' <summary>Writes the sheet from A1 to its last used cell as CSV.</summary>
@@ -208,7 +258,7 @@ Namespace Excel
         Next
         Out.Append(String.Join(",", Cel)).Append(vbCrLf)
       Next
-      Directory.CreateDirectory(Application.OutputFolder)
+      Directory.CreateDirectory(Owner.Folder)
       File.WriteAllText(FileName(), Out.ToString)
     End Sub
 
@@ -243,11 +293,18 @@ Namespace Excel
       End Get
     End Property
 
+    ''' <summary>A CSV file keeps no formats, so the font set is not kept.</summary>
+    Public ReadOnly Property Font As New Font
+
     ''' <summary>Column widths are not kept, so there is nothing to fit.</summary>
     Public Function AutoFit() As Object
       Return True
     End Function
 
+  End Class
+
+  Public Class Font
+    Public Property Bold As Boolean
   End Class
 
 End Namespace

@@ -466,6 +466,26 @@ Public Class FigureJobsTests
     End Sub
 
     <Fact>
+    Public Sub DetailReportSendsItsCoursesToExcelAndWord()
+        NewDrawing()
+        Dim Fig As String = Pline(True, 0, 0, 30, 0, 30, 40)
+        Dim Office As String = IO.Path.Combine(IO.Path.GetTempPath(), "OfficeApps")
+        If IO.Directory.Exists(Office) Then IO.Directory.Delete(Office, True)
+        PtDialog(NewForm("FigDetReport"),
+                 Sub(f)
+                     Tool(f, "FigSel").PerformClick()
+                     Tool(f, "TbrExl").PerformClick()
+                     Tool(f, "TbrWrd").PerformClick()
+                 End Sub, {Fig})
+        Dim Written As Func(Of String, String) = Function(app) String.Join("", IO.Directory.GetFiles(IO.Path.Combine(Office, app), "*", IO.SearchOption.AllDirectories).Select(AddressOf IO.File.ReadAllText))
+        ' The header row names the columns; a CSV cell that holds a quote is quoted, its quotes doubled.
+        Assert.StartsWith("Bearing,Distance" & vbCrLf, Written("Excel"))
+        Assert.Contains(String.Join(vbCrLf, {"""N 90°00'00"""" E"",30.000", """N 0°00'00"""" E"",40.000", """S 36°52'12"""" W"",50.000"}), Written("Excel"))
+        Assert.StartsWith("Bearing" & vbTab & "Distance" & vbCrLf, Written("Word"))
+        Assert.Contains(String.Join(vbCrLf, {"N 90°00'00"" E" & vbTab & "30.000", "N 0°00'00"" E" & vbTab & "40.000", "S 36°52'12"" W" & vbTab & "50.000"}), Written("Word"))
+    End Sub
+
+    <Fact>
     Public Sub SummaryReportListsEachFiguresLengthsAndElevations()
         NewDrawing()
         Pline3d(False, 0, 0, 10, 30, 40, 20)

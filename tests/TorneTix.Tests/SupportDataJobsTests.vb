@@ -39,6 +39,23 @@ Public Class SupportDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurSptAnnCancelClearsTheMarkersOfThePickedSpots()
+        SdPlaneTin("Plane")
+        Dim Edt As Autodesk.AutoCAD.EditorInput.Editor = AcApp.DocumentManager.MdiActiveDocument.Editor
+        Dim Marked As Integer = 0
+        SdShown(Sub() AcApp.ShowModalDialog(New SurSpotAnno),
+                Sub(f)
+                    Find(Of RadioButton)(f, "MthRnd").Checked = True
+                    Find(Of Button)(f, "PikRnd").PerformClick()
+                    Marked = Edt.DrawnVectors.Count
+                    Find(Of Button)(f, "Cancel").PerformClick()
+                End Sub, {"10,10", ""})
+        Assert.NotEqual(0, Marked)
+        Assert.Empty(Edt.DrawnVectors)
+        Assert.Empty(Inserts("SurSptElv"))
+    End Sub
+
+    <Fact>
     Public Sub AliStaCenMarksTheStationsAndLabelsTheEnds()
         NewDrawing()
         CivAlign("CL", 1000, 0, 0, 200, 0)
