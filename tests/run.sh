@@ -9,6 +9,8 @@ if [ -z "${TORNETIX_TEST_DISPLAY:-}" ]; then
   # The tests keep their settings (Mono's registry) in a home of their own, made fresh for this
   # run, so the user's settings stay as they were.
   home=$(mktemp -d)
+  # Mono's serial port opens the GPS receiver stand-in's pseudo-terminal with this map (see README).
+  mkdir -p "$home/.mono" && cp stubs/GpsDevice/mono.config "$home/.mono/config"
   TORNETIX_TEST_DISPLAY=1 HOME="$home" xvfb-run -a bash tests/run.sh
   rc=$?; rm -rf "$home"; exit $rc
 fi

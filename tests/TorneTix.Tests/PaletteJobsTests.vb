@@ -285,18 +285,35 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
-    Public Sub PrjGpsTrkOffersTheReceiversPortByItsWholeName()
+    Public Sub PrjGpsTrkShowsTheReceiversFixesAndRecordsTheirTrack()
         PrjKit.Drawing("UTM84-15N")
-        ' The receiver stand-in on a pseudo-terminal, linked where the runtime looks for serial ports.
+        ' The receiver stand-in on a pseudo-terminal, linked where the runtime looks for serial
+        ' ports; it sends a fix a second, 111 m apart going north, then stays at the last.
         Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(PluginHost).Assembly.Location), "GpsDevice.exe")
-        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 44.998,-93,240 44.999,-93,245 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
         AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
         Try
             Assert.Equal("/dev/ttyUSBtornetix", Dev.StandardOutput.ReadLine())
             Dim Ctl As New PrjGpsTrack
             AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
             AppCommand.GpsTrk.Visible = True
-            Assert.Contains("/dev/ttyUSBtornetix", Find(Of ComboBox)(Ctl, "ComLst").Items.Cast(Of String)())
+            Dim Com As ComboBox = Find(Of ComboBox)(Ctl, "ComLst")
+            Com.SelectedIndex = Com.Items.IndexOf("/dev/ttyUSBtornetix")
+            FigDrawing.Tool(Ctl, "TrkTog").PerformClick()
+            Find(Of Button)(Ctl, "TrkBeg").PerformClick()
+            Find(Of Button)(Ctl, "GpsAct").PerformClick()
+            ' The palette reads the port on its timer, so messages are pumped while the fixes come.
+            Dim Till As Date = Now.AddSeconds(15)
+            Do While Find(Of Label)(Ctl, "TrkLbl").Text <> "(3) Points" AndAlso Now < Till
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+            Loop
+            Find(Of Button)(Ctl, "GpsAct").PerformClick()
+            Assert.Equal({"45°00'00.00""", "-93°00'00.00""", "250.0"}, {"LatTxt", "LonTxt", "AltTxt"}.Select(Function(n) Find(Of Control)(Ctl, n).Text))
+            Dim Gps As Point3d = GetType(AppStartup).Assembly.GetType("TorneTix.AppSupport").GetField("AppLstGps").GetValue(Nothing)
+            Assert.Equal({500000.0, 4982950.4, 250.0}, {Gps.X, Gps.Y, Gps.Z}.Select(Function(v) Math.Round(v, 2)))
+            Find(Of Button)(Ctl, "TrkEnd").PerformClick()
+            Dim Trk As Polyline3d = PrjKit.Entities().OfType(Of Polyline3d)().Single()
+            Assert.Equal({2.0, 222.2, 4982950.4}, {Trk.EndParam, Math.Round(Trk.EndPoint.Y - Trk.StartPoint.Y, 1), Math.Round(Trk.EndPoint.Y, 2)})
         Finally
             AppCommand.GpsTrk.Visible = False
             Dev.StandardInput.Close()
