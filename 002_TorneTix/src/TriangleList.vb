@@ -419,10 +419,12 @@ Public Module TriangleList
             Dim MnpCALft As Point3d = SupExtPoint3d.PointLeft(Tri.PointC, Tri.PointA, SlfCA, 0.5)
             Dim MnpCARht As Point3d = SupExtPoint3d.PointRight(Tri.PointC, Tri.PointA, SlfCA, 0.5)
             ' Two bisectors meet at the circumcenter, which is kept only when all three
-            ' intersections agree after rounding to TolDec decimals.
+            ' intersections agree after rounding to TolDec decimals. Each takes its elevation
+            ' along another bisector, so they are compared and kept in plan.
             Dim Int1 As Integer = SupExtMath.PntIntDirDir(MnpABRht, MnpABLft, MnpBCRht, MnpBCLft, InPntA)
             Dim Int2 As Integer = SupExtMath.PntIntDirDir(MnpBCRht, MnpBCLft, MnpCARht, MnpCALft, InPntB)
             Dim Int3 As Integer = SupExtMath.PntIntDirDir(MnpCARht, MnpCALft, MnpABRht, MnpABLft, InPntC)
+            InPntA = SupExtPoint3d.Flattened(InPntA, 0) : InPntB = SupExtPoint3d.Flattened(InPntB, 0) : InPntC = SupExtPoint3d.Flattened(InPntC, 0)
             Dim InPnt1 As Point3d = SupExtPoint3d.Rounded(InPntA, TolDec)
             If InPnt1.Equals(SupExtPoint3d.Rounded(InPntB, TolDec)) AndAlso SupExtPoint3d.Rounded(InPntB, TolDec).Equals(SupExtPoint3d.Rounded(InPntC, TolDec)) Then
                 SupExtPoint3d.CheckAdd(VorPnt, InPntA)
@@ -435,7 +437,7 @@ Public Module TriangleList
         For Each Seg As Segment In VorSeg
             Dim LftPnts As New List(Of Point3d)
             Dim RgtPnts As New List(Of Point3d)
-            Dim SegMpt As Point3d = Seg.MidPnt
+            Dim SegMpt As Point3d = SupExtPoint3d.Flattened(Seg.MidPnt, 0)
             ' A circumcenter lies on this bisector's line when its azimuth from the midpoint
             ' equals the azimuth toward one end, after rounding to TolDec.
             StrAng = GenDouble.RoundTo(SupExtMath.Azimuth(SegMpt, Seg.BegPnt), TolDec)

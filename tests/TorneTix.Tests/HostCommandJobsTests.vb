@@ -29,14 +29,16 @@ Public Class HostCommandJobsTests
 
     <Fact>
     Public Sub ThiessenPolygonsCloseOneCellAroundEachPoint()
-        NewWithPoints("1,51,49,0", "2,50,85,0", "3,17,61,0", "4,29,22,0", "5,71,22,0", "6,83,61,0")
+        ' Survey points carry elevations; the cells lie in plan.
+        NewWithPoints("1,15,12,100,A", "2,22,47,101,A", "3,11,83,102,A", "4,58,30,103,A", "5,49,66,104,A", "6,77,88,105,A", "7,90,18,106,A", "8,85,55,107,A")
         Dim Bnd As String = Pline(True, 0, 0, 100, 0, 100, 100, 0, 100)
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", "DrwThePol", "DrwPol", "Yes")
         Behind(Job("DrwCmdUtils.ThiessenPolygons"), Bnd, "All")
         Dim Cells As List(Of Polyline) = OfType(Of Polyline)().Where(Function(p) p.Handle.ToString() <> Bnd).ToList()
-        Assert.Equal(6, Cells.Count)
+        Assert.Equal(8, Cells.Count)
         Assert.All(Cells, Sub(c) Assert.True(c.Closed AndAlso c.XData IsNot Nothing))
         Near(10000, Cells.Sum(Function(c) c.Area), 0.000001)
+        Assert.Contains(1165.3928, Cells.Select(Function(c) Math.Round(c.Area, 4)))
         ' The Voronoi lines are gone once the cells are traced.
         Assert.Empty(OfType(Of Line)())
     End Sub
