@@ -198,10 +198,14 @@ Public NotInheritable Class SupExtCurve
         End Using
     End Function
 
-    ''' <summary>The curve parameter at the point when it lies on the curve in plan (within 1e-4), otherwise -1.</summary>
+    ''' <summary>
+    ''' The curve parameter at the point when it lies on the curve in plan (within 1e-4), otherwise
+    ''' -1: its place between the vertices, a line being the one segment from 0 to 1.
+    ''' </summary>
     Public Shared Function Segment(ByVal CrvObj As Curve, ByVal ChkPnt As Point3d) As Double
         Dim CloPnt As Point3d = CrvObj.GetClosestPointTo(ChkPnt, Vector3d.ZAxis, False)
         If SupExtMath.Distance(CloPnt, ChkPnt, False) > 0.0001 Then Return -1.0
+        If TypeOf CrvObj Is Line Then Return CrvObj.GetParameterAtPoint(CloPnt) / CrvObj.EndParam
         Return CrvObj.GetParameterAtPoint(CloPnt)
     End Function
 

@@ -337,6 +337,10 @@ Public Class FigureJobsTests
         Dim Out As String = Behind(Job("FigCmdUtils.Segment"), "18,0", "Distance", "15")
         Has(Out, "Current Segment (3D): 10.000")
         Assert.Equal(New Point3d(25, 0, 0), Rounded(ByHandle(H))(2))
+        ' A line is the one segment between its two ends.
+        Dim L As String = Add(New Line(New Point3d(0, 50, 0), New Point3d(10, 50, 0)))
+        Behind(Job("FigCmdUtils.Segment"), "9,50", "Distance", "15")
+        Assert.Equal(New Point3d(15, 50, 0), Rounded(ByHandle(L))(1))
     End Sub
 
     <Fact>
