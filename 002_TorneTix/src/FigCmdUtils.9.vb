@@ -203,8 +203,8 @@ Partial Module FigCmdUtils
             For DstIdx = 0 To Dists.Count - 1
               If Dists.Item(DstIdx) <= ArcLen Then SkpLst.Add(DstIdx)
             Next
-            ' Only entries with a dash become ranges; lone indices are dropped. The start is moved
-            ' back one and clamped at 0, so "4-9" gives the pair (3, 9).
+            ' Only entries with a dash become ranges; lone indices are dropped. Short segments 4 to
+            ' 9 run through the points 4 to 10, so "4-9" gives the pair (4, 10).
             Dim SkpRngStr As String = Points.RangeString(SkpLst)
             Dim SkpSegs As New List(Of String)(SkpRngStr.Split(","c))
             For Each SkpSeg As String In SkpSegs
@@ -212,9 +212,8 @@ Partial Module FigCmdUtils
                 Dim SkpPnts As New List(Of String)(SkpSeg.Split("-"c))
                 ' The split text is converted to Integer implicitly; text that is not a number
                 ' throws here.
-                Dim BegPntIdx As Integer = SkpPnts.Item(0) - 1 'Index in short segs
-                Dim EndPntIdx As Integer = SkpPnts.Item(1) - 0 'Index in short segs
-                If BegPntIdx < 0 Then BegPntIdx = 0
+                Dim BegPntIdx As Integer = SkpPnts.Item(0) + 0 'Index in points
+                Dim EndPntIdx As Integer = SkpPnts.Item(1) + 1 'Index in points
                 SkpRng.Add(New GenInteger.IntegerPair(BegPntIdx, EndPntIdx))
               End If
             Next
@@ -240,8 +239,8 @@ Partial Module FigCmdUtils
                   Dim IdxPnt2 As Integer = IntPrs.Item2
                   Dim BegPnt As Point3d = PtsArc.Item(IdxPnt1)
                   Dim EndPnt As Point3d = PtsArc.Item(IdxPnt2)
-                  ' The middle point is taken at the integer midpoint index, e.g. (3, 9) uses
-                  ' index 3 + 6 \ 2 = 6.
+                  ' The middle point is taken at the integer midpoint index, e.g. (4, 10) uses
+                  ' index 4 + 6 \ 2 = 7.
                   Dim MidPnt As Point3d = PtsArc.Item(IdxPnt1 + (IdxPnt2 - IdxPnt1) \ 2)
                   Dim ObjArc As New CircularArc3d(BegPnt, MidPnt, EndPnt)
 

@@ -300,13 +300,23 @@ Public Class FigureJobsTests
         Next
         Xy.AddRange({150, -30, 150, -60})
         Dim H As String = Pline(False, Xy.ToArray())
-        Behind(Job("FigCmdUtils.RestoreArcs"), H)
+        ' A quarter circle of 30 chords after a straight segment.
+        Dim Qu As New List(Of Double)({100, 300})
+        For I As Integer = 0 To 30
+            Qu.Add(160 + 40 * Math.Sin(Math.PI * I / 60)) : Qu.Add(340 - 40 * Math.Cos(Math.PI * I / 60))
+        Next
+        Qu.AddRange({200, 400})
+        Dim H2 As String = Pline(False, Qu.ToArray())
+        Behind(Job("FigCmdUtils.RestoreArcs"), "all")
         Dim Done As Polyline = ByHandle(H)
-        ' The run of 40 chords becomes one arc from the first point; the straight end stays whole.
+        ' The run of 40 chords becomes one half circle from the first point; the straight end stays whole.
         Assert.Equal(New Point2d(50, 0), Done.GetPoint2dAt(0))
-        Assert.Equal(5, Done.NumberOfVertices)
-        Near(-Math.Tan(Math.PI * 39 / 40 / 4), Done.GetBulgeAt(0), 0.0001)
-        Assert.Equal(New Point2d(150, -60), Done.GetPoint2dAt(4))
+        Assert.Equal(4, Done.NumberOfVertices)
+        Near(-1, Done.GetBulgeAt(0), 0.0001)
+        Assert.Equal(New Point2d(150, -60), Done.GetPoint2dAt(3))
+        Dim Quarter As Polyline = ByHandle(H2)
+        Assert.Equal(4, Quarter.NumberOfVertices)
+        Near(Math.Tan(Math.PI / 8), Quarter.GetBulgeAt(1), 0.0001)
     End Sub
 
     <Fact>
