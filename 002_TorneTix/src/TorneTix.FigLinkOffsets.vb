@@ -18,6 +18,7 @@ Public Class FigLinkOffsets
 
     Private Sub GetLst_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GetLst.Click
         If LstOfs.Length > 0 Then
+            IsInit = True
             WrkGrd.Rows.Clear()
             Dim OfsLst As New List(Of String)(LstOfs.Split("|"c))
             For Each OfsStg As String In OfsLst
@@ -26,6 +27,7 @@ Public Class FigLinkOffsets
                 ' than erasing any.
                 WrkGrd.Rows.Add(CDbl(OfsSub(0)), CDbl(OfsSub(1)), 0)
             Next
+            IsInit = False
             PreviewUpdate()
             GenPanel.RedrawAll(PicPan)
         Else

@@ -117,6 +117,23 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub LinkOffsetsRecallBringsBackTheLastSavedRows()
+        NewDrawing()
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "FigLnkOfs", "LstOfs", "5,1|-3,0.5")
+        Dim Got As New List(Of Double)
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
+                    Sub(f)
+                        Tool(f, "GetLst").PerformClick()
+                        Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                        For R As Integer = 0 To Grd.RowCount - 2
+                            Got.AddRange({CDbl(Grd(0, R).Value), CDbl(Grd(1, R).Value)})
+                        Next
+                        f.Close()
+                    End Sub)
+        Assert.Equal({5.0, 1.0, -3.0, 0.5}, Got)
+    End Sub
+
+    <Fact>
     Public Sub ContentCountCountsTheObjectsInsideEachFigureByField()
         NewDrawing()
         Dim Key As String = EntityData.DataTableKey("DSMW_XDATA")
