@@ -23,12 +23,13 @@ Public NotInheritable Class SupExtPoint3d
         AlwaysInside = 1
     End Enum
 
-    ''' <summary>Two points, e.g. the ends of a gap or a segment; Nothing stands for none found.</summary>
-    Public Class Point3dPair
+    ''' <summary>
+    ''' Two points, e.g. the ends of a gap or a segment; Nothing (both at the origin, no distance)
+    ''' stands for none found.
+    ''' </summary>
+    Public Structure Point3dPair
         Public Property Item1 As Point3d
         Public Property Item2 As Point3d
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal PntOne As Point3d, ByVal PntTwo As Point3d)
             Item1 = PntOne
             Item2 = PntTwo
@@ -39,7 +40,7 @@ Public NotInheritable Class SupExtPoint3d
                 Return SupExtMath.Distance(Item1, Item2, False)
             End Get
         End Property
-    End Class
+    End Structure
 
     Private Const FuzVal As Double = 0.000000001
 

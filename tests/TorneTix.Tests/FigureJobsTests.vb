@@ -378,6 +378,7 @@ Public Class FigureJobsTests
     <Fact>
     Public Sub StatisticsReportsVertexCountBoxAndSegments()
         NewDrawing()
+        Pline3d(False, 50, 0, 0, 60, 0, 1, 70, 5, 2)
         Pline(True, 0, 0, 40, 0, 40, 10, 0, 10)
         Behind(Job("FigCmdUtils.Statistics"), "all", "Report", "Table", "0,100")
         Dim Tbl As Table = OfType(Of Table)().Single()
@@ -389,6 +390,8 @@ Public Class FigureJobsTests
         Assert.StartsWith("40", Row(3))
         Assert.StartsWith("10", Row(4))
         Assert.StartsWith("40", Row(8))
+        ' An open 3d polyline of three vertices has no gap to measure: 0.
+        Assert.Equal({"3", "0.000", "0.000"}, {Tbl.Cells(Tbl.Rows.Count - 2, 1).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 5).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 6).TextString})
     End Sub
 
     <Fact>
