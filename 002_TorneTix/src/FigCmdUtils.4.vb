@@ -326,12 +326,13 @@ Partial Module FigCmdUtils
 
                   For Each rpt As SurveyPoint In lstRefPts
 
-                    ' Both coordinates must agree within 1e-8, which in practice means the vertex
-                    ' sits exactly on the point. If several points share the location, the last
+                    ' Both coordinates must agree to the point decimal tolerance (AppPntDec
+                    ' places), so the end vertices, which GetData reads a hair inside the figure,
+                    ' match their points too. If several points share the location, the last
                     ' one in the list decides the elevation. Vertices with no matching point keep
                     ' their Z.
-                    If GenDouble.FuzzEqual(rpt.Easting, vtx.Point.X, 0.00000001) Then
-                      If GenDouble.FuzzEqual(rpt.Northing, vtx.Point.Y, 0.00000001) Then
+                    If GenDouble.FuzzEqual(rpt.Easting, vtx.Point.X, 10 ^ -AppPntDec) Then
+                      If GenDouble.FuzzEqual(rpt.Northing, vtx.Point.Y, 10 ^ -AppPntDec) Then
                         vtx.Point = New Point3d(vtx.Point.X, vtx.Point.Y, rpt.Elevation)
                         chkChg = True
                       End If

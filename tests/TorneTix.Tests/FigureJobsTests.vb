@@ -225,6 +225,14 @@ Public Class FigureJobsTests
         Assert.Equal({102.5, 103.5}, Vertices(ByHandle(H)).Select(Function(p) Math.Round(p.Z, 6)).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ElevationsPointsGivesEveryVertexItsPointsElevation()
+        PointDrawing.NewWithPoints("1,0,0,100,EP", "2,40,30,110,EP", "3,90,30,98,EP")
+        Dim H As String = Pline3d(False, 0, 0, 0, 40, 30, 0, 90, 30, 0)
+        Behind(Job("FigCmdUtils.Elevations"), H, "Points")
+        Assert.Equal({100.0, 110.0, 98.0}, Vertices(ByHandle(H)).Select(Function(p) Math.Round(p.Z, 6)).ToArray())
+    End Sub
+
 
     <Fact>
     Public Sub GradeInterpolatesElevationsByDistanceAlongTheFigure()
