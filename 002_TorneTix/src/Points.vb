@@ -27,6 +27,13 @@ Public Module Points
   ''' expressions.
   ''' </summary>
   Friend DesReg As Boolean = GenRegistry.RegGetValue("MapWorks", "AppPntSet", "DesReg", False)
+  ''' <summary>
+  ''' Loads the description and auto-format tables that the settings dialog writes, with the switches.
+  ''' </summary>
+  Sub New()
+    FullDescRead(DesDic, MapDefault.GenDatFol + "\default.drt")
+    AutoFormatRead(AutDic, MapDefault.GenDatFol + "\default.aft")
+  End Sub
   'Module Constants
   Public Const PntGrpTmp As String = "TempPointGroup"
 

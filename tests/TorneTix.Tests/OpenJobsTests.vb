@@ -58,24 +58,35 @@ Public Class OpenJobsTests
     End Sub
 
     <Fact>
-    Public Sub AppSetDiaShowsAndAppliesThePointSwitchesItStored()
+    Public Sub AppSetDiaShowsThePointSwitchesAndANewSessionLoadsTheTablesItWrote()
         For Each Key As String In {"DesReg", "PntFmt"}
             DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", Key, True)
         Next
-        Points.DesDic.Clear() : Points.DesDic.Add("TC", "TOP CURB")
+        Dim DatFol As String = MapDefault.GenDatFol
         Dim Ticked As Boolean() = Nothing
         ShownDialog(Sub() Run("AppSetDia"),
                     Sub(f)
                         Ticked = {Find(Of CheckBox)(f, "DesReg").Checked, Find(Of CheckBox)(f, "AutTog").Checked}
+                        CType(Find(Of PropertyGrid)(f, "PrpGrd").SelectedObject, MapSetClass).GenDatFolValue = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ttx_open_data")).FullName
+                        Find(Of DataGridView)(f, "DrtGrd").Rows.Add("TC", "TOP CURB")
+                        Find(Of DataGridView)(f, "AutGrd").Rows.Add("CP", "", "CONTROL", "", "", "", "", "1", "0")
                         Find(Of Button)(f, "Accept").PerformClick()
                     End Sub)
+        ' A new session: the plug-in loaded afresh, as the runner loads it, in a domain of its own.
+        Dim Session As AppDomain = AppDomain.CreateDomain("Session", Nothing, AppDomain.CurrentDomain.SetupInformation)
         Try
+            Session.DoCallBack(Sub()
+                                   NewWithPoints("1,0,0,0,CP")
+                                   AppDomain.CurrentDomain.SetData("Loaded", PtAt("1") & " / " & Points.FullDescParse("tc 5"))
+                               End Sub)
             Assert.Equal({True, True}, Ticked)
-            ' Regular expressions ignore case, so "tc" is replaced too.
-            Assert.Equal("TOP CURB 5", Points.FullDescParse("tc 5"))
+            ' The CP point takes its format's layer; regular expressions ignore case, so "tc" is replaced too.
+            Assert.Equal("0,0,0 CP CONTROL / TOP CURB 5", Session.GetData("Loaded"))
             Assert.Equal("Font Size", System.ComponentModel.TypeDescriptor.GetProperties(GetType(MapSetClass))("HtmFntSizValue").DisplayName)
         Finally
-            Points.DesDic.Clear()
+            AppDomain.Unload(Session)
+            MapDefault.GenDatFol = DatFol
+            Points.DesDic.Clear() : Points.AutDic.Clear()
             For Each Key As String In {"DesReg", "PntFmt"}
                 DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", Key, False)
             Next
