@@ -56,9 +56,9 @@ Public Class SecSampleSurface
                                             Dim gDat As Array
                                             gDat = gEnt.GetXDataForApplication("DSMW_SECSRC").AsArray
                                             ' Item 0 of the xdata is the application name. Items 2
-                                            ' and 3 are compared to the alignment name and series
+                                            ' and 3 are compared to the alignment handle and series
                                             ' string, ignoring case.
-                                            If AliLst.Text.ToUpper = CType(gDat(2), TypedValue).Value.ToString.ToUpper Then
+                                            If ALI.HorOid.Handle.ToString.ToUpper = CType(gDat(2), TypedValue).Value.ToString.ToUpper Then
                                                 If SerStr.ToUpper = CType(gDat(3), TypedValue).Value.ToString.ToUpper Then
                                                     SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs(), gOid) : End If : End If : Next : End If : End If
                                 '

@@ -319,6 +319,21 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecSmpSurDeletePreviousReplacesTheSectionsOfTheEarlierRun()
+        SdPlaneTin("Ground")
+        Samples(10)
+        For Run As Integer = 1 To 2
+            PtDialog(New SecSampleSurface,
+                     Sub(f)
+                         Find(Of NumericUpDown)(f, "SmpDis").Value = 10
+                         Find(Of CheckBox)(f, "DelOld").Checked = True
+                         Find(Of Button)(f, "Accept").PerformClick()
+                     End Sub)
+        Next
+        Assert.Equal({"CL-Ground: 10,40,103 10,30,102.5 10,20,102 10,10,101.5 10,0,101"}, Sections())
+    End Sub
+
+    <Fact>
     Public Sub SecVueSizScalesTheChosenViewsAboutTheirCorners()
         NewDrawing()
         CivTrans(Function()
