@@ -269,10 +269,9 @@ Public Class PntEditSpread
                             ' True for "Select Number Range" and False for "Clear Number Range",
                             ' so the same loop adds rows to or removes rows from the selection.
                             If WrkGrd.Rows(I).Selected <> SelDir Then                          'check rows whose selection would change
-                                Dim ChgItm As Integer = CType(WrkGrd(PntCol, I).Value, Integer)'Get the current Value of the Selected Cell
-                                ' Rows outside the Begin to End numbers keep their current
-                                ' selection.
-                                If ChgItm.Between(Itm1, Itm2) Then WrkGrd.Rows(I).Selected = SelDir
+                                ' Rows outside the Begin to End numbers, and points that are not
+                                ' numbers, keep their current selection.
+                                If IsNumeric(WrkGrd(PntCol, I).Value) AndAlso CType(WrkGrd(PntCol, I).Value, Integer).Between(Itm1, Itm2) Then WrkGrd.Rows(I).Selected = SelDir
                             End If
                         Next
                     End If

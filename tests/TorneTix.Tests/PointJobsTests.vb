@@ -663,7 +663,8 @@ Public Class PointJobsTests
 
     <Fact>
     Public Sub PntEdtSprSelectsDuplicateLocationsAndANumberRange()
-        NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,0,0,7,C", "4,2,0,0,D")
+        ' A point that is not a number (A5) lies in no number range.
+        NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "A5,3,0,0,E", "3,0,0,7,C", "4,2,0,0,D")
         Dim Dup As String() = Nothing, Rng As String() = Nothing
         PtDialog(New PntEditSpread(),
                     Sub(F)
