@@ -605,6 +605,7 @@ Public Class EntDataGrid
         End If
         DatTyp.Text = Una(0)
       Else
+        DatTyp.Items.Add("*")
         DatTyp.Text = "*"
       End If
       IsInit = False

@@ -249,6 +249,21 @@ Public Class CivilMoreJobsTests
         Assert.Equal("OWNER=BROWN;ZONE=C2", DataOf(Shop))
     End Sub
 
+    <Fact>
+    Public Sub EntDatManSelectListsObjectsForATableThatNoObjectCarriesYet()
+        NewDrawing()
+        ' The drawing knows the table (its application is registered), but no object carries it.
+        SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs, "DSMW_XDATA")
+        Dim Lot As String = CivPline(True, 0, 0, 100, 0, 100, 60, 0, 60)
+        Dim Listed As String() = Nothing
+        PtDialog(New EntDataGrid,
+                 Sub(f)
+                     CivItem(f, "DatIni").PerformClick()
+                     Listed = Find(Of DataGridView)(f, "WrkGrd").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Handle").Value)).ToArray()
+                 End Sub, {"all"})
+        Assert.Equal({Lot}, Listed)
+    End Sub
+
     ' A contour: a light polyline at that elevation; its handle.
     Private Function Contour(elev As Double, ParamArray xy As Double()) As String
         Dim Pl As New Polyline With {.Elevation = elev}
