@@ -650,6 +650,8 @@ Public Class EntDataGrid
             End Select
             EntityData.FieldAdd(TblNam.Text, SngNam.Text, ColTyp.Text, "", Nothing)
             FldLst.Items.Add(SngNam.Text)
+            ' Mono's grid makes no column of its own for a column added to the bound table.
+            If Not WrkGrd.Columns.Contains(Col.ColumnName) Then WrkGrd.Columns.Add(New DataGridViewTextBoxColumn With {.Name = Col.ColumnName, .DataPropertyName = Col.ColumnName})
           End If
         End If
       Else

@@ -46,8 +46,6 @@ Public Module EntityData
     Public Function GetDataTable(DatKey As String, OidLst As List(Of ObjectId), Optional ExiOnl As Boolean = False _
                                      ) As DataTable
 
-        ' If the application name was never registered in the drawing, this empty, unnamed table
-        ' is returned.
         Dim DatTbl As New DataTable()
         Dim DsnTbl As DataTable
 
@@ -163,6 +161,12 @@ Public Module EntityData
 
                     DsnTbl.Clear()
                     DsnTbl = Nothing
+
+                Else
+
+                    ' No entity can carry a record yet: the table has only its Handle column.
+                    DatTbl.Columns.Add("Handle", GetType(String))
+                    DatTbl.TableName = "XD" & ChrW(166) & TblNam
 
                 End If
 

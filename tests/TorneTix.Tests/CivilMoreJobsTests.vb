@@ -250,18 +250,26 @@ Public Class CivilMoreJobsTests
     End Sub
 
     <Fact>
-    Public Sub EntDatManSelectListsObjectsForATableThatNoObjectCarriesYet()
+    Public Sub EntDatManAttachesANewFieldToObjectsThatCarryNoDataYet()
         NewDrawing()
-        ' The drawing knows the table (its application is registered), but no object carries it.
-        SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs, "DSMW_XDATA")
+        ' A new drawing: the table's application was never registered and no object carries data.
         Dim Lot As String = CivPline(True, 0, 0, 100, 0, 100, 60, 0, 60)
         Dim Listed As String() = Nothing
         PtDialog(New EntDataGrid,
                  Sub(f)
                      CivItem(f, "DatIni").PerformClick()
-                     Listed = Find(Of DataGridView)(f, "WrkGrd").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Handle").Value)).ToArray()
+                     Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                     Listed = Grd.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Handle").Value)).ToArray()
+                     Find(Of TextBox)(f, "SngNam").Text = "OWNER"
+                     CivItem(f, "ColAdd").PerformClick()
+                     Grd.CurrentCell = Grd.Rows(0).Cells("OWNER")
+                     Grd.BeginEdit(True)
+                     Grd.EditingControl.Text = "SMITH"
+                     Grd.EndEdit()
+                     CivItem(f, "Accept").PerformClick()
                  End Sub, {"all"})
         Assert.Equal({Lot}, Listed)
+        Assert.Equal({"DSMW_XDATA", "OWNER¦SMITH"}, CivXdata(CivByHandle(Lot), "DSMW_XDATA"))
     End Sub
 
     ' A contour: a light polyline at that elevation; its handle.
