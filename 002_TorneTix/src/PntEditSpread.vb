@@ -111,14 +111,14 @@ Public Class PntEditSpread
                         ' selected and a value of 1, row 1 would become 2 and is refused, then row
                         ' 2 becomes 3.
                         For I As Integer = 0 To WrkGrd.RowCount - 1
-                            If WrkGrd.Rows(I).Selected Then
-                                ' Every point cell must convert to Integer here and in the inner
-                                ' loop, or CType throws.
+                            ' A point that is not a number gets nothing added, and no new
+                            ' number clashes with it.
+                            If WrkGrd.Rows(I).Selected AndAlso IsNumeric(WrkGrd(PntCol, I).Value) Then
                                 Dim Val1 As Integer = CType(WrkGrd(PntCol, I).Value, Integer)
                                 Dim Val2 As Integer = Val1 + CType(CObj(ValOne.Text), Integer)
                                 Dim ErrPnt As Boolean = False
                                 For J As Integer = 0 To WrkGrd.RowCount - 1
-                                    If Not (J = I) Then
+                                    If Not (J = I) AndAlso IsNumeric(WrkGrd(PntCol, J).Value) Then
                                         Dim Test As Integer = CType(WrkGrd(PntCol, J).Value, Integer)
                                         If Val2.Equals(Test) Then ErrPnt = True : Exit For
                                     End If

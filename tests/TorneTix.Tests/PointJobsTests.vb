@@ -665,7 +665,7 @@ Public Class PointJobsTests
     Public Sub PntEdtSprSelectsDuplicateLocationsAndANumberRange()
         ' A point that is not a number (A5) lies in no number range.
         NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "A5,3,0,0,E", "3,0,0,7,C", "4,2,0,0,D")
-        Dim Dup As String() = Nothing, Rng As String() = Nothing
+        Dim Dup As String() = Nothing, Rng As String() = Nothing, Added As String() = Nothing
         PtDialog(New PntEditSpread(),
                     Sub(F)
                         Dim Grd As DataGridView = Find(Of DataGridView)(F, "WrkGrd")
@@ -676,9 +676,16 @@ Public Class PointJobsTests
                         Grd.ClearSelection()
                         PtPart(Of ToolStripMenuItem)(F, "SelRng").PerformClick()
                         Rng = Picked()
+                        ' Add to Point renumbers the picked points; A5, picked too, is no number and stays.
+                        Grd.Rows.Cast(Of DataGridViewRow).First(Function(R) CStr(R.Cells(0).Value) = "A5").Selected = True
+                        PtPart(Of ToolStripComboBox)(F, "ActLst").Text = "Add to Point"
+                        PtPart(Of ToolStripTextBox)(F, "ValOne").Text = "10"
+                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
+                        Added = Grd.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(0).Value)).OrderBy(Function(S) S).ToArray()
                     End Sub, {"2", "3"})
         Assert.Equal({"1", "3"}, Dup)
         Assert.Equal({"2", "3"}, Rng)
+        Assert.Equal({"1", "12", "13", "4", "A5"}, Added)
     End Sub
 
     <Fact>
