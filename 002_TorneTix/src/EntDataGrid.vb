@@ -721,6 +721,8 @@ Public Class EntDataGrid
                 Col = WrkTbl.Columns.Add(Prp, GetType(String))
             End Select
             FldLst.Items.Add(Prp)
+            ' Mono's grid makes no column of its own for a column added to the bound table.
+            If Col IsNot Nothing AndAlso Not WrkGrd.Columns.Contains(Prp) Then WrkGrd.Columns.Add(New DataGridViewTextBoxColumn With {.Name = Prp, .DataPropertyName = Prp})
             ' With ColObj checked, the field is also added to every collected object.
             If ColObj.Checked Then
               EntityData.FieldAdd(TblNam.Text, Prp, PrpDic(Prp), "", OidLst)

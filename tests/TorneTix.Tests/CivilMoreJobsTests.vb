@@ -262,6 +262,8 @@ Public Class CivilMoreJobsTests
                      Listed = Grd.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Handle").Value)).ToArray()
                      Find(Of TextBox)(f, "SngNam").Text = "OWNER"
                      CivItem(f, "ColAdd").PerformClick()
+                     Find(Of ListBox)(f, "PrpLst").SelectedItem = "Layer"
+                     CivItem(f, "PrpAdd").PerformClick()
                      Grd.CurrentCell = Grd.Rows(0).Cells("OWNER")
                      Grd.BeginEdit(True)
                      Grd.EditingControl.Text = "SMITH"
@@ -269,7 +271,7 @@ Public Class CivilMoreJobsTests
                      CivItem(f, "Accept").PerformClick()
                  End Sub, {"all"})
         Assert.Equal({Lot}, Listed)
-        Assert.Equal({"DSMW_XDATA", "OWNER¦SMITH"}, CivXdata(CivByHandle(Lot), "DSMW_XDATA"))
+        Assert.Equal({"DSMW_XDATA", "OWNER¦SMITH", "Layer¦0"}, CivXdata(CivByHandle(Lot), "DSMW_XDATA"))
     End Sub
 
     ' A contour: a light polyline at that elevation; its handle.
