@@ -95,7 +95,7 @@ Partial Class AliStation
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.BtnLyo.AutoSize = True
+        Me.BtnLyo.AutoSize = False
         Me.BtnLyo.ColumnCount = 3
         Me.FrmLyo.SetColumnSpan(Me.BtnLyo, 2)
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
@@ -141,7 +141,7 @@ Partial Class AliStation
         '
         'AliFrm
         '
-        Me.AliFrm.AutoSize = True
+        Me.AliFrm.AutoSize = False
         Me.AliFrm.Controls.Add(Me.AliLyo)
         Me.AliFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.AliFrm.Location = New System.Drawing.Point(3, 3)
@@ -307,7 +307,7 @@ Partial Class AliStation
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(202, 3)
@@ -320,7 +320,7 @@ Partial Class AliStation
         '
         Me.PrmLyo.AutoSize = True
         Me.PrmLyo.ColumnCount = 2
-        Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 87.0!))
+        Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.PrmLyo.Controls.Add(Me.DrwScl, 1, 5)
         Me.PrmLyo.Controls.Add(Me.LayLbl, 0, 4)
@@ -471,7 +471,7 @@ Partial Class AliStation
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
+        Me.OptFrm.AutoSize = False
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(202, 274)
@@ -625,7 +625,7 @@ Partial Class AliStation
         '
         'TplFrm
         '
-        Me.TplFrm.AutoSize = True
+        Me.TplFrm.AutoSize = False
         Me.TplFrm.Controls.Add(Me.TplLyo)
         Me.TplFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TplFrm.Location = New System.Drawing.Point(202, 161)
@@ -638,7 +638,7 @@ Partial Class AliStation
         '
         Me.TplLyo.AutoSize = True
         Me.TplLyo.ColumnCount = 2
-        Me.TplLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 87.0!))
+        Me.TplLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TplLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TplLyo.Controls.Add(Me.TplCue, 1, 3)
         Me.TplLyo.Controls.Add(Me.Label2, 0, 3)

@@ -107,7 +107,7 @@ Partial Class AppXmlImport
         '
         'FilFrm
         '
-        Me.FilFrm.AutoSize = True
+        Me.FilFrm.AutoSize = False
         Me.FilFrm.Controls.Add(Me.FilLyo)
         Me.FilFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FilFrm.Location = New System.Drawing.Point(3, 3)
@@ -167,7 +167,7 @@ Partial Class AppXmlImport
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 57)

@@ -199,7 +199,7 @@ Partial Class CrvCalcDia
         '
         Me.PrmFrm.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Location = New System.Drawing.Point(468, 58)
         Me.PrmFrm.Name = "PrmFrm"

@@ -135,7 +135,7 @@ Partial Class DrwMapGrid
         'CrdFrm
         '
         Me.CrdFrm.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CrdFrm.AutoSize = True
+        Me.CrdFrm.AutoSize = False
         Me.CrdFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.SetColumnSpan(Me.CrdFrm, 2)
         Me.CrdFrm.Controls.Add(Me.CrdLyo)
@@ -303,7 +303,7 @@ Partial Class DrwMapGrid
         '
         'LabFrm
         '
-        Me.LabFrm.AutoSize = True
+        Me.LabFrm.AutoSize = False
         Me.LabFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.LabFrm.Controls.Add(Me.LabLyo)
         Me.LabFrm.Location = New System.Drawing.Point(3, 3)
@@ -381,7 +381,7 @@ Partial Class DrwMapGrid
         '
         'TicFrm
         '
-        Me.TicFrm.AutoSize = True
+        Me.TicFrm.AutoSize = False
         Me.TicFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.TicFrm.Controls.Add(Me.TicLyo)
         Me.TicFrm.Location = New System.Drawing.Point(3, 126)
@@ -459,7 +459,7 @@ Partial Class DrwMapGrid
         Me.HorFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.HorFrm.AutoSize = True
+        Me.HorFrm.AutoSize = False
         Me.HorFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.HorFrm.Controls.Add(Me.HorLyo)
         Me.HorFrm.Location = New System.Drawing.Point(3, 80)
@@ -564,7 +564,7 @@ Partial Class DrwMapGrid
         Me.VerFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.VerFrm.AutoSize = True
+        Me.VerFrm.AutoSize = False
         Me.VerFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.VerFrm.Controls.Add(Me.VerLyo)
         Me.VerFrm.Location = New System.Drawing.Point(187, 80)
@@ -667,7 +667,7 @@ Partial Class DrwMapGrid
         'PrmFrm
         '
         Me.PrmFrm.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.SetColumnSpan(Me.PrmFrm, 2)
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
@@ -916,8 +916,8 @@ Partial Class DrwMapGrid
         Me.FrmLyo.AutoSize = True
         Me.FrmLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.ColumnCount = 3
-        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 49.99999!))
-        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.00001!))
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.FrmLyo.Controls.Add(Me.RgtLyo, 2, 0)
         Me.FrmLyo.Controls.Add(Me.VerFrm, 1, 1)

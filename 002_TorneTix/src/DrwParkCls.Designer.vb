@@ -78,7 +78,7 @@ Partial Class DrwParkCls
         '
         'FloLyo
         '
-        Me.FloLyo.AutoSize = True
+        Me.FloLyo.AutoSize = False
         Me.FloLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FloLyo.Controls.Add(Me.Accept)
         Me.FloLyo.Controls.Add(Me.Cancel)

@@ -70,7 +70,7 @@ Partial Class EntDataCont
         '
         Me.PlnFrm.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PlnFrm.AutoSize = True
+        Me.PlnFrm.AutoSize = False
         Me.PlnFrm.Controls.Add(Me.PlnLyo)
         Me.PlnFrm.Location = New System.Drawing.Point(3, 3)
         Me.PlnFrm.Name = "PlnFrm"
@@ -247,7 +247,7 @@ Partial Class EntDataCont
         '
         Me.FndFrm.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.FndFrm.AutoSize = True
+        Me.FndFrm.AutoSize = False
         Me.FndFrm.Controls.Add(Me.FndLyo)
         Me.FndFrm.Location = New System.Drawing.Point(3, 55)
         Me.FndFrm.Name = "FndFrm"

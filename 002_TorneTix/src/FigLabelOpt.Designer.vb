@@ -125,12 +125,9 @@ Partial Class FigLabelOpt
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.BtnLyo.AutoSize = True
+        Me.BtnLyo.AutoSize = False
         Me.BtnLyo.ColumnCount = 2
         Me.FrmLyo.SetColumnSpan(Me.BtnLyo, 2)
-        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
         Me.BtnLyo.Controls.Add(Me.Accept, 0, 0)
@@ -165,7 +162,7 @@ Partial Class FigLabelOpt
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 415)
@@ -315,6 +312,7 @@ Partial Class FigLabelOpt
         '
         Me.MinVal.Name = "MinVal"
         Me.MinVal.Size = New System.Drawing.Size(45, 25)
+        Me.MinVal.TextBox.MinimumSize = New System.Drawing.Size(45, 0)
         '
         'RngMin
         '
@@ -333,6 +331,7 @@ Partial Class FigLabelOpt
         '
         Me.MaxVal.Name = "MaxVal"
         Me.MaxVal.Size = New System.Drawing.Size(45, 25)
+        Me.MaxVal.TextBox.MinimumSize = New System.Drawing.Size(45, 0)
         '
         'RngMax
         '
@@ -351,6 +350,7 @@ Partial Class FigLabelOpt
         '
         Me.IntVal.Name = "IntVal"
         Me.IntVal.Size = New System.Drawing.Size(36, 25)
+        Me.IntVal.TextBox.MinimumSize = New System.Drawing.Size(36, 0)
         '
         'RngBld
         '
@@ -638,7 +638,7 @@ Partial Class FigLabelOpt
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
+        Me.ObjFrm.AutoSize = False
         Me.ObjFrm.Controls.Add(Me.ObjFlo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ObjFrm.Location = New System.Drawing.Point(3, 3)
@@ -660,6 +660,7 @@ Partial Class FigLabelOpt
         Me.ObjFlo.Location = New System.Drawing.Point(3, 16)
         Me.ObjFlo.Name = "ObjFlo"
         Me.ObjFlo.Size = New System.Drawing.Size(141, 114)
+        Me.ObjFlo.WrapContents = False
         '
         'LabArc
         '

@@ -83,7 +83,7 @@ Partial Class FigSubdivide
         '
         'BndFrm
         '
-        Me.BndFrm.AutoSize = True
+        Me.BndFrm.AutoSize = False
         Me.BndFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.BndFrm.Controls.Add(Me.BndLyo)
         Me.BndFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -130,7 +130,7 @@ Partial Class FigSubdivide
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -216,7 +216,7 @@ Partial Class FigSubdivide
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.BtnLyo.AutoSize = True
+        Me.BtnLyo.AutoSize = False
         Me.BtnLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.BtnLyo.ColumnCount = 3
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))

@@ -166,7 +166,7 @@ Partial Class GeoBorePoints
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
+        Me.PrmFrm.AutoSize = False
         Me.FrmLyo.SetColumnSpan(Me.PrmFrm, 2)
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -180,7 +180,7 @@ Partial Class GeoBorePoints
         '
         Me.PrmLyo.AutoSize = True
         Me.PrmLyo.ColumnCount = 2
-        Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle)
+        Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle)
         Me.PrmLyo.Controls.Add(Me.SepPts, 0, 1)
         Me.PrmLyo.Controls.Add(Me.ConStr, 0, 0)

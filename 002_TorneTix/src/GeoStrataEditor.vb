@@ -99,7 +99,10 @@ Public Class GeoStrataEditor
         If System.IO.File.Exists(CurFil) Then
             FileLoad(CurFil)
         Else
+            ' Column autosizing stays off while the grid binds its table, and is restored after.
+            PrcGrd.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
             PrcGrd.DataSource = GeoBoreSupport.StrataTableNew()
+            PrcGrd.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         End If
 
     End Sub
@@ -112,7 +115,9 @@ Public Class GeoStrataEditor
         ' Lets the command-line message appear before the load blocks the form.
         GenSystem.DoEvents()
         'Load the Last Opened File
+        PrcGrd.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         PrcGrd.DataSource = GeoBoreSupport.StrataTableGet(FilNam)
+        PrcGrd.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         'Set our form caption
         CurFil = FilNam
         Me.Text = TitStr & " [" & CurFil & "]"

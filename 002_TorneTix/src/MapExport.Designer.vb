@@ -87,7 +87,7 @@ Partial Class MapExport
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
+        Me.ObjFrm.AutoSize = False
         Me.ObjFrm.Controls.Add(Me.ObjLyo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ObjFrm.Location = New System.Drawing.Point(3, 3)
@@ -129,7 +129,7 @@ Partial Class MapExport
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
+        Me.OutFrm.AutoSize = False
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.Location = New System.Drawing.Point(3, 57)
@@ -282,7 +282,7 @@ Partial Class MapExport
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.BtnLyo.AutoSize = True
+        Me.BtnLyo.AutoSize = False
         Me.BtnLyo.ColumnCount = 3
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))

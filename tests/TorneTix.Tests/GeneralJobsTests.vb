@@ -311,11 +311,7 @@ Public Class GeneralJobsTests
         Dim Old As String = MapDefault.GeoCstFil
         MapDefault.GeoCstFil = Src
         Try
-            ' Mono sizes a bound grid's columns over rows that do not yet hold their cells, so the
-            ' grid's column autosize is turned off.
-            Dim Dlg As New GeoStrataEditor
-            Find(Of DataGridView)(Dlg, "PrcGrd").AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-            GjDialog(Dlg, Out,
+            GjDialog(New GeoStrataEditor, Out,
                      Sub(f)
                          Find(Of DataGridView)(f, "PrcGrd").Item("Strata", 1).Value = "SILTY SAND"
                          PrjKit.ClickTool(f, "FilSav")
