@@ -148,7 +148,7 @@ Partial Class PntAddDialog
         Me.MainLayout.ColumnCount = 4
         Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle)
         Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle)
+        Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 27.0!))
         Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 40.0!))
         Me.MainLayout.Controls.Add(Me.Label6, 0, 1)
         Me.MainLayout.Controls.Add(Me.PntDes, 1, 6)
@@ -292,7 +292,6 @@ Partial Class PntAddDialog
         'PntNor
         '
         Me.PntNor.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PntNor.AutoSize = True
         Me.PntNor.DecimalPlaces = 4
         Me.PntNor.Location = New System.Drawing.Point(70, 73)
         Me.PntNor.Maximum = New Decimal(New Integer() {999999999, 0, 0, 0})
@@ -304,7 +303,6 @@ Partial Class PntAddDialog
         'PntEas
         '
         Me.PntEas.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PntEas.AutoSize = True
         Me.PntEas.DecimalPlaces = 4
         Me.PntEas.Location = New System.Drawing.Point(70, 99)
         Me.PntEas.Maximum = New Decimal(New Integer() {999999999, 0, 0, 0})

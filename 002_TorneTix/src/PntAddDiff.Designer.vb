@@ -144,7 +144,6 @@ Partial Class PntAddDiff
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.Location = New System.Drawing.Point(3, 305)
@@ -287,7 +286,6 @@ Partial Class PntAddDiff
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
@@ -588,7 +586,6 @@ Partial Class PntAddDiff
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.BtnLyo.AutoSize = True
         Me.BtnLyo.ColumnCount = 3
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))

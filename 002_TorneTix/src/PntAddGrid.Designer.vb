@@ -177,7 +177,6 @@ Partial Class PntAddGrid
         '
         'GrdFrm
         '
-        Me.GrdFrm.AutoSize = True
         Me.GrdFrm.Controls.Add(Me.GrdLyo)
         Me.GrdFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GrdFrm.Location = New System.Drawing.Point(3, 184)
@@ -228,7 +227,6 @@ Partial Class PntAddGrid
         '
         'CorFrm
         '
-        Me.CorFrm.AutoSize = True
         Me.CorFrm.Controls.Add(Me.CorLyo)
         Me.CorFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CorFrm.Location = New System.Drawing.Point(3, 3)

@@ -74,7 +74,6 @@ Partial Class PntAddObjects
         '
         'PrcFrm
         '
-        Me.PrcFrm.AutoSize = True
         Me.PrcFrm.Controls.Add(Me.PrcLyo)
         Me.PrcFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrcFrm.Location = New System.Drawing.Point(3, 3)
@@ -119,7 +118,6 @@ Partial Class PntAddObjects
         '
         'ProFrm
         '
-        Me.ProFrm.AutoSize = True
         Me.ProFrm.Controls.Add(Me.ProLyo)
         Me.ProFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ProFrm.Location = New System.Drawing.Point(3, -147)
@@ -490,7 +488,6 @@ Partial Class PntAddObjects
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(3, -5)
@@ -562,7 +559,7 @@ Partial Class PntAddObjects
         Me.AcceptButton = Me.Accept
         Me.AutoSize = False
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(201, 433)
+        Me.ClientSize = New System.Drawing.Size(227, 433)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

@@ -128,7 +128,6 @@ Partial Class PntConvBlock
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
@@ -358,7 +357,6 @@ Partial Class PntConvBlock
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(3, 278)

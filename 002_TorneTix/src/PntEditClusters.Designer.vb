@@ -377,7 +377,6 @@ Partial Class PntEditClusters
         '
         'PtsFrm
         '
-        Me.PtsFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.PtsFrm, 4)
         Me.PtsFrm.Controls.Add(Me.PtrLyo)
         Me.PtsFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -606,6 +605,7 @@ Partial Class PntEditClusters
         Me.DesFrm.Controls.Add(Me.DesLon)
         Me.DesFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DesFrm.Location = New System.Drawing.Point(372, 65)
+        Me.DesFrm.Margin = New System.Windows.Forms.Padding(1, 3, 3, 3)
         Me.DesFrm.Name = "DesFrm"
         Me.DesFrm.Size = New System.Drawing.Size(119, 129)
         Me.DesFrm.Text = "Description"

@@ -92,7 +92,6 @@ Partial Class PntFileCombine
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.Location = New System.Drawing.Point(3, 205)
@@ -193,7 +192,6 @@ Partial Class PntFileCombine
         '
         'StaFrm
         '
-        Me.StaFrm.AutoSize = True
         Me.StaFrm.Controls.Add(Me.StaLyo)
         Me.StaFrm.Location = New System.Drawing.Point(3, 284)
         Me.StaFrm.Name = "StaFrm"
@@ -369,7 +367,6 @@ Partial Class PntFileCombine
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.BtnLyo.AutoSize = True
         Me.BtnLyo.ColumnCount = 3
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))

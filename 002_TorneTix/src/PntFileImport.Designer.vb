@@ -308,7 +308,6 @@ Partial Class PntFileImport
         '
         'MatFrm
         '
-        Me.MatFrm.AutoSize = True
         Me.MatFrm.Controls.Add(Me.MatLyo)
         Me.MatFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.MatFrm.Location = New System.Drawing.Point(3, 167)
@@ -561,7 +560,6 @@ Partial Class PntFileImport
         '
         'ModFrm
         '
-        Me.ModFrm.AutoSize = True
         Me.ModFrm.Controls.Add(Me.ModLyo)
         Me.ModFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ModFrm.Location = New System.Drawing.Point(3, 338)
@@ -681,7 +679,6 @@ Partial Class PntFileImport
         Me.ExiFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ExiFrm.AutoSize = True
         Me.ExiFrm.Controls.Add(Me.ExiLyo)
         Me.ExiFrm.Location = New System.Drawing.Point(3, 459)
         Me.ExiFrm.Name = "ExiFrm"

@@ -629,7 +629,7 @@ Partial Class PntFileText
         Me.ResGrd.RowHeadersVisible = False
         Me.ResGrd.RowHeadersWidth = 28
         Me.ResGrd.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.ResGrd.Size = New System.Drawing.Size(675, 187)
+        Me.ResGrd.Size = New System.Drawing.Size(563, 187)
         '
         'ColPnt
         '
@@ -709,13 +709,11 @@ Partial Class PntFileText
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
         Me.PrmFrm.Name = "PrmFrm"
-        Me.TopLyo.SetRowSpan(Me.PrmFrm, 2)
         Me.PrmFrm.Size = New System.Drawing.Size(651, 77)
         Me.PrmFrm.Text = "Parameters"
         '
@@ -819,13 +817,11 @@ Partial Class PntFileText
         '
         'CtlFrm
         '
-        Me.CtlFrm.AutoSize = True
         Me.CtlFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CtlFrm.Controls.Add(Me.CtlLyo)
         Me.CtlFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CtlFrm.Location = New System.Drawing.Point(660, 3)
         Me.CtlFrm.Name = "CtlFrm"
-        Me.TopLyo.SetRowSpan(Me.CtlFrm, 2)
         Me.CtlFrm.Size = New System.Drawing.Size(128, 77)
         Me.CtlFrm.Text = "Control"
         '

@@ -97,7 +97,6 @@ Partial Class PntShapeRead
         Me.ShoHlp.Size = New System.Drawing.Size(79, 30)
         Me.ShoHlp.Text = "Help ..."
         'OutFrm
-        Me.OutFrm.AutoSize = True
         Me.OutFrm.Controls.Add(Me.PrcLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.Location = New System.Drawing.Point(3, 388)
@@ -130,7 +129,6 @@ Partial Class PntShapeRead
         Me.GrpLbl.Text = "Point Group:"
         Me.GrpLbl.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         'PrmFrm
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.ShpLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
@@ -180,7 +178,6 @@ Partial Class PntShapeRead
         Me.ShpFil.Size = New System.Drawing.Size(196, 42)
         Me.ShpFil.Text = " "
         'FldFrm
-        Me.FldFrm.AutoSize = True
         Me.FldFrm.Controls.Add(Me.FldLyo)
         Me.FldFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FldFrm.Location = New System.Drawing.Point(3, 80)
