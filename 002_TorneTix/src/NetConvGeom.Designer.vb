@@ -222,7 +222,6 @@ Partial Class NetConvGeom
         Me.SurLst.FormattingEnabled = True
         Me.SurLst.Location = New System.Drawing.Point(90, 2)
         Me.SurLst.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
-        Me.SurLst.MinimumSize = New System.Drawing.Size(0, 69)
         Me.SurLst.Name = "SurLst"
         Me.SurLst.Size = New System.Drawing.Size(144, 69)
         Me.SurLst.Sorted = True
@@ -365,7 +364,6 @@ Partial Class NetConvGeom
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
         Me.ObjFrm.Controls.Add(Me.ObjLyo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ObjFrm.Location = New System.Drawing.Point(3, 3)

@@ -50,7 +50,6 @@ Partial Class SurDrape
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
         Me.ObjFrm.Controls.Add(Me.ObjLyo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ObjFrm.Location = New System.Drawing.Point(3, 3)
@@ -118,7 +117,6 @@ Partial Class SurDrape
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 57)

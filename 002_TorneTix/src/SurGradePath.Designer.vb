@@ -76,14 +76,13 @@ Partial Class SurGradePath
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
         Me.PrmFrm.Name = "PrmFrm"
         Me.PrmFrm.Padding = New System.Windows.Forms.Padding(3, 3, 3, 6)
-        Me.PrmFrm.Size = New System.Drawing.Size(241, 276)
+        Me.PrmFrm.Size = New System.Drawing.Size(241, 313)
         Me.PrmFrm.Text = "Parameters"
         '
         'PrmLyo
@@ -199,7 +198,6 @@ Partial Class SurGradePath
         'PerGrd
         '
         Me.PerGrd.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PerGrd.AutoSize = True
         Me.PerGrd.DecimalPlaces = 2
         Me.PerGrd.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
         Me.PerGrd.Location = New System.Drawing.Point(93, 56)
@@ -255,7 +253,6 @@ Partial Class SurGradePath
         'MaxVal
         '
         Me.MaxVal.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.MaxVal.AutoSize = True
         Me.MaxVal.DecimalPlaces = 2
         Me.MaxVal.Increment = New Decimal(New Integer() {5, 0, 0, 65536})
         Me.MaxVal.Location = New System.Drawing.Point(93, 82)
@@ -298,7 +295,6 @@ Partial Class SurGradePath
         'HorVal
         '
         Me.HorVal.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.HorVal.AutoSize = True
         Me.HorVal.DecimalPlaces = 2
         Me.HorVal.Increment = New Decimal(New Integer() {5, 0, 0, 65536})
         Me.HorVal.Location = New System.Drawing.Point(93, 150)
@@ -330,7 +326,6 @@ Partial Class SurGradePath
         'TolVal
         '
         Me.TolVal.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TolVal.AutoSize = True
         Me.TolVal.DecimalPlaces = 2
         Me.TolVal.Increment = New Decimal(New Integer() {1, 0, 0, 131072})
         Me.TolVal.Location = New System.Drawing.Point(93, 176)

@@ -128,12 +128,11 @@ Partial Class SurGradeVecs
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
         Me.PrmFrm.Name = "PrmFrm"
-        Me.PrmFrm.Size = New System.Drawing.Size(146, 96)
+        Me.PrmFrm.Size = New System.Drawing.Size(146, 335)
         Me.PrmFrm.Text = "Parameters"
         '
         'PrmLyo

@@ -125,7 +125,6 @@ Partial Class SurGridRecon
         '
         'SrcFrm
         '
-        Me.SrcFrm.AutoSize = True
         Me.SrcFrm.Controls.Add(Me.SrcLyo)
         Me.SrcFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SrcFrm.Location = New System.Drawing.Point(3, 3)
@@ -337,7 +336,6 @@ Partial Class SurGridRecon
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 79)

@@ -327,13 +327,12 @@ Partial Class SurMassPoints
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 186)
         Me.PrmFrm.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
         Me.PrmFrm.Name = "PrmFrm"
-        Me.PrmFrm.Size = New System.Drawing.Size(387, 124)
+        Me.PrmFrm.Size = New System.Drawing.Size(405, 125)
         Me.PrmFrm.Text = "Filters"
         '
         'PrmLyo
@@ -408,7 +407,6 @@ Partial Class SurMassPoints
         'IntVal
         '
         Me.IntVal.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.IntVal.AutoSize = True
         Me.IntVal.DecimalPlaces = 3
         Me.IntVal.Increment = New Decimal(New Integer() {5, 0, 0, 131072})
         Me.IntVal.Location = New System.Drawing.Point(140, 85)
@@ -431,7 +429,6 @@ Partial Class SurMassPoints
         'IntTol
         '
         Me.IntTol.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.IntTol.AutoSize = True
         Me.PrmLyo.SetColumnSpan(Me.IntTol, 2)
         Me.IntTol.DecimalPlaces = 3
         Me.IntTol.Increment = New Decimal(New Integer() {5, 0, 0, 131072})
@@ -487,7 +484,6 @@ Partial Class SurMassPoints
         'FacVal
         '
         Me.FacVal.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.FacVal.AutoSize = True
         Me.PrmLyo.SetColumnSpan(Me.FacVal, 2)
         Me.FacVal.DecimalPlaces = 4
         Me.FacVal.Increment = New Decimal(New Integer() {5, 0, 0, 131072})
@@ -521,7 +517,6 @@ Partial Class SurMassPoints
         'ElvMin
         '
         Me.ElvMin.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ElvMin.AutoSize = True
         Me.ElvMin.DecimalPlaces = 3
         Me.ElvMin.Increment = New Decimal(New Integer() {50, 0, 0, 65536})
         Me.ElvMin.Location = New System.Drawing.Point(140, 44)
@@ -547,7 +542,6 @@ Partial Class SurMassPoints
         'ElvMax
         '
         Me.ElvMax.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ElvMax.AutoSize = True
         Me.PrmLyo.SetColumnSpan(Me.ElvMax, 2)
         Me.ElvMax.DecimalPlaces = 3
         Me.ElvMax.Increment = New Decimal(New Integer() {50, 0, 0, 65536})
@@ -605,7 +599,6 @@ Partial Class SurMassPoints
         'BndSeg
         '
         Me.BndSeg.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.BndSeg.AutoSize = True
         Me.PrmLyo.SetColumnSpan(Me.BndSeg, 2)
         Me.BndSeg.DecimalPlaces = 1
         Me.BndSeg.Location = New System.Drawing.Point(275, 1)
@@ -639,7 +632,6 @@ Partial Class SurMassPoints
         'DisTol
         '
         Me.DisTol.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.DisTol.AutoSize = True
         Me.DisTol.DecimalPlaces = 3
         Me.DisTol.Increment = New Decimal(New Integer() {5, 0, 0, 131072})
         Me.DisTol.Location = New System.Drawing.Point(140, 23)
@@ -683,13 +675,12 @@ Partial Class SurMassPoints
         '
         'StaFrm
         '
-        Me.StaFrm.AutoSize = True
         Me.StaFrm.Controls.Add(Me.StaLyo)
         Me.StaFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.StaFrm.Location = New System.Drawing.Point(3, 427)
         Me.StaFrm.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
         Me.StaFrm.Name = "StaFrm"
-        Me.StaFrm.Size = New System.Drawing.Size(387, 67)
+        Me.StaFrm.Size = New System.Drawing.Size(387, 76)
         Me.StaFrm.Text = "Process Status"
         '
         'StaLyo
@@ -788,7 +779,6 @@ Partial Class SurMassPoints
         Me.OutFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OutFrm.AutoSize = True
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Location = New System.Drawing.Point(3, 314)
         Me.OutFrm.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)

@@ -98,7 +98,6 @@ Partial Class SurPlotAll
         '
         'DrwFrm
         '
-        Me.DrwFrm.AutoSize = True
         Me.DrwFrm.Controls.Add(Me.DrwLyo)
         Me.DrwFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DrwFrm.Location = New System.Drawing.Point(183, 118)
@@ -280,7 +279,6 @@ Partial Class SurPlotAll
         '
         'SpcFrm
         '
-        Me.SpcFrm.AutoSize = True
         Me.SpcFrm.Controls.Add(Me.SpcLyo)
         Me.SpcFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SpcFrm.Location = New System.Drawing.Point(3, 118)
@@ -387,7 +385,6 @@ Partial Class SurPlotAll
         '
         'LimFrm
         '
-        Me.LimFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.LimFrm, 2)
         Me.LimFrm.Controls.Add(Me.LimLyo)
         Me.LimFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -473,7 +470,6 @@ Partial Class SurPlotAll
         '
         'Frame3
         '
-        Me.Frame3.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.Frame3, 2)
         Me.Frame3.Controls.Add(Me.ExaLyo)
         Me.Frame3.Dock = System.Windows.Forms.DockStyle.Fill
@@ -561,7 +557,6 @@ Partial Class SurPlotAll
         Me.PrjFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PrjFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.PrjFrm, 2)
         Me.PrjFrm.Controls.Add(Me.PrjLyo)
         Me.PrjFrm.Location = New System.Drawing.Point(183, 429)
@@ -621,7 +616,6 @@ Partial Class SurPlotAll
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(312, 118)

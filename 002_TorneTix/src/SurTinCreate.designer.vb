@@ -58,12 +58,11 @@ Partial Class SurTinCreate
         '
         'SrcFrm
         '
-        Me.SrcFrm.AutoSize = True
         Me.SrcFrm.Controls.Add(Me.SrcLyo)
         Me.SrcFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SrcFrm.Location = New System.Drawing.Point(3, 3)
         Me.SrcFrm.Name = "SrcFrm"
-        Me.SrcFrm.Size = New System.Drawing.Size(296, 106)
+        Me.SrcFrm.Size = New System.Drawing.Size(296, 109)
         Me.SrcFrm.Text = "Source Data"
         '
         'SrcLyo
@@ -235,7 +234,6 @@ Partial Class SurTinCreate
         '
         'StoFrm
         '
-        Me.StoFrm.AutoSize = True
         Me.StoFrm.Controls.Add(Me.StoLyo)
         Me.StoFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.StoFrm.Location = New System.Drawing.Point(3, 203)

@@ -132,11 +132,10 @@ Partial Class SurWebElev
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
-        Me.FrmLyo.Size = New System.Drawing.Size(262, 309)
+        Me.FrmLyo.Size = New System.Drawing.Size(275, 365)
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -251,7 +250,6 @@ Partial Class SurWebElev
         'GrdInt
         '
         Me.GrdInt.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GrdInt.AutoSize = True
         Me.GrdInt.DecimalPlaces = 1
         Me.GrdInt.Increment = New Decimal(New Integer() {5, 0, 0, 0})
         Me.GrdInt.Location = New System.Drawing.Point(70, 122)
@@ -337,14 +335,13 @@ Partial Class SurWebElev
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
         Me.OutFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.Location = New System.Drawing.Point(3, 172)
         Me.OutFrm.Name = "OutFrm"
         Me.OutFrm.Padding = New System.Windows.Forms.Padding(6, 3, 6, 3)
-        Me.OutFrm.Size = New System.Drawing.Size(269, 99)
+        Me.OutFrm.Size = New System.Drawing.Size(269, 155)
         Me.OutFrm.Text = "Output"
         '
         'OutLyo
