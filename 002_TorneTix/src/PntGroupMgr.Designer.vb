@@ -331,6 +331,7 @@ Partial Class PntGroupMgr
         '
         'FldOne
         '
+        Me.FldOne.TextBox.MinimumSize = New System.Drawing.Size(72, 0)
         Me.FldOne.Name = "FldOne"
         Me.FldOne.Size = New System.Drawing.Size(72, 25)
         '
@@ -353,6 +354,7 @@ Partial Class PntGroupMgr
         '
         'FldTwo
         '
+        Me.FldTwo.TextBox.MinimumSize = New System.Drawing.Size(72, 0)
         Me.FldTwo.Name = "FldTwo"
         Me.FldTwo.Size = New System.Drawing.Size(72, 25)
         '
