@@ -181,7 +181,6 @@ Partial Class ParManager
         '
         'PlnFrm
         '
-        Me.PlnFrm.AutoSize = True
         Me.PlnFrm.Controls.Add(Me.PlnLyo)
         Me.PlnFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PlnFrm.Location = New System.Drawing.Point(3, 271)
@@ -254,7 +253,6 @@ Partial Class ParManager
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(3, 3)

@@ -125,7 +125,6 @@ Partial Class ParShapeRead
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
         Me.PrmFrm.Controls.Add(Me.ShpLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.Location = New System.Drawing.Point(3, 3)
@@ -185,7 +184,6 @@ Partial Class ParShapeRead
         '
         'FldFrm
         '
-        Me.FldFrm.AutoSize = True
         Me.FldFrm.Controls.Add(Me.FldLyo)
         Me.FldFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FldFrm.Location = New System.Drawing.Point(3, 156)
@@ -412,7 +410,6 @@ Partial Class ParShapeRead
         '
         'WinFrm
         '
-        Me.WinFrm.AutoSize = True
         Me.WinFrm.Controls.Add(Me.WinLyo)
         Me.WinFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.WinFrm.Location = New System.Drawing.Point(3, 80)

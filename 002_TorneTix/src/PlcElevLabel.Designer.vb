@@ -105,7 +105,6 @@ Partial Class PlcElevLabel
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.ObjFrm, 2)
         Me.ObjFrm.Controls.Add(Me.ObjLyo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -241,7 +240,6 @@ Partial Class PlcElevLabel
         '
         'SpcFrm
         '
-        Me.SpcFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.SpcFrm, 2)
         Me.SpcFrm.Controls.Add(Me.SpcLyo)
         Me.SpcFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -430,7 +428,7 @@ Partial Class PlcElevLabel
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.Size = New System.Drawing.Size(260, 302)
         '
         'BtnLyo

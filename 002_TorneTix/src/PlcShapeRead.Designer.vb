@@ -56,7 +56,6 @@ Partial Class PlcShapeRead
         '
         'FldFrm
         '
-        Me.FldFrm.AutoSize = True
         Me.FldFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FldFrm.Controls.Add(Me.FldLyo)
         Me.FldFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -180,7 +179,6 @@ Partial Class PlcShapeRead
         'ConInt
         '
         Me.ConInt.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ConInt.AutoSize = True
         Me.ConInt.Location = New System.Drawing.Point(83, 101)
         Me.ConInt.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
         Me.ConInt.Name = "ConInt"
@@ -205,7 +203,7 @@ Partial Class PlcShapeRead
         Me.ShpLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.ShpLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.ShpLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-        Me.ShpLyo.Controls.Add(Me.CrdSel, 3, 1)
+        Me.ShpLyo.Controls.Add(Me.CrdSel, 2, 1)
         Me.ShpLyo.Controls.Add(Me.SysLbl, 0, 1)
         Me.ShpLyo.Controls.Add(Me.ShpLab, 0, 0)
         Me.ShpLyo.Controls.Add(Me.ShpSel, 2, 0)
@@ -284,7 +282,6 @@ Partial Class PlcShapeRead
         'BtnLyo
         '
         Me.BtnLyo.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom), System.Windows.Forms.AnchorStyles)
-        Me.BtnLyo.AutoSize = True
         Me.BtnLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.BtnLyo.ColumnCount = 3
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))

@@ -135,7 +135,6 @@ Partial Class PrjAltGrid
         '
         'SysFrm
         '
-        Me.SysFrm.AutoSize = True
         Me.SysFrm.Controls.Add(Me.SysLyo)
         Me.SysFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SysFrm.Location = New System.Drawing.Point(3, 3)
@@ -192,7 +191,7 @@ Partial Class PrjAltGrid
         Me.SysDes.Location = New System.Drawing.Point(69, 29)
         Me.SysDes.Margin = New System.Windows.Forms.Padding(3)
         Me.SysDes.Name = "SysDes"
-        Me.SysDes.Size = New System.Drawing.Size(215, 40)
+        Me.SysDes.Size = New System.Drawing.Size(27, 40)
         '
         'Label8
         '
@@ -226,7 +225,7 @@ Partial Class PrjAltGrid
         Me.SysNam.Location = New System.Drawing.Point(69, 3)
         Me.SysNam.MaxLength = 0
         Me.SysNam.Name = "SysNam"
-        Me.SysNam.Size = New System.Drawing.Size(215, 20)
+        Me.SysNam.Size = New System.Drawing.Size(27, 20)
         '
         'SysSel
         '
@@ -275,11 +274,10 @@ Partial Class PrjAltGrid
         Me.SysTyp.Location = New System.Drawing.Point(69, 75)
         Me.SysTyp.Margin = New System.Windows.Forms.Padding(3)
         Me.SysTyp.Name = "SysTyp"
-        Me.SysTyp.Size = New System.Drawing.Size(215, 20)
+        Me.SysTyp.Size = New System.Drawing.Size(27, 20)
         '
         'CrdFrm
         '
-        Me.CrdFrm.AutoSize = True
         Me.CrdFrm.Controls.Add(Me.CrdLyo)
         Me.CrdFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CrdFrm.Enabled = False

@@ -231,7 +231,6 @@ Partial Class PrjAltSysSet
         'BtnLyo
         '
         Me.BtnLyo.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.BtnLyo.AutoSize = True
         Me.BtnLyo.ColumnCount = 4
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
@@ -330,7 +329,6 @@ Partial Class PrjAltSysSet
         'DecFld
         '
         Me.DecFld.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.DecFld.AutoSize = True
         Me.DecFld.Location = New System.Drawing.Point(59, 3)
         Me.DecFld.Maximum = New Decimal(New Integer() {8, 0, 0, 0})
         Me.DecFld.Name = "DecFld"

@@ -513,6 +513,7 @@ Partial Class PrjCoordEntry
         '
         'Frame7
         '
+        Me.Frame7.AutoSize = True
         Me.Frame7.Controls.Add(Me.Entry4)
         Me.Frame7.Controls.Add(Me.Entry3)
         Me.Frame7.Controls.Add(Me.Entry1)
@@ -614,7 +615,6 @@ Partial Class PrjCoordEntry
         'BtnLyo
         '
         Me.BtnLyo.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom), System.Windows.Forms.AnchorStyles)
-        Me.BtnLyo.AutoSize = True
         Me.BtnLyo.ColumnCount = 2
         Me.FrmLyo.SetColumnSpan(Me.BtnLyo, 2)
         Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))

@@ -75,7 +75,6 @@ Partial Class PrjExcelParse
         '
         'SysFrm
         '
-        Me.SysFrm.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.SysFrm, 3)
         Me.SysFrm.Controls.Add(Me.SysLyo)
         Me.SysFrm.Dock = System.Windows.Forms.DockStyle.Fill
