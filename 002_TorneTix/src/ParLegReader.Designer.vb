@@ -219,8 +219,8 @@ Partial Class ParLegReader
         Me.RgtLyo.AutoSize = True
         Me.RgtLyo.ColumnCount = 1
         Me.RgtLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle)
-        Me.RgtLyo.Controls.Add(Me.ResBar, 1, 0)
-        Me.RgtLyo.Controls.Add(Me.WrkGrd, 1, 1)
+        Me.RgtLyo.Controls.Add(Me.ResBar, 0, 0)
+        Me.RgtLyo.Controls.Add(Me.WrkGrd, 0, 1)
         Me.RgtLyo.Controls.Add(Me.CrvLyo, 0, 3)
         Me.RgtLyo.Controls.Add(Me.CloLyo, 0, 2)
         Me.RgtLyo.Location = New System.Drawing.Point(0, 0)
@@ -403,7 +403,6 @@ Partial Class ParLegReader
         Me.WrkGrd.RowHeadersDefaultCellStyle = DataGridViewCellStyle9
         Me.WrkGrd.RowHeadersVisible = False
         Me.WrkGrd.RowHeadersWidth = 26
-        Me.WrkGrd.RowTemplate.Height = 20
         Me.WrkGrd.Size = New System.Drawing.Size(324, 104)
         '
         'BrgCol

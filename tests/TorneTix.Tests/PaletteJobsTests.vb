@@ -370,6 +370,24 @@ Public Class PaletteJobsTests
         Assert.Contains("Polyline Drawn, Area: 10001.454, Length: 400.000", Out)
     End Sub
 
+    <Fact>
+    Public Sub ParRedTxtPaintsThePointOfBeginningInItsCourseGrid()
+        NewDrawing()
+        Dim Ink As Integer = -1
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New ParLegReader),
+                   Sub(f)
+                       ' The dark pixels inside the POB row's description cell, as the grid paints it.
+                       Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                       Dim Cel As System.Drawing.Rectangle = Grd.GetCellDisplayRectangle(5, 0, False)
+                       Cel.Inflate(-2, -2)
+                       Using Bmp As New System.Drawing.Bitmap(Grd.Width, Grd.Height)
+                           Grd.DrawToBitmap(Bmp, Grd.ClientRectangle)
+                           Ink = Enumerable.Range(Cel.Left, Cel.Width).Sum(Function(x) Enumerable.Range(Cel.Top, Cel.Height).Count(Function(y) Bmp.GetPixel(x, y).GetBrightness() < 0.5))
+                       End Using
+                   End Sub)
+        Assert.True(Ink > 0, "POB cell ink: " & Ink)
+    End Sub
+
     ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2, and MH2
     ' through P2 to MH3.
     Private Shared Function PipeXml() As String
