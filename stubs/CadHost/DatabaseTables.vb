@@ -55,6 +55,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If TypeOf value Is BlockTableRecord AndAlso (String.IsNullOrEmpty(value.Name) OrElse value.Name = "*U") Then
                 value.Name = "*U" & Slot.Db.NextAnonymous().ToString()
             End If
+            ' A new layer draws Continuous until it is given another linetype.
+            Dim Lay As LayerTableRecord = TryCast(value, LayerTableRecord)
+            If Lay IsNot Nothing AndAlso Lay.LinetypeSlot Is Nothing Then Lay.LinetypeSlot = Slot.Db.ContinuousLinetype.Slot
             value.OwnerSlot = Slot
             Slot.Db.Hook(value)
             Records.Add(value.Slot)

@@ -247,11 +247,6 @@ Public Class CivilViewJobsTests
         Return Ali
     End Function
 
-    ' A ground section across the alignment at x: 101 at 20 left, 99 on it, 102 at 30 right.
-    Private Sub Section(ali As String, x As Double)
-        Tag(CivAdd(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(x, 40, 101), New Point3d(x, 20, 99), New Point3d(x, -10, 102)}), False)), "DSMW_SECSRC", "2.0", ali, "GROUND")
-    End Sub
-
     ' The sections in the drawing as "series: x,y,z ...".
     Private Function Sections() As List(Of String)
         Return CivEntities().OfType(Of Polyline3d)().Where(Function(p) p.GetXDataForApplication("DSMW_SECSRC") IsNot Nothing).
@@ -267,26 +262,36 @@ Public Class CivilViewJobsTests
 
     <Fact>
     Public Sub SecGenVueListsTheSectionsByStationAndDrawsTheirViews()
-        NewDrawing()
-        Dim Ali As String = CivAlign("CL", 1000, 0, 20, 200, 20)
-        Section(Ali, 150)
-        Section(Ali, 50)
+        SdPlaneTin("Ground")
+        CivAlign("CL", 1000, 10, 20, 30, 20)
+        ' Sample lines every 10, 20 each side, and the surface's sections on their default layers.
+        PtDialog(New SecSampleLines,
+                 Sub(f)
+                     Fill(f, "StaInt=10", "MaxLft=20", "MaxRgt=20")
+                     CivPress(f, "SecTbr", "SmpAdd")
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        PtDialog(New SecSampleSurface,
+                 Sub(f)
+                     Find(Of NumericUpDown)(f, "SmpDis").Value = 10
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
         Dim Listed As New List(Of Double)
         PtDialog(New SecGenerate,
                  Sub(f)
                      Listed.AddRange(Find(Of DataGridView)(f, "SecGrd").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CDbl(r.Cells(1).Value)))
                      Grid(f, "1")
                      Find(Of TextBox)(f, "GrdLft").Text = "-20"
-                     Find(Of TextBox)(f, "GrdRgt").Text = "30"
+                     Find(Of TextBox)(f, "GrdRgt").Text = "20"
                      Find(Of Button)(f, "Accept").PerformClick()
                  End Sub)
         Dim Views As List(Of BlockTableRecord) = Blocks("CL ")
         ' The sections list in station order and each gets its view.
-        Assert.Equal({1050.0, 1150.0}, Listed)
-        Assert.Equal({"CL 10+50.00", "CL 11+50.00"}, Views.Select(Function(b) b.Name))
-        ' Offset and elevation of each vertex, left of the alignment negative.
-        Dim Line As Polyline = CivTrans(Function() Views(0).Cast(Of ObjectId)().Select(Function(i) i.GetObject(OpenMode.ForRead)).OfType(Of Polyline)().Single())
-        Assert.Equal({"-20,101", "0,99", "30,102"}, Vertices(Line))
+        Assert.Equal({1000.0, 1010.0, 1020.0}, Listed)
+        Assert.Equal({"CL 10+00.00", "CL 10+10.00", "CL 10+20.00"}, Views.Select(Function(b) b.Name))
+        ' Offset and elevation of each vertex at x = 20 on the plane, left of the alignment negative.
+        Dim Line As Polyline = CivTrans(Function() Views(1).Cast(Of ObjectId)().Select(Function(i) i.GetObject(OpenMode.ForRead)).OfType(Of Polyline)().Single())
+        Assert.Equal({"-20,104", "-10,103.5", "0,103", "10,102.5", "20,102"}, Vertices(Line))
     End Sub
 
     <Fact>
