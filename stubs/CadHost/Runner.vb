@@ -99,6 +99,9 @@ Namespace CadHost
                     Next
                 Next
             Next
+            ' The host's user folders are there before the plug-in starts: its plotter configurations
+            ' and page setups under the roamable root.
+            Directory.CreateDirectory(Path.Combine(CStr(Application.GetSystemVariable("ROAMABLEROOTPREFIX")), "Plotters", "PMP Files"))
             ' The drawing is open before the plug-in starts.
             Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
             For Each T As Type In Types

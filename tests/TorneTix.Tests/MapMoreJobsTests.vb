@@ -94,8 +94,6 @@ Public Class MapMoreJobsTests
     <Fact>
     Public Sub ImgPltRasPlotsEachLayoutWithAWorldFile()
         PrjKit.Drawing("")
-        Dim Roam As String = CStr(Application.GetSystemVariable("ROAMABLEROOTPREFIX"))
-        Directory.CreateDirectory(Path.Combine(Roam, "Plotters", "PMP Files"))
         Dim Dir As String = Path.GetDirectoryName(PrjKit.TempPath("Layout1.png")) & Path.DirectorySeparatorChar
         Dim WldFil As String = PrjKit.TempPath("Layout1.pgw")
         Dim Res As Object = Nothing
