@@ -1,5 +1,5 @@
 ' Host stand-in: Autodesk.AutoCAD.DatabaseServices entities - Entity (layer, colour, linetype, extents,
-' transforms, explode, intersections), points, text, blocks and their attributes.
+' transforms, explode, intersections), proxy entities, points, text, blocks and their attributes.
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
@@ -490,6 +490,28 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Structure
 
     ' ------------------------------------------------------------------------------------------------
+
+    ''' <summary>
+    ''' An entity of a class whose program is not loaded (DXF name ACAD_PROXY_ENTITY): the drawing
+    ''' keeps only the graphics it was saved with, and it explodes into copies of them.
+    ''' </summary>
+    Public Class ProxyEntity
+        Inherits Entity
+        Private ReadOnly Held As New List(Of Entity)
+        ''' <summary>A proxy holding these graphics, as a drawing read without their program holds one.</summary>
+        Public Sub New(graphics As IEnumerable(Of Entity))
+            Held.AddRange(graphics)
+        End Sub
+        Friend Overrides Function EdgeSegs() As List(Of Seg)
+            Return Held.SelectMany(Function(g) g.EdgeSegs()).ToList()
+        End Function
+        Public Overrides Function Explode(entitySet As DBObjectCollection) As Boolean
+            For Each G As Entity In Held
+                entitySet.Add(DirectCast(G.Clone(), Entity))
+            Next
+            Return True
+        End Function
+    End Class
 
     Public Class DBPoint
         Inherits Entity

@@ -162,7 +162,8 @@ Namespace Autodesk.AutoCAD.Runtime
             {"OrdinateDimension", {"AcDbOrdinateDimension", "DIMENSION"}}, {"LineAngularDimension2", {"AcDb2LineAngularDimension", "DIMENSION"}},
             {"Point3AngularDimension", {"AcDb3PointAngularDimension", "DIMENSION"}}, {"SubDMesh", {"AcDbSubDMesh", "MESH"}},
             {"Mline", {"AcDbMline", "MLINE"}}, {"FeatureControlFrame", {"AcDbFcf", "TOLERANCE"}},
-            {"PdfReference", {"AcDbPdfReference", "PDFUNDERLAY"}}, {"GeoPositionMarker", {"AcDbGeoPositionMarker", "POSITIONMARKER"}}}
+            {"PdfReference", {"AcDbPdfReference", "PDFUNDERLAY"}}, {"GeoPositionMarker", {"AcDbGeoPositionMarker", "POSITIONMARKER"}},
+            {"ProxyEntity", {"AcDbProxyEntity", "ACAD_PROXY_ENTITY"}}}
 
         Public ReadOnly Property Name As String
         Public ReadOnly Property DxfName As String

@@ -11,19 +11,6 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
 ''' </summary>
 Public Class GeneralJobsTests
 
-    ' An entity of a class the drawing's program is not loaded for: the host names it by its DXF
-    ' class, ACAD_PROXY_ENTITY, and it explodes into the graphics it was saved with.
-    Private Class Acad_Proxy_Entity
-        Inherits Entity
-        Public Parts As New List(Of Entity)
-        Public Overrides Function Explode(entitySet As DBObjectCollection) As Boolean
-            For Each Ent As Entity In Parts
-                entitySet.Add(Ent)
-            Next
-            Return True
-        End Function
-    End Class
-
     Private Shared Sub Near(expected As Double, actual As Double, tol As Double)
         Assert.True(Math.Abs(expected - actual) <= tol, "expected " & expected & " got " & actual)
     End Sub
@@ -215,16 +202,15 @@ Public Class GeneralJobsTests
     <Fact>
     Public Sub PntCnvExpTurnsAProxyCrossAndItsLabelsIntoAPoint()
         PointDrawing.NewWithPoints()
-        Dim Prx As New Acad_Proxy_Entity
-        Prx.Parts.Add(New Line(New Point3d(90, 200, 0), New Point3d(110, 200, 0)))
-        Prx.Parts.Add(New Line(New Point3d(100, 190, 0), New Point3d(100, 210, 0)))
+        ' A cross and its labels, the graphics a survey point of another program leaves in the drawing.
+        Dim Parts As New List(Of Entity) From {New Line(New Point3d(90, 200, 0), New Point3d(110, 200, 0)), New Line(New Point3d(100, 190, 0), New Point3d(100, 210, 0))}
         For Each Txt As String In {"105", "123.45", "IP", "FOUND"}
-            Prx.Parts.Add(New MText With {.Location = New Point3d(101, 201, 0), .Contents = Txt})
+            Parts.Add(New MText With {.Location = New Point3d(101, 201, 0), .Contents = Txt})
         Next
-        PointDrawing.PtEntity(Prx)
+        PointDrawing.PtEntity(New ProxyEntity(Parts))
         Behind(AddressOf PntCmdUtils.ConvertExplode, "all")
         Assert.Equal({"105 100,200,123.45 IP FOUND"}, PointDrawing.PtAll())
-        Assert.Empty(PrjKit.Entities().OfType(Of Acad_Proxy_Entity)())
+        Assert.Empty(PrjKit.Entities().OfType(Of ProxyEntity)())
     End Sub
 
     <Fact>
