@@ -236,14 +236,32 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
 
-        ''' <summary>Opens a new, empty drawing and makes it current (the host's NEW).</summary>
+        ''' <summary>Opens a new, empty drawing and makes it current (the host's NEW); it is current when DocumentCreated comes.</summary>
         Friend Function AddNew() As Document
             Dim Doc As New Document(New Database(True, False), "Drawing" & (Docs.Count + 1).ToString() & ".dwg")
             Docs.Add(Doc)
-            RaiseEvent DocumentCreated(Me, New DocumentCollectionEventArgs(Doc))
             MdiActiveDocument = Doc
+            RaiseEvent DocumentCreated(Me, New DocumentCollectionEventArgs(Doc))
             Return Doc
         End Function
+
+        ''' <summary>
+        ''' Closes the current drawing, its changes dropped (the host's CLOSE): DocumentToBeDestroyed
+        ''' comes while it is still open, then the drawing opened last becomes current; with none left
+        ''' there is no current drawing until the next NEW.
+        ''' </summary>
+        Friend Sub CloseActive()
+            Dim Doc As Document = Active
+            If Doc Is Nothing Then Return
+            RaiseEvent DocumentToBeDestroyed(Me, New DocumentCollectionEventArgs(Doc))
+            Docs.Remove(Doc)
+            Doc.Database.Dispose()
+            If Docs.Count > 0 Then
+                MdiActiveDocument = Docs(Docs.Count - 1)
+            Else
+                Active = Nothing
+            End If
+        End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Docs.GetEnumerator()

@@ -136,6 +136,11 @@ Namespace CadHost
 
         Private Sub RunLine(line As String)
             line = line.Trim()
+            ' With no drawing open the host takes only NEW (and QUIT).
+            If Application.DocumentManager.MdiActiveDocument Is Nothing AndAlso Not String.Equals(line.TrimStart("_"c, "."c), "NEW", StringComparison.OrdinalIgnoreCase) Then
+                Write("No drawing is open: NEW opens one." & vbLf)
+                Return
+            End If
             If line.StartsWith("(") Then
                 RunLisp(line)
                 Return
@@ -160,6 +165,8 @@ Namespace CadHost
                 RunGuarded("LIST", AddressOf ListEntities)
             ElseIf String.Equals(Name, "NEW", StringComparison.OrdinalIgnoreCase) Then
                 NewDrawing()
+            ElseIf String.Equals(Name, "CLOSE", StringComparison.OrdinalIgnoreCase) Then
+                Application.DocumentManager.CloseActive()
             Else
                 Write("Unknown command """ & Name.ToUpperInvariant() & """.  Press F1 for help." & vbLf)
             End If

@@ -45,13 +45,17 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
-    Public Sub DwgPrjTreTurnsOnAgainWhenADrawingOpens()
+    Public Sub DwgPrjTreTurnsOffWhenTheLastDrawingClosesAndOnAgainWithTheNext()
         NewDrawing()
         InPalette("DwgPrjTre", New AppProject,
                   Sub(c)
-                      ' As the last drawing's closing left it.
-                      c.Enabled = False
-                      NewDrawing()
+                      While Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.Count > 1
+                          Run("CLOSE")
+                          Assert.True(c.Enabled)
+                      End While
+                      Run("CLOSE")
+                      Assert.False(c.Enabled)
+                      Run("NEW")
                       Assert.True(c.Enabled)
                   End Sub)
     End Sub
