@@ -100,22 +100,16 @@ Public Class MapImageJobsTests
     Public Sub ImgWmsGetInsertsTheMapOfTheCheckedLayersOverThePickedWindow()
         PrjKit.Drawing("UTM84-15N")
         StartServer()
-        ' The service list the dialog reads: WebImgDat.xsd and .xml in the data folder.
-        Dim Dat As New DataSet("WebImgDat")
-        Dim Svs As DataTable = Dat.Tables.Add("WmsServers")
-        For Each Col As String In {"Key", "Desc", "GetCap", "GetMap"} : Svs.Columns.Add(Col) : Next
-        Svs.Columns.Add("Enabled", GetType(Boolean)) : Svs.Columns.Add("Cache", GetType(Boolean))
+        ' The server row a user adds to the shipped list, WebImgDat.xml in the data folder (see README).
+        Dim XmlFil As String = MapDefault.GenDatFol & "\WebImgDat.xml"
+        Dim Shipped As String = File.ReadAllText(XmlFil)
+        Dim Dat As New DataSet()
+        Dat.ReadXmlSchema(MapDefault.GenDatFol & "\WebImgDat.xsd") : Dat.ReadXml(XmlFil)
         Dim Url As String = "http://127.0.0.1:" & Port & "/wms?SERVICE=WMS&VERSION=1.3.0&REQUEST="
-        Svs.Rows.Add("Stand-in", "Map images", Url & "GetCapabilities",
+        Dat.Tables("WmsServers").Rows.Add("Stand-in", "Map images", Url & "GetCapabilities",
                      Url & "GetMap&LAYERS=[LayStr]&CRS=CRS:84&BBOX=[x1],[y1],[x2],[y2]&WIDTH=[ImgWid]&HEIGHT=[ImgHgt]&FORMAT=image/png", True, False)
-        Dim Pwd As DataTable = Dat.Tables.Add("Passwords")
-        For Each Col As String In {"Server", "Username", "Password"} : Pwd.Columns.Add(Col) : Next
-        Dim DatFol As String = Path.Combine(PrjKit.Folder, "wms" & Port)
-        Directory.CreateDirectory(DatFol)
-        Dat.WriteXmlSchema(Path.Combine(DatFol, "WebImgDat.xsd")) : Dat.WriteXml(Path.Combine(DatFol, "WebImgDat.xml"))
-        Dim OldFol As String = MapDefault.GenDatFol
+        Dat.WriteXml(XmlFil)
         Dim Layers As New List(Of String)
-        MapDefault.GenDatFol = DatFol
         Try
             CivDialogs(Sub() Application.ShowModalDialog(New ImgWmsBuild),
                 Sub(f)
@@ -131,8 +125,7 @@ Public Class MapImageJobsTests
                     PrjKit.ClickTool(f, "ImgIns")
                 End Sub, "500000,4983000", "500400,4983300")
         Finally
-            MapDefault.GenDatFol = OldFol
-            Directory.Delete(DatFol, True)
+            File.WriteAllText(XmlFil, Shipped)
         End Try
         ' The capabilities' layers listed by title; the map paints the checked ones left to right in that order.
         Assert.Equal({"parcels", "roads", "water"}, Layers)
