@@ -321,28 +321,9 @@ Public Class DrawingJobsTests
     <Fact>
     Public Sub DirectionDistanceLabelsTheSegmentWithBearingAndLength()
         NewDrawing()
-        ' The label block (LabLinBlk: TOPLINE and BOTLINE attributes) is loaded from the data folder.
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "figdrw_lab_" & Process.GetCurrentProcess().Id)
-        Directory.CreateDirectory(Folder)
-        Using Dbs As New Database(True, True)
-            Using Trn As Transaction = Dbs.TransactionManager.StartTransaction()
-                Dim Mdl As BlockTableRecord = Trn.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Dbs), OpenMode.ForWrite)
-                For Each Tag As String In {"TOPLINE", "BOTLINE"}
-                    Dim Att As New AttributeDefinition(New Point3d(0, If(Tag = "TOPLINE", 0.5, -0.5), 0), "", Tag, Tag, ObjectId.Null) With {.Height = 1}
-                    Mdl.AppendEntity(Att) : Trn.AddNewlyCreatedDBObject(Att, True)
-                Next
-                Trn.Commit()
-            End Using
-            Dbs.SaveAs(Path.Combine(Folder, "LabLinBlk.dwg"), DwgVersion.Current)
-        End Using
-        Dim Saved As String = TorneTix.MapDefault.GenDatFol
-        TorneTix.MapDefault.GenDatFol = Folder
-        Try
-            Add(New Line(New Point3d(0, 0, 0), New Point3d(0, 25, 0)))
-            Behind(Job("MapLabels.DirDisOne"), "0,5")
-        Finally
-            TorneTix.MapDefault.GenDatFol = Saved
-        End Try
+        ' The label block (LabLinBlk: TOPLINE and BOTLINE attributes) is loaded from the shipped data folder.
+        Add(New Line(New Point3d(0, 0, 0), New Point3d(0, 25, 0)))
+        Behind(Job("MapLabels.DirDisOne"), "0,5")
         Dim Lab As BlockReference = OfType(Of BlockReference)().Single()
         Assert.Equal(New Point3d(0, 12.5, 0), Rounded3(Lab.Position))
         Dim Texts As New List(Of String)
