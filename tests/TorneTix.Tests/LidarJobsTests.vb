@@ -246,30 +246,28 @@ Public Class LidarJobsTests
     <Fact>
     Public Sub SurLidGnd_KeepsPointsWithinToleranceAboveReference()
         PrjKit.Drawing("UTM84-15N")
-        Dim Src As String = Las("gnd.las", off:=New Vector3d(500000, 4983000, 0))
-        Dim OldFol As String = MapDefault.GenWebFol
+        ' The reference ground is fetched from the terrain-tile stand-in (zoom 15); the cloud is
+        ' lifted so that the ground served at its centre stands at 102.2 on the plane's scale.
+        Dim Geo As Point3d = Project.ToLatLon(New Point3d(500020, 4983020, 0))
+        Dim Lift As Double = WebElevationTests.Ground(Geo.X, Geo.Y) - 102.2
+        Dim Src As String = Las("gnd.las", off:=New Vector3d(500000, 4983000, Lift))
+        Dim Port As Integer
+        Dim Srv As Process = StartServer("TerrainTiles.exe", Port)
+        Dim OldUrl As String = MapDefault.GenTilUrl, OldFol As String = MapDefault.GenWebFol
         Try
-            ' The reference ground comes from cached terrain tiles at zoom 15, all at 102.2 (R*256 + G + B/256 - 32768).
+            MapDefault.GenTilUrl = "http://127.0.0.1:" & Port & "/terrarium/"
             MapDefault.GenWebFol = SdScratch()
-            Dim Win As Project.RowColWind
-            Behind(Sub() Win = Project.TileWindow(Project.TransformExtents("UTM84-15N", "LL84", New Extents3d(New Point3d(499900, 4982900, 0), New Point3d(500140, 4983140, 0))), 15))
-            For Col As Integer = Win.ColMin To Win.ColMax
-                For Row As Integer = Win.RowMin To Win.RowMax
-                    Using Bmp As New System.Drawing.Bitmap(256, 256), Gfx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Bmp)
-                        Gfx.Clear(System.Drawing.Color.FromArgb(128, 102, 51))
-                        Bmp.Save(Path.Combine(MapDefault.GenWebFol, "ZEN-15-" & Col & "-" & Row & ".png"), System.Drawing.Imaging.ImageFormat.Png)
-                    End Using
-                Next
-            Next
             SdShown(Sub() SurLidarUtils.ClassGround(), SdFiles(Src), {"", "1"})
         Finally
+            MapDefault.GenTilUrl = OldUrl
             MapDefault.GenWebFol = OldFol
+            Srv.Kill() : Srv.WaitForExit()
             AcApp.SetSystemVariable("CGEOCS", "")
         End Try
         ' Below 103.2 on the plane: x 0 and 10 all, x 20 up to y 20, x 30 at y 0.
         Dim Got As List(Of CloudSupport.CloudPoint) = Recs(Beside(Src, "Grounded"))
         Assert.Equal(14, Got.Count)
-        Assert.All(Got, Sub(r) Assert.True(r.Z < 103.2 AndAlso r.C = 2))
+        Assert.All(Got, Sub(r) Assert.True(r.Z - Lift < 103.2 AndAlso r.C = 2))
     End Sub
 
     <Fact>

@@ -13,7 +13,7 @@ Public Class WebElevationTests
     End Sub
 
     ''' <summary>The ground the stand-in server reports (its TileServer.Elevation).</summary>
-    Private Shared Function Ground(lon As Double, lat As Double) As Double
+    Friend Shared Function Ground(lon As Double, lat As Double) As Double
         Return 1000.0 + 100.0 * lon + 150.0 * lat
     End Function
 
