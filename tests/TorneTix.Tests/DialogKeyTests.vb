@@ -23,12 +23,10 @@ Public Class DialogKeyTests
                               Tool(Pal, "TbrHlp").PerformClick()
                           End Using
                       End Sub)
-        ' With no parcel in the drawing its dialog would stop at a message box: its Help is asked unshown.
-        Out &= Behind(Sub()
-                          Using Frm As New ParShapeWrite
-                              Frm.GetType().GetMethod("ShoHlp_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Frm, {Frm, EventArgs.Empty})
-                          End Using
-                      End Sub)
+        ' A lot made a parcel as ParCnvObj makes one: with none the dialog would stop at a message box.
+        Behind(Sub() CivJob("ParCmdUtils", "Convert"), CivPline(True, 0, 0, 100, 0, 100, 60, 0, 60) & " " &
+               CivAdd(New Autodesk.AutoCAD.DatabaseServices.MText() With {.Location = New Autodesk.AutoCAD.Geometry.Point3d(50, 30, 0), .Contents = "LOT1", .TextHeight = 2}))
+        Out &= CivDialogs(Sub() Application.ShowModalDialog(New ParShapeWrite), Sub(f) Find(Of Button)(f, "ShoHlp").PerformClick())
         Out &= CivDialogs(Sub() Application.ShowModalDialog(New SurWebElev), Sub(f) Find(Of Button)(f, "ShoHlp").PerformClick())
         For Each Key As String In {"ImgTmsTil", "SurLidEdt", "ParShpWrt", "SurWebElv"}
             Assert.Contains("Help [" & Key & "]", Out)

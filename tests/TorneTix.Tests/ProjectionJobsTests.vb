@@ -28,12 +28,19 @@ Friend NotInheritable Class PrjKit
     Public Shared Sub Assign(system As String)
         ShownDialog(Sub() Application.ShowModalDialog(New PrjDwgSysSet),
             Sub(f)
-                Find(Of TextBox)(f, "SysNam").Text = system
-                f.GetType().GetMethod("SysNam_Validated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, Nothing})
+                TypeIn(f, "SysNam", system)
                 Find(Of CheckBox)(f, "DrwExt").Checked = False
                 Find(Of CheckBox)(f, "ZomExt").Checked = False
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub)
+    End Sub
+
+    ''' <summary>Types the text into the dialog's box and leaves the box as Tab leaves it, so its Validated handler runs.</summary>
+    Public Shared Sub TypeIn(f As Form, box As String, text As String)
+        Dim Ctl As TextBox = Find(Of TextBox)(f, box)
+        Ctl.Focus()
+        Ctl.Text = text
+        f.SelectNextControl(Ctl, True, True, True, True)
     End Sub
 
     ''' <summary>Adds the entity to model space and gives its handle (as the prompts take it).</summary>
@@ -502,8 +509,7 @@ Public Class ProjectionJobsTests
         PrjKit.Drawing("UTM84-15N")
         ShownDialog(Sub() Application.ShowModalDialog(New PrjAltGrid),
             Sub(f)
-                Find(Of TextBox)(f, "SysNam").Text = "UTM83-15"
-                f.GetType().GetMethod("SysNam_Validated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, Nothing})
+                PrjKit.TypeIn(f, "SysNam", "UTM83-15")
                 Find(Of ComboBox)(f, "IntVal").SelectedItem = "100.0"
                 Find(Of Button)(f, "CrdPik").PerformClick()
                 PrjKit.ClickTool(f, "TbrSav")
