@@ -105,11 +105,15 @@ Public Class OpenJobsTests
     End Sub
 
     <Fact>
-    Public Sub GmClearRunsAndLeavesTheDrawing()
-        NewDrawing()
+    Public Sub GmClearClearsTheMarkersAndLeavesTheDrawing()
+        Dim Edt As Autodesk.AutoCAD.EditorInput.Editor = NewDrawing().Editor
         Dim Hnd As String() = AddToModel(New Line(New Point3d(0, 0, 0), New Point3d(5, 5, 0)))
+        ' A marker drawn as the jobs draw theirs.
+        Behind(Sub() SupExtEditor.DrawLine(Edt, New Point3d(0, 5, 0), New Point3d(5, 0, 0), 1))
+        Assert.NotEmpty(Edt.DrawnVectors)
         Dim Output As String = Run("GMCLEAR")
         Assert.DoesNotContain("; error", Output)
+        Assert.Empty(Edt.DrawnVectors)
         Assert.Contains(Hnd(0) & " LINE", Run("LIST", Hnd(0), ""))
     End Sub
 
