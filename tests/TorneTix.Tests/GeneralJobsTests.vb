@@ -167,14 +167,11 @@ Public Class GeneralJobsTests
 
     <Fact>
     Public Sub ImgGpsUpdBacksUpAndSavesThePhotoLinkedToACameraBlock()
-        ' Mono's image library writes no EXIF tags into a JPEG it saves, so the GPS tags the job
-        ' sets do not reach the file here (see README). What runs is checked: the linked photo is
-        ' found, kept as .bak and saved again, and a photo that is missing is reported.
+        ' Mono's image library writes no EXIF data into a JPEG it saves: the saved photo loses all
+        ' its tags, the GPS tags the job sets with them (see README). What runs is checked: the
+        ' linked photo is found, kept as .bak and saved again, and a photo that is missing is reported.
         PrjKit.Drawing("UTM84-15N")
-        Dim Jpg As String = PrjKit.TempPath("camera.jpg")
-        Using Bmp As New System.Drawing.Bitmap(8, 8)
-            Bmp.Save(Jpg, System.Drawing.Imaging.ImageFormat.Jpeg)
-        End Using
+        Dim Jpg As String = GjGpsPhoto("camera.jpg")
         File.Delete(Jpg & ".bak")
         Dim Old As Byte() = File.ReadAllBytes(Jpg)
         Dim DefId As ObjectId
@@ -194,8 +191,10 @@ Public Class GeneralJobsTests
         Assert.Contains("Total of (1) Images Updated", Out)
         Assert.Contains("gone.jpg) No File Found", Out)
         Assert.Equal(Old, File.ReadAllBytes(Jpg & ".bak"))
+        Assert.NotEqual(Old, File.ReadAllBytes(Jpg))
         Using Img As System.Drawing.Image = System.Drawing.Image.FromFile(Jpg)
             Assert.Equal(System.Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
+            Assert.Empty(Img.PropertyIdList)
         End Using
     End Sub
 
