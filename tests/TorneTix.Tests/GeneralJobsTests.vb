@@ -11,19 +11,6 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
 ''' </summary>
 Public Class GeneralJobsTests
 
-    ' An entity of a class the drawing's program is not loaded for: the host names it by its DXF
-    ' class, ACAD_PROXY_ENTITY, and it explodes into the graphics it was saved with.
-    Private Class Acad_Proxy_Entity
-        Inherits Entity
-        Public Parts As New List(Of Entity)
-        Public Overrides Function Explode(entitySet As DBObjectCollection) As Boolean
-            For Each Ent As Entity In Parts
-                entitySet.Add(Ent)
-            Next
-            Return True
-        End Function
-    End Class
-
     Private Shared Sub Near(expected As Double, actual As Double, tol As Double)
         Assert.True(Math.Abs(expected - actual) <= tol, "expected " & expected & " got " & actual)
     End Sub
@@ -180,14 +167,11 @@ Public Class GeneralJobsTests
 
     <Fact>
     Public Sub ImgGpsUpdBacksUpAndSavesThePhotoLinkedToACameraBlock()
-        ' Mono's image library writes no EXIF tags into a JPEG it saves, so the GPS tags the job
-        ' sets do not reach the file here (see README). What runs is checked: the linked photo is
-        ' found, kept as .bak and saved again, and a photo that is missing is reported.
+        ' Mono's image library writes no EXIF data into a JPEG it saves: the saved photo loses all
+        ' its tags, the GPS tags the job sets with them (see README). What runs is checked: the
+        ' linked photo is found, kept as .bak and saved again, and a photo that is missing is reported.
         PrjKit.Drawing("UTM84-15N")
-        Dim Jpg As String = PrjKit.TempPath("camera.jpg")
-        Using Bmp As New System.Drawing.Bitmap(8, 8)
-            Bmp.Save(Jpg, System.Drawing.Imaging.ImageFormat.Jpeg)
-        End Using
+        Dim Jpg As String = GjGpsPhoto("camera.jpg")
         File.Delete(Jpg & ".bak")
         Dim Old As Byte() = File.ReadAllBytes(Jpg)
         Dim DefId As ObjectId
@@ -207,24 +191,25 @@ Public Class GeneralJobsTests
         Assert.Contains("Total of (1) Images Updated", Out)
         Assert.Contains("gone.jpg) No File Found", Out)
         Assert.Equal(Old, File.ReadAllBytes(Jpg & ".bak"))
+        Assert.NotEqual(Old, File.ReadAllBytes(Jpg))
         Using Img As System.Drawing.Image = System.Drawing.Image.FromFile(Jpg)
             Assert.Equal(System.Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
+            Assert.Empty(Img.PropertyIdList)
         End Using
     End Sub
 
     <Fact>
     Public Sub PntCnvExpTurnsAProxyCrossAndItsLabelsIntoAPoint()
         PointDrawing.NewWithPoints()
-        Dim Prx As New Acad_Proxy_Entity
-        Prx.Parts.Add(New Line(New Point3d(90, 200, 0), New Point3d(110, 200, 0)))
-        Prx.Parts.Add(New Line(New Point3d(100, 190, 0), New Point3d(100, 210, 0)))
+        ' A cross and its labels, the graphics a survey point of another program leaves in the drawing.
+        Dim Parts As New List(Of Entity) From {New Line(New Point3d(90, 200, 0), New Point3d(110, 200, 0)), New Line(New Point3d(100, 190, 0), New Point3d(100, 210, 0))}
         For Each Txt As String In {"105", "123.45", "IP", "FOUND"}
-            Prx.Parts.Add(New MText With {.Location = New Point3d(101, 201, 0), .Contents = Txt})
+            Parts.Add(New MText With {.Location = New Point3d(101, 201, 0), .Contents = Txt})
         Next
-        PointDrawing.PtEntity(Prx)
+        PointDrawing.PtEntity(New ProxyEntity(Parts))
         Behind(AddressOf PntCmdUtils.ConvertExplode, "all")
         Assert.Equal({"105 100,200,123.45 IP FOUND"}, PointDrawing.PtAll())
-        Assert.Empty(PrjKit.Entities().OfType(Of Acad_Proxy_Entity)())
+        Assert.Empty(PrjKit.Entities().OfType(Of ProxyEntity)())
     End Sub
 
     <Fact>
