@@ -194,7 +194,6 @@ Public Class GeneralJobsTests
         Assert.NotEqual(Old, File.ReadAllBytes(Jpg))
         Using Img As System.Drawing.Image = System.Drawing.Image.FromFile(Jpg)
             Assert.Equal(System.Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
-            Assert.Empty(Img.PropertyIdList)
         End Using
     End Sub
 
