@@ -377,12 +377,15 @@ Namespace Autodesk.AutoCAD.EditorInput
             Return Pts
         End Function
 
-        ''' <summary>Where a pick of the entity lands: its first sample point.</summary>
+        ''' <summary>Where a pick of the entity lands: inside a curve's first segment, else its first sample point.</summary>
         Function PickPoint(id As ObjectId) As Point3d
             Using Tr As Transaction = id.Database.TransactionManager.StartTransaction()
                 Dim Ent As Entity = TryCast(Tr.GetObject(id, OpenMode.ForRead), Entity)
                 Dim Pt As Point3d = Point3d.Origin
-                If Ent IsNot Nothing Then
+                Dim Crv As Curve = TryCast(Ent, Curve)
+                If Crv IsNot Nothing AndAlso Crv.EndParam > Crv.StartParam Then
+                    Pt = Crv.GetPointAtParameter(Crv.StartParam + Math.Min(1, Crv.EndParam - Crv.StartParam) / 2)
+                ElseIf Ent IsNot Nothing Then
                     Dim Pts As List(Of Point3d) = SamplePoints(Ent)
                     If Pts.Count > 0 Then Pt = Pts(0)
                 End If
@@ -396,7 +399,7 @@ Namespace Autodesk.AutoCAD.EditorInput
             Dim Crv As Curve = TryCast(ent, Curve)
             If Crv IsNot Nothing Then
                 Try
-                    Dim Near As Point3d = Crv.GetClosestPointTo(pt, False)
+                    Dim Near As Point3d = Crv.GetClosestPointTo(pt, Vector3d.ZAxis, False)
                     Return Math.Sqrt((Near.X - pt.X) ^ 2 + (Near.Y - pt.Y) ^ 2)
                 Catch ex As System.Exception
                 End Try

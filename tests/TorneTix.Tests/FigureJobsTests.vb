@@ -355,10 +355,13 @@ Public Class FigureJobsTests
         Dim Out As String = Behind(Job("FigCmdUtils.Segment"), "18,0", "Distance", "15")
         Has(Out, "Current Segment (3D): 10.000")
         Assert.Equal(New Point3d(25, 0, 0), Rounded(ByHandle(H))(2))
-        ' A line is the one segment between its two ends.
-        Dim L As String = Add(New Line(New Point3d(0, 50, 0), New Point3d(10, 50, 0)))
-        Behind(Job("FigCmdUtils.Segment"), "9,50", "Distance", "15")
-        Assert.Equal(New Point3d(15, 50, 0), Rounded(ByHandle(L))(1))
+        ' A sloped line, picked by a point in plan: the end nearer the pick takes the elevation at
+        ' the line's grade; picked by its handle, it is adjusted again.
+        Dim L As String = Add(New Line(New Point3d(0, 50, 100), New Point3d(30, 90, 103)))
+        Behind(Job("FigCmdUtils.Segment"), "15,70", "Elevation", "106")
+        Assert.Equal(New Point3d(60, 130, 106), Rounded(ByHandle(L))(1))
+        Behind(Job("FigCmdUtils.Segment"), L, "Elevation", "103")
+        Assert.Equal(New Point3d(30, 90, 103), Rounded(ByHandle(L))(0))
     End Sub
 
     <Fact>
