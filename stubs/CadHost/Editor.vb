@@ -439,8 +439,7 @@ Namespace Autodesk.AutoCAD.EditorInput
                         Dim Ref As BlockReference = TryCast(Tr.GetObject(Ids(I), OpenMode.ForRead), BlockReference)
                         If Ref IsNot Nothing Then Xform = Xform * Ref.BlockTransform
                     Next
-                    Dim Ent As Entity = TryCast(Tr.GetObject(Ids(Ids.Count - 1), OpenMode.ForRead), Entity)
-                    If Ent IsNot Nothing Then Picked = Selection.SamplePoints(Ent).FirstOrDefault().TransformBy(Xform)
+                    If TypeOf Tr.GetObject(Ids(Ids.Count - 1), OpenMode.ForRead) Is Entity Then Picked = Selection.PickPoint(Ids(Ids.Count - 1)).TransformBy(Xform)
                     Tr.Commit()
                 End Using
                 Dim Containers As ObjectId() = Ids.Take(Ids.Count - 1).Reverse().ToArray()

@@ -42,14 +42,7 @@ Public Class SurfaceMoreJobsTests
                     Find(Of NumericUpDown)(f, "MaxVal").Value = 12
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub, {"12,13", "30,13"})
-        Dim Pl As Polyline3d = SdOfType(Of Polyline3d)().Single()
-        Dim Pts As New List(Of Point3d)
-        Using Tr As Transaction = Pl.Database.TransactionManager.StartTransaction()
-            For Each Id As ObjectId In Pl
-                Pts.Add(CType(Tr.GetObject(Id, OpenMode.ForRead), PolylineVertex3d).Position)
-            Next
-            Tr.Commit()
-        End Using
+        Dim Pts As List(Of Point3d) = Vertices(SdOfType(Of Polyline3d)().Single())
         ' The plane's steepest grade is 11.18 %: steps of 5 climb at 10 % on it until past 12 long.
         Assert.Equal(4, Pts.Count)
         Assert.Equal(SdPlane(12, 13), Pts(0).Z, 6)
