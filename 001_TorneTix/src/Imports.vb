@@ -10,6 +10,7 @@ Imports Bricscad.EditorInput
 Imports Bricscad.Civil
 
 Imports DotNetSupp
+Imports System.Globalization
 
 Public Module BcdCommonMod
     Public Function ElevationAt(TinObj As TinSurface, ChkPnt As Point3d) As Double
@@ -218,7 +219,7 @@ Module Alignments
     Private Sub AlignmentWriteXml(XmlFil As String, VtxLst As List(Of Vertex3d), AliNam As String, BegSta As Double, Optional PviLst As List(Of Point2d) = Nothing)
 
         Using CurTrn As Transaction = ActDbs.TransactionManager.StartTransaction
-            Using XmlStm = New IO.StreamWriter(XmlFil, False, System.Text.Encoding.Default)
+            Using XmlStm = New IO.StreamWriter(XmlFil, False, New System.Text.UTF8Encoding(False))
 
                 'Add LandXML core information
                 XmlStm.WriteLine("<?xml version=" + GenStrings.InQuotes("1.0", """") + "?>")
@@ -230,7 +231,7 @@ Module Alignments
 
                 'Add the Alignments to the collection
                 XmlStm.WriteLine(StrDup(2, " ") + "<Alignments>")
-                XmlStm.WriteLine(StrDup(4, " ") + "<Alignment name='" + AliNam + "' staStart='" + BegSta.ToString + "' length='" + Vertex3dList.Length(VtxLst).ToString + "'>")
+                XmlStm.WriteLine(StrDup(4, " ") + "<Alignment name='" + System.Security.SecurityElement.Escape(AliNam) + "' staStart='" + BegSta.ToString(CultureInfo.InvariantCulture) + "' length='" + Vertex3dList.Length(VtxLst).ToString(CultureInfo.InvariantCulture) + "'>")
                 XmlStm.WriteLine(StrDup(6, " ") + "<CoordGeom>")
                 ' The bulge at vertex i describes the segment from i to i+1, so the loop stops
                 ' one short of the last vertex. Fewer than two vertices give an empty
@@ -242,16 +243,16 @@ Module Alignments
                     If VtxBlg.Equals(0.0) Then
                         XmlStm.WriteLine(StrDup(8, " ") + "<Line>")
                         ' LandXML coordinates are written northing first, then easting.
-                        XmlStm.WriteLine(StrDup(10, " ") + "<Start>" + From.Y.ToString("F8") + " " + From.X.ToString("F8") + "</Start>")
-                        XmlStm.WriteLine(StrDup(10, " ") + "<End>" + Onto.Y.ToString("F8") + " " + Onto.X.ToString("F8") + "</End>")
+                        XmlStm.WriteLine(StrDup(10, " ") + "<Start>" + From.Y.ToString("F8", CultureInfo.InvariantCulture) + " " + From.X.ToString("F8", CultureInfo.InvariantCulture) + "</Start>")
+                        XmlStm.WriteLine(StrDup(10, " ") + "<End>" + Onto.Y.ToString("F8", CultureInfo.InvariantCulture) + " " + Onto.X.ToString("F8", CultureInfo.InvariantCulture) + "</End>")
                         XmlStm.WriteLine(StrDup(8, " ") + "</Line>")
                     Else
                         'Parse to a circular arc ...
                         Using CirArc = CircularArcBy.ChordBulge(SupExtPoint2d.To3D(SupExtPoint3d.To2D(From)), SupExtPoint2d.To3D(SupExtPoint3d.To2D(Onto)), VtxBlg, ExtCircularArc.ArcDirFromBulge(VtxBlg))
-                            XmlStm.WriteLine(StrDup(8, " ") + "<Curve rot='" & IIf(ExtCircularArc.Clockwise(CirArc), "cw", "ccw") & "' radius='" & CirArc.Radius.ToString & "' crvType='arc'>")
-                            XmlStm.WriteLine(StrDup(10, " ") + "<Start>" + From.Y.ToString("F8") + " " + From.X.ToString("F8") + "</Start>")
-                            XmlStm.WriteLine(StrDup(10, " ") + "<Center>" + CirArc.Center.Y.ToString("F8") + " " + CirArc.Center.X.ToString("F8") + "</Center>")
-                            XmlStm.WriteLine(StrDup(10, " ") + "<End>" + Onto.Y.ToString("F8") + " " + Onto.X.ToString("F8") + "</End>")
+                            XmlStm.WriteLine(StrDup(8, " ") + "<Curve rot='" & IIf(ExtCircularArc.Clockwise(CirArc), "cw", "ccw") & "' radius='" & CirArc.Radius.ToString(CultureInfo.InvariantCulture) & "' crvType='arc'>")
+                            XmlStm.WriteLine(StrDup(10, " ") + "<Start>" + From.Y.ToString("F8", CultureInfo.InvariantCulture) + " " + From.X.ToString("F8", CultureInfo.InvariantCulture) + "</Start>")
+                            XmlStm.WriteLine(StrDup(10, " ") + "<Center>" + CirArc.Center.Y.ToString("F8", CultureInfo.InvariantCulture) + " " + CirArc.Center.X.ToString("F8", CultureInfo.InvariantCulture) + "</Center>")
+                            XmlStm.WriteLine(StrDup(10, " ") + "<End>" + Onto.Y.ToString("F8", CultureInfo.InvariantCulture) + " " + Onto.X.ToString("F8", CultureInfo.InvariantCulture) + "</End>")
                             XmlStm.WriteLine(StrDup(8, " ") + "</Curve>")
                         End Using
                     End If
@@ -260,10 +261,10 @@ Module Alignments
 
                 'Add PVI list ...
                 If PviLst IsNot Nothing AndAlso PviLst.Count = VtxLst.Count Then
-                    XmlStm.WriteLine(StrDup(4, " ") + "<Profile name='" + AliNam + "'>")
-                    XmlStm.WriteLine(StrDup(6, " ") + "<ProfAlign name='PVI List - " + AliNam + "'>")
+                    XmlStm.WriteLine(StrDup(4, " ") + "<Profile name='" + System.Security.SecurityElement.Escape(AliNam) + "'>")
+                    XmlStm.WriteLine(StrDup(6, " ") + "<ProfAlign name='PVI List - " + System.Security.SecurityElement.Escape(AliNam) + "'>")
                     For Each Pvi In PviLst
-                        XmlStm.WriteLine(StrDup(8, " ") + "<PVI>" + Pvi.X.ToString + " " + Pvi.Y.ToString + "</PVI>")
+                        XmlStm.WriteLine(StrDup(8, " ") + "<PVI>" + Pvi.X.ToString(CultureInfo.InvariantCulture) + " " + Pvi.Y.ToString(CultureInfo.InvariantCulture) + "</PVI>")
                     Next
                     XmlStm.WriteLine(StrDup(6, " ") + "</ProfAlign>")
                     XmlStm.WriteLine(StrDup(4, " ") + "</Profile>")
@@ -355,7 +356,7 @@ Module Alignments
 
         GetPolyLine = Nothing
         If AliOid.IsValid Then
-            GetPolyLine = AliOid.GetObject(OpenMode.ForRead)
+            GetPolyLine = CType(AliOid.GetObject(OpenMode.ForRead), Polyline).Clone()
             If Not GetPolyLine.Elevation.Equals(0) Then GetPolyLine.Elevation = 0
         End If
 
