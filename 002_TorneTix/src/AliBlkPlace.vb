@@ -120,7 +120,7 @@ Public Class AliBlkPlace
                         ' Index 0 of the XData is the application name and index 1 is the
                         ' alignment handle written below, read back here as a hexadecimal string.
                         Dim HorHdl As String = CType(AliArr(1), TypedValue).Value.ToString
-                        Dim IntHdl As Int64 = Integer.Parse(HorHdl, System.Globalization.NumberStyles.HexNumber)
+                        Dim IntHdl As Int64 = Int64.Parse(HorHdl, System.Globalization.NumberStyles.HexNumber)
                         Dim HorOid As ObjectId = ActDbs.GetObjectId(False, New Handle(IntHdl), 0)
                         ' Only blocks tagged with the selected alignment's handle are erased.
                         ' Blocks placed for other alignments carry the same application name but
@@ -140,8 +140,10 @@ Public Class AliBlkPlace
 
                 '*** Calculate Location & Insert Block ***
                 If BlkLst.Items.Contains(BlkNam) Then
-                    Dim BlkSta As Double = WrkGrd.Item(1, Idx).Value
-                    Dim BlkOff As Double = WrkGrd.Item(2, Idx).Value
+                    Dim StaTxt As String = System.Convert.ToString(WrkGrd.Item(1, Idx).Value).Trim
+                    Dim OfsTxt As String = System.Convert.ToString(WrkGrd.Item(2, Idx).Value).Trim
+                    Dim BlkSta As Double = If(StaTxt.Length > 0, CDbl(StaTxt), 0)
+                    Dim BlkOff As Double = If(OfsTxt.Length > 0, CDbl(OfsTxt), 0)
                     Dim BlkScl As Double = WrkGrd.Item(3, Idx).Value
                     Dim BlkRot As Double = WrkGrd.Item(4, Idx).Value
                     Dim BlkLay As String = WrkGrd.Item(5, Idx).Value
@@ -150,7 +152,7 @@ Public Class AliBlkPlace
 
                     ' Rows whose station and offset give no location are skipped without any
                     ' message, unlike rows naming a missing block.
-                    If Alignments.PointLocation(AliInf.HorOid, BlkSta, BlkOff, PntNor, PntEas) Then
+                    If StaTxt.Length > 0 AndAlso OfsTxt.Length > 0 AndAlso Alignments.PointLocation(AliInf.HorOid, BlkSta, BlkOff, PntNor, PntEas) Then
                         ' PointLocation returns northing first, while Point3d takes X as easting
                         ' and Y as northing.
                         Dim PExt As New Point3d(PntEas, PntNor, 0)
@@ -189,7 +191,7 @@ Public Class AliBlkPlace
                                                 ' before this call.
                                                 AtrRef.SetAttributeFromBlock(AtrDef, BlkRef.BlockTransform)
                                                 For Each StrLin As String In AttLst
-                                                    Dim AttVal() As String = StrLin.Split(":")
+                                                    Dim AttVal() As String = StrLin.Split(New Char() {":"c}, 2)
                                                     ' Tags match without regard to case. When a tag
                                                     ' appears on more than one line, the last matching
                                                     ' line wins.
@@ -302,7 +304,7 @@ Public Class AliBlkPlace
                 Dim InpLin As String = RdrFil.ReadLine
                 ' Files without this marker on the first line leave the grid empty, because it was
                 ' cleared above.
-                If InpLin.StartsWith("AlreMex CBP") Then
+                If InpLin IsNot Nothing AndAlso InpLin.StartsWith("AlreMex CBP") Then
                     '*** Get Number of Entries ***
                     Dim RowCnt As Integer = GenStrings.ToInteger(RdrFil.ReadLine())
 

@@ -347,6 +347,26 @@ Public Class AlignmentJobsTests
     End Sub
 
     <Fact>
+    Public Sub AliBlkPlcPlacesTheRowsThatHaveAStationAndOffset()
+        EastLine()
+        CivTrans(Function()
+                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
+                     Tbl.Add(Def)
+                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                     Return 0
+                 End Function)
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AliBlkPlace),
+                   Sub(f)
+                       Find(Of DataGridView)(f, "WrkGrd").Rows.Add("TREE", 1050.0, "", "1.0", "0.0", "TREES", "")
+                       Find(Of DataGridView)(f, "WrkGrd").Rows.Add("TREE", 1100.0, 3.0, "1.0", "0.0", "TREES", "")
+                       Find(Of Button)(f, "Accept").PerformClick()
+                   End Sub)
+        Dim Blk As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
+        CivNear(100, Blk.Position.X) : CivNear(-3, Blk.Position.Y)
+    End Sub
+
+    <Fact>
     Public Sub AliPntAddPlacesPointsAtStationsAlongAnOffset()
         PointDrawing.NewWithPoints()
         CivAlign("CL", 1000, 0, 0, 200, 0)
