@@ -287,10 +287,9 @@ Friend Module AliCmdUtils
                                         Dim btrBlk As BlockTableRecord = SupExtDatabase.BlockRecByName(SupExtDatabase.ActDbs, "AliStaOfs", OpenMode.ForWrite)
                                         Dim dctStaOff As New Dictionary(Of String, String)
                                         dctStaOff.Add("STATION", sngStaDbl.ToString(MapDefault.AliStaFmt))
-                                        ' The offset uses the drawing's linear units (LUNITS)
-                                        ' format, and the station uses the alignment station
-                                        ' format.
-                                        dctStaOff.Add("OFFSET", sngOfsDbl.ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Lunits, False)))
+                                        ' The offset uses the drawing's linear precision (LUPREC),
+                                        ' and the station uses the alignment station format.
+                                        dctStaOff.Add("OFFSET", sngOfsDbl.ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Luprec, False)))
                                         ' The block is scaled by the drawing's TEXTSIZE.
                                         Dim blrBlk As BlockReference = SupExtBlockRec.AddInsert(btrMs, btrBlk, pntSel, SupExtDatabase.ActDbs.Textsize, 0, dctStaOff)
                                         colBlks.Add(blrBlk.ObjectId)
@@ -513,13 +512,13 @@ Friend Module AliCmdUtils
                         If Alignments.PointLocation(curAli.HorOid, prrSta.Value, prrOff.Value, Nth1Dbl, Est1Dbl) Then
                             Dim strTrans As String = ""
                             ' Easting comes first because the command line reads X,Y.
-                            strTrans = strTrans & Est1Dbl.ToString & "," & Nth1Dbl.ToString
+                            strTrans = strTrans & Est1Dbl.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Nth1Dbl.ToString(System.Globalization.CultureInfo.InvariantCulture)
                             ' SO3 adds the elevation at the station from the alignment's profile
                             ' (a curve of station X and elevation Y) where it has one, else 0.
                             If NumDim = 3 Then
                                 Dim Elv1Dbl As Double = 0
                                 If curAli.VerOid.IsValid Then Elv1Dbl = DirectCast(curAli.VerOid.GetObject(OpenMode.ForRead), Curve).GetClosestPointTo(New Point3d(prrSta.Value, 0, 0), Vector3d.YAxis, False).Y
-                                strTrans = strTrans & "," & Elv1Dbl.ToString
+                                strTrans = strTrans & "," & Elv1Dbl.ToString(System.Globalization.CultureInfo.InvariantCulture)
                             End If
                             ' The carriage return acts as Enter and submits the coordinate.
                             strTrans = strTrans & ControlChars.Cr

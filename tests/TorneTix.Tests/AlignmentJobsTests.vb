@@ -223,7 +223,7 @@ Public Class AlignmentJobsTests
         Dim Ali As String = EastLine()
         Behind(Sub() CivJob("AliCmdUtils", "LabelStaOfs"), Ali, "50,-5", "")
         Dim Blk As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
-        Assert.Equal({"STATION=10+50.00", "OFFSET=" & (5.0).ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Lunits, False))}, CivAttributes(Blk))
+        Assert.Equal({"STATION=10+50.00", "OFFSET=" & (5.0).ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Luprec, False))}, CivAttributes(Blk))
         Assert.Contains("SO1", CivXdata(Blk, "DSMW_UPDATE"))
     End Sub
 
