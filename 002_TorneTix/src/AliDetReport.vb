@@ -120,6 +120,7 @@ Public Class AliDetReport
     Private Sub IncPts_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IncPts.CheckedChanged
         IncLbl.Enabled = IncPts.Checked
         IncLim.Enabled = IncPts.Checked
+        If IncPts.Checked AndAlso Not IsInit AndAlso AliLst.SelectedIndex > -1 Then AliLst_SelectedIndexChanged(AliLst, EventArgs.Empty)
     End Sub
 
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
@@ -440,11 +441,11 @@ Public Class AliDetReport
                 If Not OfsLim.Equals(0) Then IncLin = Math.Abs(CurPnt.OfsVal) <= OfsLim
                 If IncLin Then
                     SrcRep.Append("<tr>")
-                    SrcRep.Append(TxBeg & CurPnt.PntNam & TxEnd)
+                    SrcRep.Append(TxBeg & System.Net.WebUtility.HtmlEncode(CurPnt.PntNam) & TxEnd)
                     SrcRep.Append(TxBeg.Replace("<td>", "<td valign='top' align='right'>") & Format(CurPnt.StaVal, MapDefault.AliStaFmt) & TxEnd)
                     SrcRep.Append(TxBeg.Replace("<td>", "<td valign='top' align='right'>") & Format(CurPnt.OfsVal, VrtFmt) & TxEnd)
                     SrcRep.Append(TxBeg.Replace("<td>", "<td valign='top' align='right'>") & Format(CurPnt.ElvVal, VrtFmt) & TxEnd)
-                    SrcRep.Append(TxBeg & CurPnt.DesStr & TxEnd)
+                    SrcRep.Append(TxBeg & System.Net.WebUtility.HtmlEncode(CurPnt.DesStr) & TxEnd)
                     SrcRep.Append("</tr>")
                 End If
             Next CurPnt
