@@ -96,7 +96,9 @@ Public Class AliPntAdd
         ' This transaction is only read from and is disposed without Commit.
         Using Ta As Transaction = ActDbs.TransactionManager.StartTransaction
             AliInf = Alignments.GetInfo(AliLst.Text)
-            ' Values must lie within 0 to 32000, the range set on these controls.
+            ' The controls' range (0 to 32000) is widened to take the alignment's stations.
+            BegSta.Minimum = Math.Min(BegSta.Minimum, CDec(AliInf.BegSta)) : EndSta.Minimum = BegSta.Minimum
+            BegSta.Maximum = Math.Max(BegSta.Maximum, CDec(AliInf.EndSta)) : EndSta.Maximum = BegSta.Maximum
             BegSta.Value = CDec(AliInf.BegSta)
             EndSta.Value = CDec(AliInf.EndSta)
         End Using
@@ -109,11 +111,12 @@ Public Class AliPntAdd
         If PtRes.Status = PromptStatus.OK Then
             Dim AliOid As ObjectId = PtRes.ObjectId
             Using Ta As Transaction = ActDbs.TransactionManager.StartTransaction
-                AliInf = Alignments.GetInfo(AliOid)
-                If AliInf.HorOid.IsValid Then
+                Dim PikInf As Alignments.AlignInfo = Alignments.GetInfo(AliOid)
+                If PikInf.HorOid.IsValid Then
+                    AliInf = PikInf
                     ' Setting Text on a drop-down list selects the matching item, which raises
                     ' SelectedIndexChanged and reloads the stations.
-                    AliLst.Text = AliInf.AliNam
+                    AliLst.Text = PikInf.AliNam
                 End If
             End Using
         End If
