@@ -154,7 +154,7 @@ Public Class AliPntImport
             Do Until FilTxt.Contains(System.Environment.NewLine & System.Environment.NewLine) = False
                 FilTxt = FilTxt.Replace(System.Environment.NewLine & System.Environment.NewLine, System.Environment.NewLine)
             Loop
-            If FilTxt.EndsWith(System.Environment.NewLine) Then FilTxt = FilTxt.Substring(0, FilTxt.Length - 1)
+            If FilTxt.EndsWith(System.Environment.NewLine) Then FilTxt = FilTxt.Substring(0, FilTxt.Length - System.Environment.NewLine.Length)
             RawTxt.SuspendLayout()
             RawTxt.Text = FilTxt
             RawTxt.ResumeLayout()
@@ -351,7 +351,7 @@ Public Class AliPntImport
                             Else
                                 ' The line is padded to 99 columns with spaces so that start and
                                 ' width positions past the end of a short line read as blanks.
-                                SrcLin = SrcPrd & StrDup(99 - Len(SrcPrd), " ")
+                                SrcLin = SrcPrd.PadRight(99)
                                 If IsNumeric(PntFld.Text) = True Then LinPnt = Trim(Mid(SrcLin, CInt(PntBeg.Text), CInt(PntWid.Text)))
                                 ' In fixed-width mode the station is always read. A blank or
                                 ' non-numeric station leaves LinSta unchanged, so the record
