@@ -253,6 +253,7 @@ Public Class AliSample
         For Ln As Integer = 0 To FigGrd.RowCount - 1
             FigGrd(0, Ln).Value = True
         Next
+        BuildColumns()
     End Sub
     Private Sub StaAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StaAdd.Click
         DotNetSupp.GenDataGrid.RowAdd(StaGrd)
