@@ -506,10 +506,11 @@ Public Class AliStation
         If PntRes.Status = PromptStatus.OK Then
             Dim AliOid As ObjectId = PntRes.ObjectId
             Using ModTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
-                AliInf = Alignments.GetInfo(AliOid)
+                Dim PikInf As Alignments.AlignInfo = Alignments.GetInfo(AliOid)
                 ' The form changes only when GetInfo returns a valid alignment id. Otherwise the
                 ' earlier selection stays.
-                If AliInf.HorOid.IsValid Then
+                If PikInf.HorOid.IsValid Then
+                    AliInf = PikInf
                     ' On a DropDownList this selects the matching item, and the selection handler
                     ' then refreshes the grid.
                     AliLst.Text = AliInf.AliNam
@@ -615,7 +616,7 @@ Public Class AliStation
     End Sub
 
     Private Sub TblCpy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrCpy.Click
-        RowDelete(WrkGrd)
+        GenDataGrid.SendToClipboard(WrkGrd)
     End Sub
 
     Private Sub TblExl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrExl.Click
