@@ -4,6 +4,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 Imports System.IO
 Imports System.Text
+Imports System.Globalization
 Imports DotNetSupp
 
 Module Alignments
@@ -53,7 +54,7 @@ Module Alignments
     End Function
 
     Public Function GetDictionary() As System.Collections.Generic.Dictionary(Of System.String, Autodesk.AutoCAD.DatabaseServices.ObjectId)
-        Dim SorStr As New SortedDictionary(Of String, ObjectId)
+        Dim SorStr As New SortedDictionary(Of String, ObjectId)(StringComparer.OrdinalIgnoreCase)
         Dim TypValCol As New System.Collections.Generic.List(Of Autodesk.AutoCAD.DatabaseServices.TypedValue)
         TypValCol.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "DSMW_CENTAG"))
         Dim SelFilItm As New SelectionFilter(TypValCol.ToArray)
@@ -69,10 +70,9 @@ Module Alignments
             For Each obid1 In SelResItm.Value.GetObjectIds
                 fltCod = Nothing : fltVal = Nothing
                 acEnt1 = obid1.GetObject(OpenMode.ForRead)
-                ' Names go into a SortedDictionary, so a name repeated exactly on two entities
-                ' throws here. Names that differ only in case pass here but throw when they are
-                ' copied into the case-insensitive dictionary below.
-                If XdataGet(acEnt1, "DSMW_CENTAG", fltCod, fltVal) = True Then SorStr.Add(fltVal(2), obid1)
+                ' Names go into a case-insensitive SortedDictionary, and the first entity found
+                ' with a given name is kept.
+                If XdataGet(acEnt1, "DSMW_CENTAG", fltCod, fltVal) = True AndAlso SorStr.ContainsKey(fltVal(2)) = False Then SorStr.Add(fltVal(2), obid1)
             Next
         End If
         GetDictionary = New Dictionary(Of String, ObjectId)(StringComparer.OrdinalIgnoreCase)
@@ -240,10 +240,10 @@ Module Alignments
                         If xdaOid.Equals(AliOid) = True Then RelOid = obid1
                     End If
                 Next
-                ' Only figures with a non-empty name that point at this alignment are kept. Two
-                ' such figures whose names differ only in case make Add throw.
+                ' Only figures with a non-empty name that point at this alignment are kept. Of
+                ' such figures whose names differ only in case, the first found is kept.
                 If GenStrings.IsValid(RelNam) = True Then
-                    If RelOid.IsValid = True Then RelatedFigures.Add(RelNam, RelOid)
+                    If RelOid.IsValid = True AndAlso RelatedFigures.ContainsKey(RelNam) = False Then RelatedFigures.Add(RelNam, RelOid)
                 End If
                 acent1.Dispose()
             Next
@@ -329,18 +329,18 @@ Module Alignments
 
     Private Sub AlignmentWriteXml(ByVal XmlFil As String, VtxLst As List(Of Vertex3d), ByVal AliNam As String, ByVal BegSta As Double, Optional ByVal PviLst As List(Of Point2d) = Nothing)
         Using actTrans As Transaction = ActDbs.TransactionManager.StartTransaction()
-            ' False overwrites any existing file. The text uses the system's default ANSI
-            ' encoding.
-            Using acFilWrt As New StreamWriter(XmlFil, False, System.Text.Encoding.Default)
+            ' False overwrites any existing file. The text is UTF-8, as the declaration implies.
+            Using acFilWrt As New StreamWriter(XmlFil, False, New UTF8Encoding(False))
                 '
                 ' ############################################################################################################################
                 ' ############################################################################################################################
                 '
+                AliNam = System.Security.SecurityElement.Escape(AliNam)
                 acFilWrt.WriteLine("<?xml version=" & InQuotes("1.0") & "?>")
                 acFilWrt.WriteLine("<LandXML xmlns=" & InQuotes("http://www.landxml.org/schema/LandXML-1.2") & " xmlns:xsi=" & InQuotes("http://www.w3.org/2001/XMLSchema-instance") & " xsi:schemaLocation=" & InQuotes("http://www.landxml.org/schema/LandXML-1.0/LandXML-1.0.Xsd") & " version=" & InQuotes("1.0") & " date=" & InQuotes("2005-03-01") & " time=" & InQuotes("15:12:52") & " readOnly=" & InQuotes("false") & " language=" & InQuotes("English") & ">")
                 '
                 acFilWrt.WriteLine(StrDup(2, " ") & "<Alignments>")
-                acFilWrt.WriteLine(StrDup(4, " ") & "<Alignment name='" & AliNam & "' staStart='" & BegSta.ToString & "' length='" & Vertex3dList.Length(VtxLst).ToString & "'>")
+                acFilWrt.WriteLine(StrDup(4, " ") & "<Alignment name='" & AliNam & "' staStart='" & BegSta.ToString(CultureInfo.InvariantCulture) & "' length='" & Vertex3dList.Length(VtxLst).ToString(CultureInfo.InvariantCulture) & "'>")
                 acFilWrt.WriteLine(StrDup(6, " ") & "<CoordGeom>")
                 ' Segment i runs from vertex i to vertex i+1 using vertex i's bulge, so the last
                 ' vertex's bulge is not used. Fewer than two vertices produce an empty CoordGeom.
@@ -352,8 +352,8 @@ Module Alignments
                         acFilWrt.WriteLine(StrDup(8, " ") & "<Line>")
                         ' LandXML coordinates are written northing first, then easting, with 8
                         ' decimals.
-                        acFilWrt.WriteLine(StrDup(10, " ") & "<Start>" & StaPnt.Y.ToString("F8") & " " & StaPnt.X.ToString("F8") & "</Start>")
-                        acFilWrt.WriteLine(StrDup(10, " ") & "<End>" & EndPnt.Y.ToString("F8") & " " & EndPnt.X.ToString("F8") & "</End>")
+                        acFilWrt.WriteLine(StrDup(10, " ") & "<Start>" & StaPnt.Y.ToString("F8", CultureInfo.InvariantCulture) & " " & StaPnt.X.ToString("F8", CultureInfo.InvariantCulture) & "</Start>")
+                        acFilWrt.WriteLine(StrDup(10, " ") & "<End>" & EndPnt.Y.ToString("F8", CultureInfo.InvariantCulture) & " " & EndPnt.X.ToString("F8", CultureInfo.InvariantCulture) & "</End>")
                         acFilWrt.WriteLine(StrDup(8, " ") & "</Line>")
                     Else
                         ' The arc is rebuilt from the chord and bulge. Its direction sets rot to
@@ -371,10 +371,10 @@ Module Alignments
                             '            <Center>2897025.9469  593623.2795</Center>
                             '            <End>2897243.8049  594375.8361</End>
                             '        </Curve>
-                            acFilWrt.WriteLine(StrDup(8, " ") & "<Curve" & " rot='" & IIf(ExtCircularArc.Clockwise(ArcObj) = True, "cw", "ccw") & "' radius='" & ArcObj.Radius.ToString & "' crvType='arc'>")
-                            acFilWrt.WriteLine(StrDup(10, " ") & "<Start>" & StaPnt.Y.ToString("F8") & " " & StaPnt.X.ToString("F8") & "</Start>")
-                            acFilWrt.WriteLine(StrDup(10, " ") & "<Center>" & ArcObj.Center.Y.ToString("F8") & " " & ArcObj.Center.X.ToString("F8") & "</Center>")
-                            acFilWrt.WriteLine(StrDup(10, " ") & "<End>" & EndPnt.Y.ToString("F8") & " " & EndPnt.X.ToString("F8") & "</End>")
+                            acFilWrt.WriteLine(StrDup(8, " ") & "<Curve" & " rot='" & IIf(ExtCircularArc.Clockwise(ArcObj) = True, "cw", "ccw") & "' radius='" & ArcObj.Radius.ToString(CultureInfo.InvariantCulture) & "' crvType='arc'>")
+                            acFilWrt.WriteLine(StrDup(10, " ") & "<Start>" & StaPnt.Y.ToString("F8", CultureInfo.InvariantCulture) & " " & StaPnt.X.ToString("F8", CultureInfo.InvariantCulture) & "</Start>")
+                            acFilWrt.WriteLine(StrDup(10, " ") & "<Center>" & ArcObj.Center.Y.ToString("F8", CultureInfo.InvariantCulture) & " " & ArcObj.Center.X.ToString("F8", CultureInfo.InvariantCulture) & "</Center>")
+                            acFilWrt.WriteLine(StrDup(10, " ") & "<End>" & EndPnt.Y.ToString("F8", CultureInfo.InvariantCulture) & " " & EndPnt.X.ToString("F8", CultureInfo.InvariantCulture) & "</End>")
                             acFilWrt.WriteLine(StrDup(8, " ") & "</Curve>")
 
                         End Using
@@ -392,7 +392,7 @@ Module Alignments
                         acFilWrt.WriteLine(StrDup(4, " ") & "<Profile name='" & AliNam & "'>")
                         acFilWrt.WriteLine(StrDup(6, " ") & "<ProfAlign name='PVI List - " & AliNam & "'>")
                         For Each Pnt2d As Point2d In PviLst
-                            acFilWrt.WriteLine(StrDup(8, " ") & "<PVI>" & Pnt2d.X.ToString & " " & Pnt2d.Y.ToString & "</PVI>")
+                            acFilWrt.WriteLine(StrDup(8, " ") & "<PVI>" & Pnt2d.X.ToString(CultureInfo.InvariantCulture) & " " & Pnt2d.Y.ToString(CultureInfo.InvariantCulture) & "</PVI>")
                         Next
                         acFilWrt.WriteLine(StrDup(6, " ") & "</ProfAlign>")
                         acFilWrt.WriteLine(StrDup(4, " ") & "</Profile>")
