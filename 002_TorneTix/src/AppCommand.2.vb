@@ -324,7 +324,7 @@ Partial Public Class AppCommand
                                     Dim ptxMax As New Point3d(OixCrd.X + 0.1, OixCrd.Y + 0.1, OixCrd.Z)
                                     Dim extWnd As New Extents3d(ptxMin, ptxMax)
                                     Dim FltLst As New List(Of TypedValue)
-                                    FltLst.Add(New TypedValue(0, "ARC,LINE,POLYLINE"))
+                                    FltLst.Add(New TypedValue(0, "ARC,LINE,LWPOLYLINE"))
                                     Dim SevFlt As New SelectionFilter(FltLst.ToArray)
                                     Dim ValRvp As PromptSelectionResult = SupExtEditor.ActEdt().SelectCrossingWindow(extWnd.MinPoint, extWnd.MaxPoint, SevFlt)
                                     If ValRvp.Status = PromptStatus.OK Then
@@ -349,6 +349,7 @@ Partial Public Class AppCommand
                                             Dim CurArc1 As Arc = ExtEtt
                                             BaseLc = CurArc1.StartPoint
                                             LastLc = CurArc1.EndPoint
+                                            CurArc.Dispose()
                                             CurArc = New CircularArc3d(BaseLc, SupExtArc.MidPoint(CurArc1), LastLc)
                                         Case "Line"
                                             Dim CurLin As Line = ExtEtt
@@ -376,6 +377,7 @@ Partial Public Class AppCommand
                                                 ' A non-zero bulge makes the segment an arc built
                                                 ' from its chord and bulge; a zero bulge leaves it
                                                 ' straight.
+                                                CurArc.Dispose()
                                                 CurArc = CircularArcBy.ChordBulge(BaseLc, LastLc, crdStn, ExtCircularArc.ArcDirFromBulge(crdStn))
                                             End If
                                     End Select
@@ -459,7 +461,8 @@ Partial Public Class AppCommand
 
                     'Curve offset with info
                     Dim FnyV1 As Array
-                    FnyV1 = eEntity.GetXDataForApplication("DSMW_FEALNKOFS").AsArray
+                    Dim FnyRb As ResultBuffer = eEntity.GetXDataForApplication("DSMW_FEALNKOFS")
+                    If FnyRb IsNot Nothing Then FnyV1 = FnyRb.AsArray
                     If FnyV1 IsNot Nothing Then
                         Dim XCrv As Curve = eEntity
                         ' Only layout "1.0" is read: item 2 is the offset type and item 3 the
@@ -599,6 +602,7 @@ Partial Public Class AppCommand
                                         End If
                                         Dim ExtCrv As New ExtCurveX(CurCnt, MidPnt, TanPnt)
                                         LeaVal = MapCommon.CrvTplEval(ExtCrv, MapDefault.LblLeaCrv)
+                                        ExtCrv.Dispose()
                                     End If
                                 End If
                             End If
@@ -950,7 +954,7 @@ Partial Public Class AppCommand
                     ' When StationOffset returns False the label is left unchanged.
                     If Alignments.StationOffset(AliOid, CurPos.Y, CurPos.X, SnaSta, SnaOff) Then
                         CurStp = SnaSta.ToString(MapDefault.AliStaFmt)
-                        Dim CurOff As String = SnaOff.ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs().Lunits))
+                        Dim CurOff As String = SnaOff.ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs().Luprec))
                         If TypeOf eEntity Is BlockReference Then
                             Dim OtxRef As BlockReference = eEntity
                             Dim OtxAtt As Dictionary(Of String, String)
