@@ -251,8 +251,9 @@ Partial Public Class AppCommand
 
     ' This builds "X,Y,Z" plus Chr(13), so the command line reads it as a typed point followed by
     ' Enter. For example, 1000.5, 2000.25 and 10 become "1000.5,2000.25,10" and then Enter.
-    Dim Entry As String = AppSupport.AppLstGps.X.ToString & "," & AppSupport.AppLstGps.Y.ToString & "," & _
-                          AppSupport.AppLstGps.Z.ToString & Chr(13)
+    Dim Entry As String = AppSupport.AppLstGps.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                          AppSupport.AppLstGps.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                          AppSupport.AppLstGps.Z.ToString(System.Globalization.CultureInfo.InvariantCulture) & Chr(13)
     ' The text goes to the active editor, so the GPS point answers whichever command this
     ' transparent call interrupted.
     SupExtEditor.SendCommand(SupExtEditor.ActEdt, Entry, False, True, True)

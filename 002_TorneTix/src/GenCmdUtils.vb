@@ -1079,7 +1079,7 @@ Public Module GenCmdUtils
       If (CnvStr.Status = PromptStatus.OK) Then
         Dim CnvVal As Double = CnvStr.Value * ScaFct
         ' The trailing carriage return ends the input the way Enter would.
-        Dim StrOut As String = CnvVal.ToString & vbCr
+        Dim StrOut As String = CnvVal.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbCr
         SupExtEditor.SendCommand(SupExtEditor.ActEdt, StrOut, False, True, True)
       End If
     End If

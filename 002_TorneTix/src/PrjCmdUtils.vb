@@ -57,7 +57,7 @@ Public Module PrjCmdUtils
             Dim CrdPnt2 As Point3d = TransformPoint(CrdSys, CodStr, CrdPnt1)
             ' The result is sent as "X,Y" plus a carriage return so it answers whatever point
             ' prompt is active when the command is used transparently.
-            Dim CmdStr As String = CrdPnt2.X.ToString & "," & CrdPnt2.Y.ToString & vbCr
+            Dim CmdStr As String = CrdPnt2.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & CrdPnt2.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbCr
             '
             ' Send command
             SendCommand(ActEdt, CmdStr, False, True, True)
