@@ -113,10 +113,11 @@ Public Class AppProject
     Private Sub PrjTre_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles PrjTre.NodeMouseClick
 
         StaLbl.Text = ""
+        PrjTre.SelectedNode = e.Node
 
         ' The root nodes are matched by Name because their image keys are "Points" and "Surfaces".
-        ' Child surfaces carry "SurfTin" or "SurfGrid", which the StartsWith test catches. For any
-        ' other node, the menu assigned last stays in place.
+        ' Child surfaces carry "SurfTin" or "SurfGrid", which the StartsWith test catches. Any
+        ' other node gets no menu.
         Select Case e.Node.Name
             Case "PointRoot" : PrjTre.ContextMenuStrip = PntMnu
             Case "SurfRoot" : PrjTre.ContextMenuStrip = SurMnu
@@ -125,6 +126,8 @@ Public Class AppProject
                     PrjTre.ContextMenuStrip = PntMnu
                 ElseIf e.Node.SelectedImageKey.StartsWith("Surf") Then
                     PrjTre.ContextMenuStrip = SurMnu
+                Else
+                    PrjTre.ContextMenuStrip = Nothing
                 End If
         End Select
 
@@ -238,10 +241,12 @@ ByVal e As Autodesk.AutoCAD.ApplicationServices.SystemVariableChangedEventArgs)
                                     For Each AttOid As ObjectId In PntBrf.AttributeCollection
                                         Dim AttBrf As AttributeReference = CType(AttOid.GetObject(OpenMode.ForRead), AttributeReference)
                                         If AtyTag.Contains(AttBrf.Tag) Then
-                                            PntNam.Add(AttBrf.TextString)
-                                            ' Point names are dictionary keys. Two blocks carrying
-                                            ' the same name text make Add throw and stop the fill.
-                                            PntDic.Add(AttBrf.TextString, PntBrf.ObjectId)
+                                            ' Point names are dictionary keys. When two blocks carry
+                                            ' the same name text, only the first is listed.
+                                            If Not PntDic.ContainsKey(AttBrf.TextString) Then
+                                                PntNam.Add(AttBrf.TextString)
+                                                PntDic.Add(AttBrf.TextString, PntBrf.ObjectId)
+                                            End If
                                             Exit For
                                         End If
                                     Next
