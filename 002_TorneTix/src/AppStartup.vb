@@ -41,6 +41,7 @@ Public Class AppStartup
             AppKey.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)          '2 loads on any command 10001 for Startup load
             ' MANAGED = 1 tells the loader that LOADER points at a .NET assembly.
             AppKey.SetValue("MANAGED", 1, RegistryValueKind.DWord)
+            AppKey.Close()
             '--- Add Message Autoloading Registration
             Dim AutoMsg As String = vbCr & "*** MapWorks Registered for Autoloading ***" & vbCrLf
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AutoMsg)
@@ -55,6 +56,7 @@ Public Class AppStartup
                 Dim AutoMsg As String = vbCr & "*** MapWorks Autoloading Registration Updated ***" & vbCrLf
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AutoMsg)
             End If
+            AppKey.Close()
         End If
         '--- check if acad menufile is loaded
         Dim MnuFle As String = "MapWorks"             'acad menufile name (without the .mnu extension)
@@ -112,11 +114,11 @@ Public Class AppStartup
         '--- pointmonitor
         AddHandler UseDoc.Editor.PointMonitor, AddressOf HovCallBack
         '----- Does Document BasePoint have values
-        Dim DbsBpt As Point3d = Application.GetSystemVariable("INSBASE")
+        Dim DbsBpt As Point3d = UseDoc.Database.Insbase
         ' A new tray item and bubble are added every time a document with a valid non-zero base
         ' point gets its events, provided DisDwgWrn is set.
         If SupExtPoint3d.IsValid(DbsBpt) = True AndAlso DisDwgWrn = True Then
-            Dim Ttlstr As String = Application.GetSystemVariable("DWGNAME")
+            Dim Ttlstr As String = System.IO.Path.GetFileName(UseDoc.Name)
             '----- Create Icon tray item and attach it to the status bar tray
             Dim TrayItm As New TrayItem()
             TrayItm.Icon = My.Resources.information

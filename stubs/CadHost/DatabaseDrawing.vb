@@ -412,6 +412,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Pdmode As Integer
         Public Property Pdsize As Double
         Public Property Elevation As Double
+        Public Property Insbase As Point3d
         Public Property Thickness As Double
         Public Property Angbase As Double
         Public Property Angdir As Boolean
