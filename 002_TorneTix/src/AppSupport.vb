@@ -140,17 +140,18 @@ Module AppSupport
         Dim StrVal As String, ResLst As New List(Of String)
         Dim ExeNam As String = Path.GetTempPath & "DsDbsJet.exe"
         GenCompression.DecompressFile(My.Application.Info.DirectoryPath & "\SupportExec.bin", "DsDbsJet.exe", Path.GetTempPath)
-        Dim DsJExe As New Diagnostics.Process
-        With DsJExe
-            .StartInfo.UseShellExecute = False
-            .StartInfo.RedirectStandardOutput = True
-            .StartInfo.CreateNoWindow = True
-            .StartInfo.Arguments = "/GetFields " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """")
-            .StartInfo.FileName = ExeNam
-            .Start()
-            .WaitForExit()
-        End With
-        StrVal = DsJExe.StandardOutput.ReadToEnd
+        Using DsJExe As New Diagnostics.Process
+            With DsJExe
+                .StartInfo.UseShellExecute = False
+                .StartInfo.RedirectStandardOutput = True
+                .StartInfo.CreateNoWindow = True
+                .StartInfo.Arguments = "/GetFields " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """")
+                .StartInfo.FileName = ExeNam
+                .Start()
+                StrVal = .StandardOutput.ReadToEnd
+                .WaitForExit()
+            End With
+        End Using
         If IsValid(StrVal) = True Then
             ' Drops the last two characters, the line break after the final name, so the split
             ' below yields no trailing empty entry.
@@ -175,17 +176,18 @@ Module AppSupport
         Dim StrVal As String, ResLst As New List(Of String)
         Dim ExeNam As String = Path.GetTempPath & "DsDbsJet.exe"
         GenCompression.DecompressFile(My.Application.Info.DirectoryPath & "\SupportExec.bin", "DsDbsJet.exe", Path.GetTempPath)
-        Dim DsJExe As New Diagnostics.Process
-        With DsJExe
-            .StartInfo.UseShellExecute = False
-            .StartInfo.RedirectStandardOutput = True
-            .StartInfo.CreateNoWindow = True
-            .StartInfo.Arguments = "/GetTables " & InQuotes(FilNam, """")
-            .StartInfo.FileName = ExeNam
-            .Start()
-            .WaitForExit()
-        End With
-        StrVal = DsJExe.StandardOutput.ReadToEnd
+        Using DsJExe As New Diagnostics.Process
+            With DsJExe
+                .StartInfo.UseShellExecute = False
+                .StartInfo.RedirectStandardOutput = True
+                .StartInfo.CreateNoWindow = True
+                .StartInfo.Arguments = "/GetTables " & InQuotes(FilNam, """")
+                .StartInfo.FileName = ExeNam
+                .Start()
+                StrVal = .StandardOutput.ReadToEnd
+                .WaitForExit()
+            End With
+        End Using
         If IsValid(StrVal) = True Then
             ' Same trimming and CR split as DbGetFieldList, with the LF removed per entry.
             StrVal = StrVal.Substring(0, StrVal.Length - 2)
@@ -206,7 +208,8 @@ Module AppSupport
     ''' </summary>
     Public Function SelectItem(Title As String, StrLst As List(Of String), RetMul As Boolean) As String
         Dim ResStr As String = "", SelRec As Rectangle = WindowsRect(ActEdt)
-        With New GenSelectCls
+        Using SelFrm As New GenSelectCls
+        With SelFrm
             GenForms.SetDark(.Self, AppUseBlu)
             ' This overload has no descriptions, so the description controls stay hidden.
             .DesLbl.Visible = False
@@ -239,6 +242,7 @@ Module AppSupport
                 End If
             End If
         End With
+        End Using
         Return ResStr
     End Function
 
@@ -248,7 +252,8 @@ Module AppSupport
     ''' </summary>
     Public Function SelectItem(Title As String, StrDic As Dictionary(Of String, String), RetMul As Boolean) As String
         Dim ResStr As String = "", SelRec As Rectangle = WindowsRect(ActEdt)
-        With New GenSelectCls
+        Using SelFrm As New GenSelectCls
+        With SelFrm
             GenForms.SetDark(.Self, AppUseBlu)
             .Top = SelRec.Top + (SelRec.Height - .Height) / 2
             .Left = SelRec.Left + (SelRec.Width - .Width) / 2
@@ -274,6 +279,7 @@ Module AppSupport
                 End If
             End If
         End With
+        End Using
         Return ResStr
     End Function
 #End Region
