@@ -8,6 +8,7 @@ Imports SupportApp
 
 Imports System.IO
 Imports System.Text
+Imports System.Globalization
 
 ''' <summary>
 ''' Dialog that lists the drawing's alignments, parcels, point groups and surfaces, and writes the
@@ -32,11 +33,11 @@ Public Class AppXmlExport
             Using objTrans As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim objPrj As Project.PrjDatRec = Project.SystemDetails
                 ' False replaces any existing file rather than appending to it.
-                Using objStrm As New System.IO.StreamWriter(FilNam.Text, False, System.Text.Encoding.Default)
+                Using objStrm As New System.IO.StreamWriter(FilNam.Text, False, New System.Text.UTF8Encoding(False))
 
                     'Write XML Heriarchy
                     objStrm.WriteLine("<?xml version='1.0'?>")
-                    objStrm.WriteLine("<LandXML xmlns='http://www.landxml.org/schema/LandXML-1.2' xmlns:xsi='http://www.w3.org/2001/XMLSchema-instance' xsi:schemaLocation='http://www.landxml.org/schema/LandXML-1.2 http://www.landxml.org/schema/LandXML-1.2/LandXML-1.2.xsd' date='2020-06-29' time='18:14:22' version='1.2' language='English' readOnly='false'>")
+                    objStrm.WriteLine("<LandXML xmlns='http://www.landxml.org/schema/LandXML-1.2' xmlns:xsi='http://www.w3.org/2001/XMLSchema-instance' xsi:schemaLocation='http://www.landxml.org/schema/LandXML-1.2 http://www.landxml.org/schema/LandXML-1.2/LandXML-1.2.xsd' date='" & objNow.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) & "' time='" & objNow.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "' version='1.2' language='English' readOnly='false'>")
                     ' The project is named after the output file, without its extension.
                     objStrm.WriteLine(String.Concat("<Project name='", Path.GetFileNameWithoutExtension(FilNam.Text), "'/>"))
                     objStrm.WriteLine(String.Concat(StrDup(2, " "), "<Units>"))
@@ -63,7 +64,7 @@ Public Class AppXmlExport
                             ' polyline becomes 5 entries and 4 segments.
                             If SupExtEntity.IsClosed(objPly) Then lstVrt.Add(lstVrt.Item(0))
                             Dim lstPnt As List(Of Point3d) = Vertex3dList.Points(lstVrt)
-                            objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Alignment name='", strNam, "' staStart='", objInf.BegSta.ToString, "' length='", objInf.TotLen.ToString, "'>"))
+                            objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Alignment name='", System.Security.SecurityElement.Escape(strNam), "' staStart='", objInf.BegSta.ToString(CultureInfo.InvariantCulture), "' length='", objInf.TotLen.ToString(CultureInfo.InvariantCulture), "'>"))
                             objStrm.WriteLine(String.Concat(StrDup(6, " "), "<CoordGeom>"))
                             Dim dblBlg As Double
                             Dim pntBeg As Point3d
@@ -85,18 +86,18 @@ Public Class AppXmlExport
                                     ' LandXML gives coordinates as northing then easting, so Y is
                                     ' written before X. Swapping them would mirror every position
                                     ' about the diagonal.
-                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8"), " ", pntBeg.X.ToString("F8"), "</Start>"))
-                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8"), " ", pntEnd.X.ToString("F8"), "</End>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntBeg.X.ToString("F8", CultureInfo.InvariantCulture), "</Start>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntEnd.X.ToString("F8", CultureInfo.InvariantCulture), "</End>"))
                                     objStrm.WriteLine(String.Concat(StrDup(8, " "), "</Line>"))
                                 Else
                                     ' The arc is rebuilt from chord and bulge only to get its
                                     ' centre, radius and rotation. Using disposes it after each
                                     ' segment.
                                     Using objArc As CircularArc3d = CircularArcBy.ChordBulge(pntBeg, pntEnd, dblBlg, ExtCircularArc.ArcDirFromBulge(dblBlg))
-                                        objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Curve rot='", IIf(ExtCircularArc.Clockwise(objArc), "cw", "ccw"), "' radius='", objArc.Radius.ToString, "' crvType='arc'>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8"), " ", pntBeg.X.ToString("F8"), "</Start>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Center>", objArc.Center.Y.ToString("F8"), " ", objArc.Center.X.ToString("F8"), "</Center>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8"), " ", pntEnd.X.ToString("F8"), "</End>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Curve rot='", IIf(ExtCircularArc.Clockwise(objArc), "cw", "ccw"), "' radius='", objArc.Radius.ToString(CultureInfo.InvariantCulture), "' crvType='arc'>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntBeg.X.ToString("F8", CultureInfo.InvariantCulture), "</Start>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Center>", objArc.Center.Y.ToString("F8", CultureInfo.InvariantCulture), " ", objArc.Center.X.ToString("F8", CultureInfo.InvariantCulture), "</Center>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntEnd.X.ToString("F8", CultureInfo.InvariantCulture), "</End>"))
                                         objStrm.WriteLine(String.Concat(StrDup(8, " "), "</Curve>"))
                                     End Using
                                 End If
@@ -116,7 +117,7 @@ Public Class AppXmlExport
                             Dim objPly As Polyline = objInf.PlnObj
                             Dim lstVrt As List(Of Vertex3d) = GenFigures.GetData(objPly)
                             Dim lstPnt As List(Of Point3d) = Vertex3dList.Points(lstVrt)
-                            objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Parcel name='", strNam, "' area='", objInf.AreVal.ToString, "' desc='", objInf.DesVal, "'>"))
+                            objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Parcel name='", System.Security.SecurityElement.Escape(strNam), "' area='", objInf.AreVal.ToString(CultureInfo.InvariantCulture), "' desc='", System.Security.SecurityElement.Escape(objInf.DesVal), "'>"))
                             objStrm.WriteLine(String.Concat(StrDup(6, " "), "<CoordGeom>"))
                             Dim dblBlg As Double
                             Dim pntBeg As Point3d
@@ -134,15 +135,15 @@ Public Class AppXmlExport
                                 dblBlg = lstVrt(intCnt).Bulge
                                 If dblBlg.Equals(0) Then
                                     objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Line>"))
-                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8"), " ", pntBeg.X.ToString("F8"), "</Start>"))
-                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8"), " ", pntEnd.X.ToString("F8"), "</End>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntBeg.X.ToString("F8", CultureInfo.InvariantCulture), "</Start>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntEnd.X.ToString("F8", CultureInfo.InvariantCulture), "</End>"))
                                     objStrm.WriteLine(String.Concat(StrDup(8, " "), "</Line>"))
                                 Else
                                     Using objArc As CircularArc3d = CircularArcBy.ChordBulge(pntBeg, pntEnd, dblBlg, ExtCircularArc.ArcDirFromBulge(dblBlg))
-                                        objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Curve rot='", IIf(ExtCircularArc.Clockwise(objArc), "cw", "ccw"), "' radius='", objArc.Radius.ToString, "' crvType='arc'>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8"), " ", pntBeg.X.ToString("F8"), "</Start>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Center>", objArc.Center.Y.ToString("F8"), " ", objArc.Center.X.ToString("F8"), "</Center>"))
-                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8"), " ", pntEnd.X.ToString("F8"), "</End>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Curve rot='", IIf(ExtCircularArc.Clockwise(objArc), "cw", "ccw"), "' radius='", objArc.Radius.ToString(CultureInfo.InvariantCulture), "' crvType='arc'>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Start>", pntBeg.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntBeg.X.ToString("F8", CultureInfo.InvariantCulture), "</Start>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<Center>", objArc.Center.Y.ToString("F8", CultureInfo.InvariantCulture), " ", objArc.Center.X.ToString("F8", CultureInfo.InvariantCulture), "</Center>"))
+                                        objStrm.WriteLine(String.Concat(StrDup(10, " "), "<End>", pntEnd.Y.ToString("F8", CultureInfo.InvariantCulture), " ", pntEnd.X.ToString("F8", CultureInfo.InvariantCulture), "</End>"))
                                         objStrm.WriteLine(String.Concat(StrDup(8, " "), "</Curve>"))
                                     End Using
                                 End If
@@ -185,7 +186,7 @@ Public Class AppXmlExport
                                 ' Apostrophes are removed from the description because the
                                 ' attribute is delimited by single quotes. Elevation keeps 6
                                 ' decimals, while northing and easting keep 8.
-                                objStrm.WriteLine(String.Concat(StrDup(4, " "), "<CgPoint name='", objPnt.Point, "' code='", objPnt.RawDescription.Replace("'", ""), "'>", objPnt.Northing.ToString("F8"), " ", objPnt.Easting.ToString("F8"), " ", objPnt.Elevation.ToString("F6"), "</CgPoint>"))
+                                objStrm.WriteLine(String.Concat(StrDup(4, " "), "<CgPoint name='", System.Security.SecurityElement.Escape(objPnt.Point), "' code='", System.Security.SecurityElement.Escape(objPnt.RawDescription.Replace("'", "")), "'>", objPnt.Northing.ToString("F8", CultureInfo.InvariantCulture), " ", objPnt.Easting.ToString("F8", CultureInfo.InvariantCulture), " ", objPnt.Elevation.ToString("F6", CultureInfo.InvariantCulture), "</CgPoint>"))
                             End If
                         Next
                         objStrm.WriteLine(String.Concat(StrDup(2, " "), "</CgPoints>"))
@@ -196,11 +197,11 @@ Public Class AppXmlExport
                             ' group's range, whether or not a point with that name was written
                             ' above.
                             If Not strVal.ToUpper.Equals("_ALL POINTS") Then
-                                objStrm.WriteLine(String.Concat(StrDup(2, " "), "<CgPoints name='", strVal, "'>"))
+                                objStrm.WriteLine(String.Concat(StrDup(2, " "), "<CgPoints name='", System.Security.SecurityElement.Escape(strVal), "'>"))
                                 Dim strExp As String = Points.GroupRange(strVal)
                                 Dim lstExp As List(Of String) = Points.RangeList(strExp)
                                 For Each strPnt As String In lstExp
-                                    objStrm.WriteLine(String.Concat(StrDup(4, " "), "<CgPoint pntRef='", strPnt, "'></CgPoint>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(4, " "), "<CgPoint pntRef='", System.Security.SecurityElement.Escape(strPnt), "'></CgPoint>"))
                                 Next
                                 objStrm.WriteLine(String.Concat(StrDup(2, " "), "</CgPoints>"))
                             End If
@@ -224,16 +225,16 @@ Public Class AppXmlExport
                                     Dim objExt As Extents3d = objTin.Extents
                                     Dim lstPts As List(Of Point3d) = objTin.Points
                                     Dim lstTri As List(Of TinSupport.TinTriangle) = objTin.GetTriangleIds
-                                    objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Surface name='", strVal, "' desc='", objTin.Description, "'>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(4, " "), "<Surface name='", System.Security.SecurityElement.Escape(strVal), "' desc='", System.Security.SecurityElement.Escape(objTin.Description), "'>"))
                                     objStrm.WriteLine(String.Concat(StrDup(6, " "), "<SourceData>"))
                                     objStrm.WriteLine(String.Concat(StrDup(6, " "), "</SourceData>"))
                                     ' The surface's elevation range comes from the Z values of its
                                     ' extents.
-                                    objStrm.WriteLine(String.Concat(StrDup(6, " "), "<Definition surfType='TIN' elevMax='", objExt.MaxPoint.Z.ToString, "' elevMin='", objExt.MinPoint.Z.ToString, "'>"))
+                                    objStrm.WriteLine(String.Concat(StrDup(6, " "), "<Definition surfType='TIN' elevMax='", objExt.MaxPoint.Z.ToString(CultureInfo.InvariantCulture), "' elevMin='", objExt.MinPoint.Z.ToString(CultureInfo.InvariantCulture), "'>"))
                                     objStrm.WriteLine(String.Concat(StrDup(8, " "), "<Pnts>"))
                                     For intP As Integer = 0 To lstPts.Count - 1
                                         Dim pntVal As Point3d = lstPts(intP)
-                                        Dim strVrt As String = String.Format("{0} {1} {2}", pntVal.Y, pntVal.X, pntVal.Z)
+                                        Dim strVrt As String = String.Format(CultureInfo.InvariantCulture, "{0} {1} {2}", pntVal.Y, pntVal.X, pntVal.Z)
                                         ' LandXML point ids start at 1, so list index 0 is written
                                         ' as id 1.
                                         objStrm.WriteLine(String.Concat(StrDup(10, " "), "<P id='", Format(intP + 1, ""), "'>", strVrt, "</P>"))

@@ -486,11 +486,11 @@ Public Class DrawingProjectJobsTests
 
     ' A drawing with alignment CL (stations 1000 to 1200) and parcel LOT1 (100 x 60), written
     ' to LandXML by the DwgXmlExp dialog; the file.
-    Private Function Export() As String
+    Private Function Export(Optional Des As String = "Corner lot") As String
         NewDrawing()
         CivAlign("CL", 1000, 0, 0, 200, 0)
         Dim Outline As String = CivPline(True, 0, 10, 100, 10, 100, 70, 0, 70)
-        CivTrans(Function() Parcels.AddPolyline("LOT1", CivByHandle(Outline).ObjectId, "Corner lot"))
+        CivTrans(Function() Parcels.AddPolyline("LOT1", CivByHandle(Outline).ObjectId, Des))
         Dim Fil As String = Path.Combine(CivFolder(), "site.xml")
         File.Delete(Fil)
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AppXmlExport),
@@ -512,6 +512,13 @@ Public Class DrawingProjectJobsTests
         Dim Par As System.Xml.XmlElement = Xml.GetElementsByTagName("Parcel")(0)
         Assert.Equal("LOT1", Par.GetAttribute("name"))
         Assert.Equal("6000", Par.GetAttribute("area"))
+    End Sub
+
+    <Fact>
+    Public Sub DwgXmlExpKeepsAnAmpersandInADescription()
+        Dim Xml As New System.Xml.XmlDocument()
+        Xml.Load(Export("Smith & Sons"))
+        Assert.Equal("Smith & Sons", CType(Xml.GetElementsByTagName("Parcel")(0), System.Xml.XmlElement).GetAttribute("desc"))
     End Sub
 
     <Fact>
