@@ -127,7 +127,7 @@ Public Module CircularArcBy
         ' When no intersection is found, no arc is returned.
         If IntCnt > 0 Then
             ComAng = Angle3P(IntPnt, ChdBeg, ChdEnd, True)
-            ComAng = IIf(ComAng > 180, ComAng - 180, ComAng)
+            ComAng = IIf(ComAng > 180, ComAng - 180, 180 - ComAng)
             DelAngR = ComAng.ToRadians
             Radius = CircCHord / (2 * Math.Sin(DelAngR / 2))
             RadVal = Radius * (1 - Math.Cos(DelAngR / 2))
