@@ -503,6 +503,8 @@ Public Class CloudFile : Implements IDisposable
                         End If
                     Else
                         MsgBox("Invalid File Format! ", MsgBoxStyle.Information)
+                        _ValFil = False
+                        Exit Select
                     End If
                     BinRdr.Close()
                 End Using
@@ -517,6 +519,7 @@ Public Class CloudFile : Implements IDisposable
                         ' ColLst(2).
                         DatLin = StripDouble(TxtRdr.ReadLine()).Replace(" ", ",")
                         ColLst = New List(Of String)(DatLin.Split(","c))
+                        If ColLst(0).Trim.ToUpper = "X" Then Continue While
                         Dim ScnPnt As New CloudSupport.CloudPoint
                         ScnPnt.S = CloudSupport.PointState.Active
                         ScnPnt.C = 0
@@ -546,7 +549,7 @@ Public Class CloudFile : Implements IDisposable
                         .StartInfo.Arguments = GenStrings.InQuotes(FilNam, """") & " --dst " & GenStrings.InQuotes(TemDir, """")
                         ' WaitForExit blocks until unpacking ends; the CSV is read only after
                         ' that.
-                        .StartInfo.FileName = StoEdt : .Start() : .WaitForExit()
+                        .StartInfo.FileName = StoEdt : .Start() : .StandardOutput.ReadToEnd() : .WaitForExit()
                     End With
                 End Using
                 EchoString(ActEdt, "DS> Unpacking E57 File ... " & (Now.Subtract(TimSrt)).TotalSeconds.ToString("0.0000 Seconds"), True)
@@ -686,7 +689,7 @@ Public Class CloudFile : Implements IDisposable
                                         AddRec.I = CUInt(BinRdr.ReadUInt16)
                                         BinRdr.ReadBytes(2)
                                         AddRec.C = CloudSupport.ClassValue(BinRdr.ReadByte)
-                                        BinRdr.ReadBytes(RecLen - 24)
+                                        BinRdr.ReadBytes(RecLen - 23)
                                         AddRec.R = CByte(BinRdr.ReadUInt16 \ 256)
                                         AddRec.G = CByte(BinRdr.ReadUInt16 \ 256)
                                         AddRec.B = CByte(BinRdr.ReadUInt16 \ 256)
@@ -709,6 +712,8 @@ Public Class CloudFile : Implements IDisposable
                         End If
                     Else
                         MsgBox("Invalid File Format! ", MsgBoxStyle.Information)
+                        _ValFil = False
+                        Exit Select
                     End If
                     BinRdr.Close()
                 End Using
@@ -717,6 +722,7 @@ Public Class CloudFile : Implements IDisposable
                 Dim ClsVal As Byte = 0
                 Dim LasRdr As New laszip.net.LASzip
                 LasRdr.open_reader(FilNam, True)
+                Try
                 Dim RecCnt As UInteger = LasRdr.header.number_of_point_records
                 _MinEas = LasRdr.header.min_x
                 _MinNor = LasRdr.header.min_y
@@ -752,7 +758,9 @@ Public Class CloudFile : Implements IDisposable
                 Else
                     _HdrCnt = RecCnt
                 End If
+                Finally
                 LasRdr.close_reader()
+                End Try
                 _ValFil = True
             Case ".MPB"
                 Using MpbRdr As New BinaryReader(File.OpenRead(FilNam), Encoding.ASCII)
@@ -806,6 +814,8 @@ Public Class CloudFile : Implements IDisposable
                         End If
                     Else
                         MsgBox("Invalid File Format! ", MsgBoxStyle.Information)
+                        _ValFil = False
+                        Exit Select
                     End If
                     MpbRdr.Close()
                 End Using
@@ -892,6 +902,8 @@ Public Class CloudFile : Implements IDisposable
                         End If
                     Else
                         MsgBox("Invalid File Format! ", MsgBoxStyle.Information)
+                        _ValFil = False
+                        Exit Select
                     End If
                     BinRdr.Close()
                 End Using
@@ -962,7 +974,7 @@ Public Class CloudFile : Implements IDisposable
                 Using PntRdr As New StreamReader(FilNam)
                     While PntRdr.Peek >= 0
                         Dim VerPnt As String = PntRdr.ReadLine
-                        Dim ColLst As New List(Of String)(VerPnt.Split(","c))
+                        Dim ColLst As New List(Of String)(VerPnt.Split(New Char() {","c, " "c}, StringSplitOptions.RemoveEmptyEntries))
                         Dim AddRec As New CloudSupport.CloudPoint
                         AddRec.S = CloudSupport.PointState.Active
                         AddRec.C = 0
@@ -1019,12 +1031,12 @@ Public Class CloudFile : Implements IDisposable
                     WriteUInt32(BinWrt, 1, 1)
                     WriteUInt32(BinWrt, _DatLst.Count, 1)
                     WriteByte(BinWrt, CByte(1), 1)
-                    For RecInd As UInteger = 0 To _DatLst.Count - 1
+                    For RecInd As Integer = 0 To _DatLst.Count - 1
                         Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                         WriteDouble(BinWrt, OutRec.X * ArtDat, 1)
                         WriteDouble(BinWrt, OutRec.Y * ArtDat, 1)
                         WriteDouble(BinWrt, OutRec.Z * ArtDat, 1)
-                        WriteSingle(BinWrt, OutRec.I, 1)
+                        WriteSingle(BinWrt, CSng(OutRec.I / 100), 1)
                         If _HasCol Then
                             WriteByte(BinWrt, OutRec.R, 1)
                             WriteByte(BinWrt, OutRec.G, 1)
@@ -1038,13 +1050,13 @@ Public Class CloudFile : Implements IDisposable
                 Using TxtWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
                     If _HasCls = False Then
                         TxtWrt.WriteLine("X,Y,Z")
-                        For RecInd As UInteger = 0 To _DatLst.Count - 1
+                        For RecInd As Integer = 0 To _DatLst.Count - 1
                             Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                             TxtWrt.WriteLine("{0},{1},{2}", OutRec.X, OutRec.Y, OutRec.Z)
                         Next
                     Else
                         TxtWrt.WriteLine("X,Y,Z,Class")
-                        For RecInd As UInteger = 0 To _DatLst.Count - 1
+                        For RecInd As Integer = 0 To _DatLst.Count - 1
                             Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                             TxtWrt.WriteLine("{0},{1},{2},{3}", OutRec.X, OutRec.Y, OutRec.Z, OutRec.C)
                         Next
@@ -1095,7 +1107,7 @@ Public Class CloudFile : Implements IDisposable
                     WriteDouble(BinWrt, _MaxElv, 1)           ''MaxElv
                     WriteDouble(BinWrt, _MinElv, 1)           ''MinElv
                     Dim RecSrt As Integer = BinWrt.BaseStream.Position
-                    For RecInd As UInteger = 0 To _DatLst.Count - 1
+                    For RecInd As Integer = 0 To _DatLst.Count - 1
                         Dim OutRec As CloudSupport.CloudPoint = _DatLst.Item(RecInd)
                         ' Coordinates are stored as hundredths above the cloud minimum, so X
                         ' 501234.56 with _MinEas 500000 becomes 123456. CInt rounds to nearest
@@ -1119,6 +1131,7 @@ Public Class CloudFile : Implements IDisposable
                     WriteUInt64(BinWrt, CULng(RecSrt), 1)
                     BinWrt.Close()
                 End Using
+                Export = True
             Case ".LAZ"
                 Dim LasWrt As New laszip.net.LASzip
                 Dim ReqVal As Integer = LasWrt.clean
@@ -1139,16 +1152,16 @@ Public Class CloudFile : Implements IDisposable
                     ReqVal = LasWrt.open_writer(FilNam, True)
                     If ReqVal = 0 Then 'Open_Writer returns 0 if OK
                         Dim DblLst As Double() = New Double(2) {}
-                        For RecInd As UInteger = 0 To _DatLst.Count - 1
+                        For RecInd As Integer = 0 To _DatLst.Count - 1
                             Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                             DblLst(0) = OutRec.X
                             DblLst(1) = OutRec.Y
                             DblLst(2) = OutRec.Z
                             LasWrt.set_coordinates(DblLst)
                             LasWrt.point.classification = CByte(OutRec.C)
-                            LasWrt.point.rgb(0) = OutRec.R
-                            LasWrt.point.rgb(1) = OutRec.G
-                            LasWrt.point.rgb(2) = OutRec.B
+                            LasWrt.point.rgb(0) = CUShort(OutRec.R * 256)
+                            LasWrt.point.rgb(1) = CUShort(OutRec.G * 256)
+                            LasWrt.point.rgb(2) = CUShort(OutRec.B * 256)
                             LasWrt.point.rgb(3) = 255
                             ReqVal = LasWrt.write_point
                             ' Writing stops at the first failed point. Export is True only if
@@ -1174,7 +1187,7 @@ Public Class CloudFile : Implements IDisposable
                     BinWrt.Write(CDbl(_MaxEas))                   ''MaxEas
                     BinWrt.Write(CDbl(_MaxNor))                   ''MaxNor
                     BinWrt.Write(CDbl(_MaxElv))                   ''MaxElv
-                    For RecInd As UInteger = 0 To _DatLst.Count - 1
+                    For RecInd As Integer = 0 To _DatLst.Count - 1
                         Dim OutRec As CloudSupport.CloudPoint = _DatLst.Item(RecInd)
                         WriteDouble(BinWrt, OutRec.X, 1)
                         WriteDouble(BinWrt, OutRec.Y, 1)
@@ -1187,6 +1200,7 @@ Public Class CloudFile : Implements IDisposable
                     Next
                     BinWrt.Close()
                 End Using
+                Export = True
             Case ".PCD"
                 Using PdcWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
                     PdcWrt.WriteLine("# .PCD v.7 - Point Cloud Data file format")
@@ -1198,14 +1212,15 @@ Public Class CloudFile : Implements IDisposable
                     PdcWrt.WriteLine("WIDTH " & (_MaxEas - _MinEas))
                     PdcWrt.WriteLine("HEIGHT " & (_MaxNor - _MinNor))
                     PdcWrt.WriteLine("VIEWPOINT 0 0 0 1 0 0 0")
+                    PdcWrt.WriteLine("POINTS " & _DatLst.Count)
                     PdcWrt.WriteLine("DATA ascii")
                     If _HasCol = False Then
-                        For RecInd As UInteger = 0 To _DatLst.Count - 1
+                        For RecInd As Integer = 0 To _DatLst.Count - 1
                             Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                             PdcWrt.WriteLine("{0} {1} {2}", OutRec.X, OutRec.Y, OutRec.Z)
                         Next
                     Else
-                        For RecInd As UInteger = 0 To _DatLst.Count - 1
+                        For RecInd As Integer = 0 To _DatLst.Count - 1
                             Dim OutRec As CloudSupport.CloudPoint = _DatLst(RecInd)
                             ' Packed the same way Import unpacks it: R 200, G 100, B 50 gives
                             ' 13132850.
@@ -1219,7 +1234,7 @@ Public Class CloudFile : Implements IDisposable
             Case ".PTS"
                 Using PntWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
                     PntWrt.WriteLine(_DatLst.Count)
-                    For RecInr As UInteger = 0 To _DatLst.Count - 1
+                    For RecInr As Integer = 0 To _DatLst.Count - 1
                         Dim LinDat As CloudSupport.CloudPoint = _DatLst.Item(RecInr)
                         PntWrt.WriteLine("{0} {1} {2} {3} {4} {5} {6}", LinDat.X, LinDat.Y, LinDat.Z, LinDat.C, LinDat.R, LinDat.G, LinDat.B)
                     Next
@@ -1228,7 +1243,7 @@ Public Class CloudFile : Implements IDisposable
                 Export = True
             Case ".XYZ"
                 Using PntWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
-                    For RecInr As UInteger = 0 To _DatLst.Count - 1
+                    For RecInr As Integer = 0 To _DatLst.Count - 1
                         Dim LinDat As CloudSupport.CloudPoint = _DatLst.Item(RecInr)
                         PntWrt.WriteLine("{0} {1} {2}", LinDat.X, LinDat.Y, LinDat.Z)
                     Next
@@ -1237,7 +1252,7 @@ Public Class CloudFile : Implements IDisposable
                 Export = True
             Case ".XYZC"
                 Using PntWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
-                    For RecInr As UInteger = 0 To _DatLst.Count - 1
+                    For RecInr As Integer = 0 To _DatLst.Count - 1
                         Dim LinDat As CloudSupport.CloudPoint = _DatLst.Item(RecInr)
                         PntWrt.WriteLine("{0} {1} {2} {3}", LinDat.X, LinDat.Y, LinDat.Z, LinDat.C)
                     Next
@@ -1246,7 +1261,7 @@ Public Class CloudFile : Implements IDisposable
                 Export = True
             Case ".XYZI"
                 Using PntWrt As New StreamWriter(FilNam, False, Encoding.ASCII)
-                    For RecInr As UInteger = 0 To _DatLst.Count - 1
+                    For RecInr As Integer = 0 To _DatLst.Count - 1
                         Dim LinDat As CloudSupport.CloudPoint = _DatLst.Item(RecInr)
                         PntWrt.WriteLine("{0} {1} {2} {3}", LinDat.X, LinDat.Y, LinDat.Z, LinDat.I)
                     Next

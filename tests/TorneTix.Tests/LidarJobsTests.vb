@@ -76,6 +76,24 @@ Public Class LidarJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurLidCnv_RepacksCloudFilesTheCloudWrote()
+        NewDrawing()
+        For Each Ext As String In {".pcd", ".xyzi"}
+            Dim Src As String = Path.Combine(SdScratch(), "cnv" & Ext)
+            Behind(Sub()
+                       Using Cf As New CloudFile
+                           Cf.AddList(SdPlanePoints())
+                           Cf.Export(Src)
+                       End Using
+                   End Sub)
+            SdShown(Sub() SurLidarUtils.ConvertFiles(), SdFiles(Src))
+            Dim Out As List(Of CloudSupport.CloudPoint) = Recs(Path.ChangeExtension(Src, ".laz"))
+            Assert.Equal(25, Out.Count)
+            Assert.Contains(Out, Function(r) Xyz(r).DistanceTo(New Point3d(30, 20, SdPlane(30, 20))) < 0.005)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SurLidCom_JoinsFilesIntoOne()
         NewDrawing()
         Dim A As String = Las("a.las"), B As String = Las("b.las", off:=New Vector3d(100, 0, 0))
