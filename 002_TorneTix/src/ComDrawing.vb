@@ -5,6 +5,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports DotNetSupp
+Imports System.Globalization
 
 Module ComDrawing
 
@@ -38,6 +39,8 @@ Module ComDrawing
     Dim PlnNes As New PromptNestedEntityOptions(vbCrLf & "DS> Select Nested Polyline to Label:")
     Dim PlnRes As PromptNestedEntityResult = SupExtEditor.ActEdt.GetNestedEntity(PlnNes)
     If (PlnRes.Status <> PromptStatus.OK) Then Return
+    ProPln = Nothing
+    SrcAct = False
     Using actTrans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
       Dim PlnEnt As Entity = CType(PlnRes.ObjectId.GetObject(OpenMode.ForRead), Entity)
       If TypeOf PlnEnt Is Polyline Then
@@ -56,7 +59,7 @@ Module ComDrawing
           If BlkComnts.Contains(",") Then
             Dim ComLst As New List(Of String)(BlkComnts.Split(","c))
             BasPnt = BlkRec.Origin
-            ExaFac = GenStrings.ToDouble(ComLst(1))
+            If Not Double.TryParse(BlkComnts.Substring(BlkComnts.IndexOf(","c) + 1), NumberStyles.Float, CultureInfo.CurrentCulture, ExaFac) Then ExaFac = GenStrings.ToDouble(ComLst(1))
             BlkOid = BlkRec.ObjectId
             RefOid = BlkRef.ObjectId
             SupExtEditor.EchoString(SupExtEditor.ActEdt, String.Format("DS> Block Name:[{0}]  Date:[{1}]  VScale:[{2}]", BlkRec.Name, ComLst(0).Substring(0, 8), ExaFac.ToString("0.00")), True)
@@ -91,6 +94,8 @@ Module ComDrawing
       actTrans.Commit()
     End Using
     If Not (ProPln Is Nothing) Then
+      Using PlnTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+      ProPln = CType(PlnTrn.GetObject(PlnRes.ObjectId, OpenMode.ForRead), Polyline)
       Dim Done As Boolean = False
       While Not Done
         Dim PnoOpt As New PromptKeywordOptions(vbLf & "DS> Option")
@@ -109,6 +114,7 @@ Module ComDrawing
               Dim ModOsn As Short = CShort(Application.GetSystemVariable("OSMODE"))
               SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Osnap Temporarily Set to EndPoint ...", True)
               Application.SetSystemVariable("OSMODE", 1)
+              Try
               Dim BegOpt As New PromptPointOptions(vbCrLf & "DS> Beginning Point:")
               Dim BegRes As PromptPointResult = SupExtEditor.ActEdt.GetPoint(BegOpt)
               If BegRes.Status = PromptStatus.OK Then
@@ -134,8 +140,10 @@ Module ComDrawing
                   Next
                 End If
               End If
+              Finally
               ' Restored once both prompts finish, whether they succeeded or were cancelled.
-              Application.SetSystemVariable("OSMODE", ModOsn)
+                Application.SetSystemVariable("OSMODE", ModOsn)
+              End Try
             Case "Templates"
               Dim InpStr As String = ""
               InpStr = InputBox("Enter Slope Template String", "Slope Template", SlpTpl)
@@ -146,6 +154,7 @@ Module ComDrawing
               Dim ModOsn As Short = CShort(Application.GetSystemVariable("OSMODE"))
               SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Osnap Temporarily Set to EndPoint ...", True)
               Application.SetSystemVariable("OSMODE", 1)
+              Try
               Dim BegOpt As New PromptPointOptions(vbCrLf & "DS> Beginning Point:")
               Dim BegRes As PromptPointResult = SupExtEditor.ActEdt.GetPoint(BegOpt)
               If BegRes.Status = PromptStatus.OK Then
@@ -168,7 +177,9 @@ Module ComDrawing
                   Next
                 End If
               End If
-              Application.SetSystemVariable("OSMODE", ModOsn)
+              Finally
+                Application.SetSystemVariable("OSMODE", ModOsn)
+              End Try
             Case "eXit"
               Done = True
           End Select
@@ -176,6 +187,8 @@ Module ComDrawing
           Done = True
         End If
       End While
+      PlnTrn.Commit()
+      End Using
     End If
   End Sub
 
