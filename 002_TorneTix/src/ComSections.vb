@@ -86,9 +86,11 @@ Module ComSections
                         ' Its distance along the polyline plus the start station gives the key.
                         ' For example, BegSta 1000 and a distance of 25.5 gives 1025.5.
                         Dim PntOst As Double = AliPol.GetDistAtPoint(CurPol.GetPoint3dAt(1))
-                        ' Two samples of one series at the same station give a duplicate key, and
-                        ' Add then throws.
-                        SmpDat.Add(AliInf.BegSta + PntOst, CurOid)
+                        ' Two samples of one series at the same station give a duplicate key; only
+                        ' the first one found is kept.
+                        If Not SmpDat.ContainsKey(AliInf.BegSta + PntOst) Then
+                            SmpDat.Add(AliInf.BegSta + PntOst, CurOid)
+                        End If
                     End If
                 End If
             Next
