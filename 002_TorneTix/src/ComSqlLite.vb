@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports Community.CsharpSqlite.SQLiteClient
 Imports System.Text
+Imports System.Globalization
 Imports System.Security.Cryptography
 
 Friend Module ComSqlLite
@@ -69,9 +70,9 @@ Friend Module ComSqlLite
                                     ' keep only Double precision.
                                     Case "DECIMAL", "DOUBLE", "FLOAT", "NUMERIC", "REAL"
                                         Tbl.Columns.Add(ColNam, GetType(System.Double))
-                                    ' Only BIGINT maps to Int64; INT and INTEGER map to Int32.
+                                    ' INT and INTEGER map to Int64, like BIGINT.
                                     Case "INT", "INTEGER"
-                                        Tbl.Columns.Add(ColNam, GetType(System.Int32))
+                                        Tbl.Columns.Add(ColNam, GetType(System.Int64))
                                     Case "TEXT"
                                         Tbl.Columns.Add(ColNam, GetType(System.String))
                                     Case Else
@@ -186,8 +187,15 @@ Friend Module ComSqlLite
 
                                 QueString &= IIf(j > 0, ",", "")
                                 ' Every value is written as a quoted text literal with its single
-                                ' quotes doubled, and DBNull becomes '' rather than NULL.
-                                QueString += "'" & SrcTable.Rows(i)(j).ToString.Replace("'", "''") & "'"
+                                ' quotes doubled, Double in invariant full-precision form, and DBNull becomes NULL.
+                                Dim CelVal As Object = SrcTable.Rows(i)(j)
+                                If CelVal Is DBNull.Value Then
+                                    QueString += "NULL"
+                                ElseIf TypeOf CelVal Is Double Then
+                                    QueString += "'" & CDbl(CelVal).ToString("G17", CultureInfo.InvariantCulture) & "'"
+                                Else
+                                    QueString += "'" & CelVal.ToString.Replace("'", "''") & "'"
+                                End If
 
                             Next
                             QueString += ")"
