@@ -81,6 +81,7 @@ Module ComSupport
   ''' </summary>
   Public Sub DrawDataSet(ByVal DatSet As System.Data.DataSet, ByVal LayLst As System.Collections.Generic.List(Of String), ByVal ImpExt As Boolean, Optional ByVal ZomExt As Boolean = True)
     Dim DwgExt As New Autodesk.AutoCAD.DatabaseServices.Extents3d
+    Dim DwgHas As Boolean = False
     Dim CurDat As System.DateTime = Now()
 
     EchoString(ActEdt, "DS> Drawing Geometry ... ", False)
@@ -115,6 +116,7 @@ Module ComSupport
 
       For Each AllRow As System.Data.DataRow In AllTbl.Rows
         Dim TblExt As New Autodesk.AutoCAD.DatabaseServices.Extents3d
+        Dim TblHas As Boolean = False
         Dim GeoLay As String = CStr(AllRow.Item("TblNam"))
         Dim DrwGeo As Boolean = True
         Dim LayId As Autodesk.AutoCAD.DatabaseServices.ObjectId
@@ -155,7 +157,8 @@ Module ComSupport
                   Next
                   SupExtEntity.SetExtended(Dbp, ExtDic, "DSMW_XDATA")
                 End If
-                TblExt.AddPoint(GeoPot)
+                If TblHas Then TblExt.AddPoint(GeoPot) Else TblExt = New Autodesk.AutoCAD.DatabaseServices.Extents3d(GeoPot, GeoPot)
+                TblHas = True
                 ObjLst.Add(Dbp.ObjectId)
               Next
 
@@ -196,7 +199,8 @@ Module ComSupport
                     Next
                     SupExtEntity.SetExtended(GeoPid, ExtDic, "DSMW_XDATA")
                   End If
-                  TblExt.AddExtents(GeoPid.GeometricExtents)
+                  If TblHas Then TblExt.AddExtents(GeoPid.GeometricExtents) Else TblExt = GeoPid.GeometricExtents
+                  TblHas = True
                   ObjLst.Add(GeoPid.ObjectId)
                 End If
 
@@ -214,7 +218,10 @@ Module ComSupport
               End Using
             End If
           End If
-          DwgExt.AddExtents(TblExt)
+          If TblHas Then
+            If DwgHas Then DwgExt.AddExtents(TblExt) Else DwgExt = TblExt
+            DwgHas = True
+          End If
 
         End If
       Next
