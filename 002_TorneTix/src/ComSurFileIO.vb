@@ -118,8 +118,8 @@ Public Module ComSurFileIO
         ' Read triangulation file
         If ReadTinFile(FilNam, TinHed, PrcEdg, PrcTri, PrcPnt, False) Then
 
-            Dim iPtr As UInt32
-            For iPtr = 0 To CType(TinHed.NumTri - 1, UInt32)
+            Dim iPtr As Integer
+            For iPtr = 0 To TinHed.NumTri - 1
 
                 ' Get vertex locations
                 Dim Loc1 As Point3d = PrcPnt(CInt(PrcTri(CInt(iPtr)).Id1))
@@ -342,6 +342,9 @@ Public Module ComSurFileIO
                                   TinHed.NorMax,
                                   TinHed.ElvMax)
         TmpTin.Extents = New Extents3d(TmpMin, TmpMax)
+        If TinHed.PrjCod <> 0 Then TmpTin.ProjectCode = TinHed.PrjCod.ToString
+        TmpTin.Description = TinHed.DesStr
+        If TinHed.DatTim <> Nothing Then TmpTin.DateTime = TinHed.DatTim
         ' The points and triangles are copied into new lists, so later changes to the caller's
         ' arrays do not affect the write.
         TmpTin.Points = New List(Of Point3d)(TinPts)
