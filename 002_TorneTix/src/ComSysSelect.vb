@@ -139,6 +139,7 @@ Public Class ComSysSelect
                 NewGrd = 0
             End If
             WrkGrd.FirstDisplayedScrollingRowIndex = NewGrd
+            WrkGrd.CurrentCell = WrkGrd.Item(0, NewGrd)
             WrkGrd.Rows(NewGrd).Selected = True
             WrkGrd.ResumeLayout()
         Else
@@ -148,6 +149,7 @@ Public Class ComSysSelect
     End Sub
     Private Sub WktSho_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
                                                 Handles WktSho.Click
+        If WrkGrd.CurrentCell Is Nothing Then Exit Sub
         Dim Num As String = WrkGrd.Rows(WrkGrd.CurrentCell.RowIndex).Cells(0).Value
         Dim Wkt As String = Project.WktInfo(Num)
         Dim TmpFil As String
@@ -162,6 +164,7 @@ Public Class ComSysSelect
     End Sub
     Private Sub XmlSho_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
                                                 Handles XmlSho.Click
+        If WrkGrd.CurrentCell Is Nothing Then Exit Sub
         Dim Num As String = WrkGrd.Rows(WrkGrd.CurrentCell.RowIndex).Cells(0).Value
         Dim Xml As String = Project.XmlInfo(Num)
         Dim TmpFil As String
