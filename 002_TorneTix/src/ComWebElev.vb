@@ -48,7 +48,7 @@ Public Class ComWebElev
                     Dim UrlExp As String = _BngUrl & "List?points=[y],[x]&output=xml&key=" & _ApiKey
                     ' Y is sent first, so points must be geographic, with X as longitude and Y as
                     ' latitude.
-                    Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString).Replace("[y]", GeoPnt.Y.ToString)
+                    Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString(System.Globalization.CultureInfo.InvariantCulture)).Replace("[y]", GeoPnt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     Dim StrVal As String = WebProcess(UrlStr)
                     If GenStrings.IsValid(StrVal) Then
                         DblVal = GenStrings.ToDouble(GenStrings.Extract(StrVal, "<Elevations><int>", "</int></Elevations>"))
@@ -60,7 +60,7 @@ Public Class ComWebElev
                 ' Google may be called without a key, but Bing is skipped entirely when no key is
                 ' set.
                 If GenStrings.IsValid(_ApiKey) Then UrlExp &= "&key=" & _ApiKey
-                Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString).Replace("[y]", GeoPnt.Y.ToString)
+                Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString(System.Globalization.CultureInfo.InvariantCulture)).Replace("[y]", GeoPnt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 Dim StrVal As String = WebProcess(UrlStr)
                 If GenStrings.IsValid(StrVal) Then
                     DblVal = GenStrings.ToDouble(GenStrings.Extract(StrVal, "<elevation>", "</elevation>"))
@@ -68,7 +68,7 @@ Public Class ComWebElev
             Case WebProvider.USGS '< USGS Reference
                 '---see more at: http://geonames.usgs.gov/webservices/webmap.html
                 Dim UrlExp As String = _UsgUrl & "pqs.php?x=[x]&y=[y]&units=Meters&output=xml"
-                Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString).Replace("[y]", GeoPnt.Y.ToString)
+                Dim UrlStr As String = UrlExp.Replace("[x]", GeoPnt.X.ToString(System.Globalization.CultureInfo.InvariantCulture)).Replace("[y]", GeoPnt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 Dim StrVal As String = WebProcess(UrlStr)
                 If GenStrings.IsValid(StrVal) Then
                     DblVal = GenStrings.ToDouble(GenStrings.Extract(StrVal, "<Elevation>", "</Elevation>"))
@@ -94,7 +94,7 @@ Public Class ComWebElev
                         Dim CrdStr As String = ""
                         For ForIdx As Int32 = CurBeg To CurEnd
                             CrdStr &= IIf(CrdStr.Length <> 0, ",", "")
-                            CrdStr &= GeoPts(ForIdx).Y.ToString & "," & GeoPts(ForIdx).X.ToString
+                            CrdStr &= GeoPts(ForIdx).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GeoPts(ForIdx).X.ToString(System.Globalization.CultureInfo.InvariantCulture)
                         Next
                         Dim UrlStr As String = _BngUrl & "List?points=" & CrdStr & "&output=xml&key=" & _ApiKey
                         Dim StrVal As String = WebProcess(UrlStr)
@@ -127,7 +127,7 @@ Public Class ComWebElev
                     Dim CrdStr As String = ""
                     For ForIdx As Int32 = CurBeg To CurEnd
                         CrdStr &= IIf(CrdStr.Length <> 0, "|", "")
-                        CrdStr &= GeoPts(ForIdx).Y.ToString & "," & GeoPts(ForIdx).X.ToString
+                        CrdStr &= GeoPts(ForIdx).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GeoPts(ForIdx).X.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     Next
                     Dim UrlStr As String = _GooUrl & "xml?locations=" & CrdStr & "&sensor=false"
                     If GenStrings.IsValid(_ApiKey) Then UrlStr &= "&key=" & _ApiKey
@@ -211,9 +211,11 @@ Public Class ComWebElev
                 If Not File.Exists(WebZen) Then '< New Tile
                     Dim TilUrl As String = MapDefault.GenTilUrl & ZomLev & "/" & ColIdx & "/" & RowIdx & ".png"
                     Dim WebReq As HttpWebRequest = WebRequest.Create(TilUrl)
-                    Dim WebRes As HttpWebResponse = CType(WebReq.GetResponse(), HttpWebResponse)
-                    Dim WebBmp As Image = Bitmap.FromStream(WebRes.GetResponseStream())
-                    WebBmp.Save(WebZen) : WebRes.Close() '< Save locally
+                    Using WebRes As HttpWebResponse = CType(WebReq.GetResponse(), HttpWebResponse)
+                        Using WebBmp As Image = Bitmap.FromStream(WebRes.GetResponseStream())
+                            WebBmp.Save(WebZen) : WebRes.Close() '< Save locally
+                        End Using
+                    End Using
                 End If
                 If File.Exists(WebZen) Then '< Existing Tile
                     Dim TilDat As Bitmap = Bitmap.FromFile(WebZen)
@@ -246,6 +248,7 @@ Public Class ComWebElev
                         Next
                         SouCur -= CelHgt
                     Next
+                    TilDat.Dispose()
                 End If
             Next
         Next
@@ -266,9 +269,11 @@ Public Class ComWebElev
         Dim StrVal As String = String.Empty
         Try
             Dim WebReq As HttpWebRequest = WebRequest.Create(QryStr)
-            Dim WebRes As WebResponse = WebReq.GetResponse()
-            Dim StrRea As New StreamReader(WebRes.GetResponseStream())
-            StrVal = StrRea.ReadToEnd() : StrRea.Close()
+            Using WebRes As WebResponse = WebReq.GetResponse()
+                Using StrRea As New StreamReader(WebRes.GetResponseStream())
+                    StrVal = StrRea.ReadToEnd() : StrRea.Close()
+                End Using
+            End Using
         Catch ex As Exception
         End Try
         Return StrVal
