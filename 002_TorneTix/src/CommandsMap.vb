@@ -104,7 +104,7 @@ Partial Public Class MapFile
 
             End Select
             '
-            If CooLst.Count > 1 Then
+            If CooLst.Count > 1 AndAlso PlnObj Is Nothing Then
                 '
                 PlnObj = New Polyline(CooLst.Count)
                 PlnObj.SetDatabaseDefaults()
@@ -187,11 +187,11 @@ Partial Public Class MapFile
         Dim PntLst As New List(Of String)(PntStr.Split(","c))
         Dim CooEas, CooZed, CooNor As Double
         '
-        CooEas = CDbl(PntLst(0))
-        CooNor = CDbl(PntLst(1))
-        If PntLst.Count > 2 Then CooZed = CDbl(PntLst(2))
-        ' The altitude is parsed but the point is always placed at Z 0.
-        Dim NewPnt As New Point3d(CooEas, CooNor, 0.0)
+        CooEas = Double.Parse(PntLst(0), System.Globalization.CultureInfo.InvariantCulture)
+        CooNor = Double.Parse(PntLst(1), System.Globalization.CultureInfo.InvariantCulture)
+        If PntLst.Count > 2 Then CooZed = Double.Parse(PntLst(2), System.Globalization.CultureInfo.InvariantCulture)
+        ' The altitude is parsed and used as the Z of the point; without one the point is at Z 0.
+        Dim NewPnt As New Point3d(CooEas, CooNor, CooZed)
         '
         Dim PntObj As New DBPoint(NewPnt)
         PntObj.SetDatabaseDefaults()
@@ -211,6 +211,7 @@ Partial Public Class MapFile
         Dim TklStr As String = ""
         Dim TokPos As Integer = 0
         Dim TklPos As Integer = 0
+        Dim CelCnt As Integer = 0
 
         While TokPos > -1
 
@@ -219,17 +220,19 @@ Partial Public Class MapFile
             If TokPos > -1 Then
 
                 ' Only a bare lowercase "<td>" counts, and text ends at the next "<". Example:
-                ' "<td>a</td><td>b</td></tr><" gives "a|b". Empty cells add nothing, not even a
+                ' "<td>a</td><td>b</td></tr><" gives "a|b". Empty cells add only their
                 ' separator.
-                If TokPos > (TklPos + 1) AndAlso TklStr = "<td>" Then
-                    TxtStr &= IIf(GenStrings.IsValid(TxtStr), "|", "")
-                    TxtStr &= PrcStr.Substring(TklPos + 1, TokPos - TklPos - 1)
+                If TklStr = "<td>" Then
+                    TxtStr &= IIf(CelCnt > 0, "|", "")
+                    CelCnt += 1
+                    If TokPos > (TklPos + 1) Then TxtStr &= PrcStr.Substring(TklPos + 1, TokPos - TklPos - 1)
                 End If
                 ' A row is stored only when another "<" follows its "</tr>", so a row whose
                 ' "</tr>" ends the string is not added.
                 If TklStr = "</tr>" Then
                     NewLst.Add(TxtStr)
                     TxtStr = ""
+                    CelCnt = 0
                 End If
 
                 ' A "<" with no later ">" makes this -1, and the Substring below then throws.
@@ -261,14 +264,14 @@ Partial Public Class MapFile
                 For Each AttNod As XmlNode In CurNod.Attributes
                     If Not _XmlExc.Contains(AttNod.Name) Then
                         Dim VadStr As String = StripPrefix(CurNod.Name) & "_" & StripPrefix(AttNod.Name)
-                        If Not _XmlDic.ContainsKey(VadStr) Then _XmlDic.Add(VadStr, StripPrefix(AttNod.Value.ToString))
+                        If Not _XmlDic.ContainsKey(VadStr) Then _XmlDic.Add(VadStr, AttNod.Value.ToString)
                     End If
                 Next
             End If
             '
             If CurNod.HasChildNodes Then BuildXmlList(CurNod.FirstChild)
-            ' Only elements continue the walk. A text, comment, CDATA or whitespace node ends its
-            ' sibling chain, so nodes after it are never visited.
+            ' Every node continues the walk, so a text, comment, CDATA or whitespace node does not
+            ' end its sibling chain.
             If CurNod.NextSibling IsNot Nothing Then BuildXmlList(CurNod.NextSibling)
             '
         ElseIf TypeOf CurNod Is XmlText Then
@@ -280,12 +283,13 @@ Partial Public Class MapFile
             Dim AccStr As String = TopStr & "_" & VadStr
             '
             If Not AccStr.Contains("LinearRing") Then
-                If Not _XmlDic.ContainsKey(AccStr) Then _XmlDic.Add(AccStr, StripPrefix(CurNod.InnerText))
+                If Not _XmlDic.ContainsKey(AccStr) Then _XmlDic.Add(AccStr, CurNod.InnerText)
             End If
             '
         ElseIf TypeOf CurNod Is XmlComment Then
             Dim idbug As Integer = 0
         End If
+        If Not TypeOf CurNod Is XmlElement AndAlso CurNod.NextSibling IsNot Nothing Then BuildXmlList(CurNod.NextSibling)
         '
     End Sub
     '
@@ -296,8 +300,8 @@ Partial Public Class MapFile
         '
         If GenStrings.CharOccurs(RetStr, ":") = 1 Then
             Dim ColPos As Integer = RetStr.IndexOf(":")
-            ' This also runs on values, so a value with exactly one colon loses everything up to
-            ' it: "12:30" becomes "30". Values with two or more colons are kept whole.
+            ' A name with exactly one colon loses its prefix: "gx:Track" becomes "Track". Names
+            ' with two or more colons are kept whole.
             If ColPos > -1 Then RetStr = RetStr.Substring(ColPos + 1)
         End If
         '

@@ -155,6 +155,24 @@ Public Class MapJobsTests
 
 
     <Fact>
+    Public Sub MapFilImpDrawsTheOuterRingOfAKmlPolygonWithAHole()
+        PrjKit.Drawing("")
+        Dim KmlFil As String = PrjKit.TempPath("lot.kml")
+        File.WriteAllText(KmlFil, "<kml xmlns=""http://www.opengis.net/kml/2.2""><Placemark><Polygon>" &
+            "<outerBoundaryIs><LinearRing><coordinates>0,0,0 100,0,0 100,100,0 0,100,0 0,0,0</coordinates></LinearRing></outerBoundaryIs>" &
+            "<innerBoundaryIs><LinearRing><coordinates>40,40,0 60,40,0 60,60,0 40,60,0 40,40,0</coordinates></LinearRing></innerBoundaryIs>" &
+            "</Polygon></Placemark></kml>")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapImport),
+            Sub(f)
+                Find(Of DataGridView)(f, "PrcGrd").Rows.Add("lot.kml", "LOT", "", Path.GetDirectoryName(KmlFil) & Path.DirectorySeparatorChar)
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Pln As Polyline = PrjKit.Entities().OfType(Of Polyline)().Single()
+        Assert.True(Pln.Closed)
+        Assert.Contains(New Point3d(100, 100, 0), SupExtEntity.Points(Pln, 0.0))
+    End Sub
+
+    <Fact>
     Public Sub MapShpManImportsTheShapefilesOfAFolderWithTheirData()
         PrjKit.Drawing("")
         Dim Dir As String = Path.Combine(PrjKit.Folder, "shpman")
