@@ -30,10 +30,12 @@ Public Class CrvCalcDia
     NewGrf.DrawImage(Me.CrvVue.InitialImage, New Rectangle(0, 0, Me.CrvVue.InitialImage.Width, _
                      Me.CrvVue.InitialImage.Height), 0, 0, Me.CrvVue.InitialImage.Width, _
                      Me.CrvVue.InitialImage.Height, GraphicsUnit.Pixel, Adjs) ' draw image
+    Adjs.Dispose()
 			CrvVue.BackColor = Color.Black
 			CrvVue.BackgroundImageLayout = ImageLayout.Center
 			CrvVue.BackgroundImage = CType(NewMap.Clone, Image)
    End Using
+   NewMap.Dispose()
 			LabLen.BackColor = Color.Black : LabLen.ForeColor = Color.LightSkyBlue
 			LabChd.BackColor = Color.Black : LabChd.ForeColor = Color.LightSkyBlue
 			LabAng.BackColor = Color.Black : LabAng.ForeColor = Color.LightSkyBlue
