@@ -224,6 +224,9 @@ Public Module CrvCmdUtils
         lstWgts.Add(1)
       ElseIf pntRes.Status = PromptStatus.None Then
         Exit While
+      Else
+        DrawClear(ActEdt)
+        Exit Sub
       End If
     End While
     DrawClear(ActEdt)
