@@ -185,12 +185,12 @@ Public Class DisOrdByLayer
         Dim WrkLst  as New List(Of String)
         Dim WrkDwg  as Database = AcApp.DocumentManager.MdiActiveDocument.Database
         Using wrkTrn as Transaction = WrkDwg.TransactionManager.StartTransaction
-            Dim WrkTbl  as BlockTable = WrkDwg.BlockTableId.GetObject(OpenMode.ForWrite)
-            Dim WrkBtr  as BlockTableRecord = WrkTbl(BlockTableRecord.ModelSpace).GetObject(OpenMode.ForWrite)
+            Dim WrkTbl  as BlockTable = WrkDwg.BlockTableId.GetObject(OpenMode.ForRead)
+            Dim WrkBtr  as BlockTableRecord = WrkTbl(BlockTableRecord.ModelSpace).GetObject(OpenMode.ForRead)
             ' Only model space is scanned, so layers used only in layouts or inside block
             ' definitions are not found.
             For Each ObjId as ObjectId in WrkBtr
-                Dim WrkEnt  as Entity = wrkTrn.GetObject(ObjId, OpenMode.ForWrite)
+                Dim WrkEnt  as Entity = wrkTrn.GetObject(ObjId, OpenMode.ForRead)
                 Dim WrkLay  as String = WrkEnt.Layer
                 If WrkLst.Contains(WrkLay) = False Then
                     WrkLst.Add(WrkLay)
@@ -415,7 +415,7 @@ Public Class DisOrdByLayer
                                     ObjStr &= IIf(DotNetSupp.GenStrings.IsValid(ObjStr), ",", "")
                                     ObjStr &= TviArr(i).Value
                                 Next
-                                WrkDic.Add(WrkStr, ObjStr)
+                                WrkDic(WrkStr) = ObjStr
                             End If
                         End If
                     Next
