@@ -635,8 +635,8 @@ Module DrwCmdUtils
 
                   ' Distances run 0, inc, ..., len. For example, length 10 with 4 divisions gives
                   ' 0, 2.5, 5, 7.5, 10. The loop stops at len-inc so len is not added twice.
-                  For iSam1 As Double = dInc1 To dLen1 - dInc1 Step dInc1
-                    doub1.Add(iSam1)
+                  For iSam1 As Integer = 1 To inuNumDiv - 1
+                    doub1.Add(dInc1 * iSam1)
                   Next
 
                   doub1.Add(dLen1)
@@ -648,8 +648,8 @@ Module DrwCmdUtils
                   Dim doub2 As New List(Of Double)
                   doub2.Add(0)
 
-                  For iSam2 As Double = dInc2 To dLen2 - dInc2 Step dInc2
-                    doub2.Add(iSam2)
+                  For iSam2 As Integer = 1 To inuNumDiv - 1
+                    doub2.Add(dInc2 * iSam2)
                   Next
 
                   doub2.Add(dLen2)
@@ -665,7 +665,7 @@ Module DrwCmdUtils
                   Dim plstMidPnts As New List(Of acGeo.Point3d)
 
                   ' Samples are paired by index, so both lists must have the same count. Each has
-                  ' numDiv+1 entries when the Double loop lands on its bound.
+                  ' numDiv+1 entries.
                   For inumVerInd As Integer = 0 To p3dList1.Count - 1
                     plstMidPnts.Add(HalfWayTo(p3dList1.Item(inumVerInd),
                                               p3dList2.Item(inumVerInd)))
@@ -789,6 +789,8 @@ Module DrwCmdUtils
       pPeoDefBndPln.Keywords.Add("Polygons")
       pPeoDefBndPln.Keywords.Add("Report")
       pPeoDefBndPln.Keywords.Add("Trim")
+      pPeoDefBndPln.SetRejectMessage(vbCrLf & "DS> Select a polyline.")
+      pPeoDefBndPln.AddAllowedClass(GetType(acDbl.Polyline), True)
 
       Dim pPerDefBndPln As acGui.PromptEntityResult = ActEdt.GetEntity(pPeoDefBndPln)
 
@@ -1221,6 +1223,7 @@ Module DrwCmdUtils
               End Using
 
               ' The sort runs before the total rows are added so those rows stay at the bottom.
+              AddHandler pDtgRep.SortCompare, AddressOf PointNumSortCompare
               pDtgRep.Sort(pDtgRep.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
               pDtgRep.Rows.Add("", dPolArr, "", "Total of Rows")
               pDtgRep.Rows.Add("", dOriPolAre, "", "Polyline Area")
@@ -1237,6 +1240,16 @@ Module DrwCmdUtils
       End If
     End If
 
+  End Sub
+
+  Private Sub PointNumSortCompare(sender As Object, e As DataGridViewSortCompareEventArgs)
+    If e.CellValue1 IsNot Nothing AndAlso e.CellValue2 IsNot Nothing AndAlso
+       e.CellValue1.GetType() IsNot e.CellValue2.GetType() Then
+      e.SortResult = If(TypeOf e.CellValue1 Is String, 1, -1)
+    Else
+      e.SortResult = System.Collections.Comparer.Default.Compare(e.CellValue1, e.CellValue2)
+    End If
+    e.Handled = True
   End Sub
 
 End Module

@@ -45,6 +45,17 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub PolylineMidwayPairsEverySampleOfTwoLinesOfDifferentLengths()
+        NewDrawing()
+        Pline(False, 0, 0, 100, 0)
+        Pline(False, 0, 10, 90, 10)
+        Behind(Job("DrwCmdUtils.PolylineMidway"), "all", "Sampling", "100")
+        Dim Mid As Point3d() = Rounded(OfType(Of Polyline)().Last())
+        Assert.Equal(101, Mid.Length)
+        Assert.Equal(New Point3d(95, 5, 0), Mid.Last())
+    End Sub
+
+    <Fact>
     Public Sub CurveComplementDrawsTheRestOfTheCircle()
         NewDrawing()
         Dim H As String = Add(New Arc(New Point3d(5, 5, 0), 10, 0, Math.PI / 2))
