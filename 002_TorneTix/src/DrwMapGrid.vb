@@ -55,6 +55,7 @@ Public Class DrwMapGrid
             ' iv=100, lines fall at 1000, 1100 and 1200, so the last one lands on ll only when the
             ' width is a whole multiple of the interval. If ll is below ls, the loop body never
             ' runs.
+            If HorDrw.Checked Then
             For ix As Double = ls To ll Step iv
 
                 xl = ix - ls
@@ -128,7 +129,9 @@ Public Class DrwMapGrid
                 End If
 
             Next
+            End If
 
+            If VerDrw.Checked Then
             For iy As Double = lb To lt Step lr
 
                 yb = iy - lb
@@ -193,6 +196,7 @@ Public Class DrwMapGrid
                 End If
 
             Next
+            End If
 
             ' The outer border is drawn only in tics mode. In lines mode the left and bottom edges
             ' come from the loop lines at ls and lb.
@@ -272,9 +276,10 @@ Public Class DrwMapGrid
         FormHide(ActEdt, Me, False)
 
         ' Snap is forced on, with its spacing equal to the two intervals, so picked corners fall
-        ' on grid values. The previous mode is restored afterwards whether or not the pick
-        ' succeeded.
+        ' on grid values. The previous mode and spacing are restored afterwards whether or not the
+        ' pick succeeded.
         Dim snp As Short = Application.GetSystemVariable("SNAPMODE")
+        Dim snu As Object = Application.GetSystemVariable("SNAPUNIT")
         Application.SetSystemVariable("SNAPMODE", CShort(1))
         Application.SetSystemVariable("SNAPUNIT", New Point2d(GenStrings.ToDouble(HorInt.Text), GenStrings.ToDouble(VerInt.Text)))
         SupExtEditor.EchoString(ActEdt, "Snap Temporarily Set (" & HorInt.Text & "," & VerInt.Text & ")", True)
@@ -298,6 +303,7 @@ Public Class DrwMapGrid
         End If
 
         Application.SetSystemVariable("SNAPMODE", snp)
+        Application.SetSystemVariable("SNAPUNIT", snu)
         FormShow(ActEdt, Me, False)
 
     End Sub
