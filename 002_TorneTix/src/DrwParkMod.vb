@@ -93,6 +93,7 @@ Public Module DrwParkMod
                             StaWid = PrmDia.StaWid.Value
                             StrWid = PrmDia.StrWid.Value
                         End If
+                        PrmDia.Dispose()
                         PrmDia = Nothing
                         '
                         ' Report on Stalls
@@ -283,8 +284,8 @@ Public Module DrwParkMod
                                 '
                                 ' Report
                                 '
-                                Dim PrkSpaces As Integer = EdgLen \ StaWid
-                                Dim PrkArea As Double = EdgLen * StaWid
+                                Dim PrkSpaces As Integer = CInt(Math.Floor(EdgLen / LineInc))
+                                Dim PrkArea As Double = EdgLen * StaLen * Math.Sin(StaAng * Math.PI / 180.0)
                                 If DrwMth = "Double" Then
                                     PrkSpaces = PrkSpaces * 2
                                     PrkArea = PrkArea * 2.0

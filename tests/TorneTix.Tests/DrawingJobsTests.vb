@@ -196,6 +196,16 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub ParkingStoresTheAreaOfTheRowAsEdgeTimesStallLength()
+        NewDrawing()
+        Behind(Job("DrwParkMod.Parking"), "Single", "10,0", "100,0")
+        Dim Xd As String = String.Join("|", OfType(Of BlockReference)().Single().XData.AsArray().Select(Function(t) Convert.ToString(t.Value)))
+        ' A 90 long edge with 9 wide, 19 long stalls at 90 degrees: 10 stalls on 1710.
+        Assert.Contains("Stalls" & ChrW(166) & "10|", Xd)
+        Assert.Contains("Area" & ChrW(166) & "1710.000", Xd)
+    End Sub
+
+    <Fact>
     Public Sub TextAlongWritesTheTextLetterByLetterAlongTheLine()
         NewDrawing()
         Add(New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)))
