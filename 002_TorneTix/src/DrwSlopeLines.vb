@@ -245,6 +245,7 @@ Public Class DrwSlopeLines
     SupExtEditor.FormHide(SupExtEditor.ActEdt, Me, False)
     Dim PriOpt As New PromptEntityOptions(vbLf & "DS> Primary Object:")
     PriOpt.SetRejectMessage(vbLf & "DS> Selection Error !")
+    PriOpt.AddAllowedClass(GetType(Curve), False)
     Dim PriSel As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PriOpt)
     If PriSel.Status = PromptStatus.OK Then
       PriOid = PriSel.ObjectId
@@ -264,6 +265,7 @@ Public Class DrwSlopeLines
     SupExtEditor.FormHide(SupExtEditor.ActEdt, Me, False)
     Dim SecOpt As New PromptEntityOptions(vbLf & "DS> Secondary Object:")
     SecOpt.SetRejectMessage(vbLf & "DS> Selection Error !")
+    SecOpt.AddAllowedClass(GetType(Curve), False)
     Dim SecSel As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(SecOpt)
     If SecSel.Status = PromptStatus.OK Then
       SecOid = SecSel.ObjectId
