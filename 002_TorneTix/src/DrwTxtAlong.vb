@@ -34,7 +34,9 @@ Public Module DrwTxtAlong
             If TypeOf EntObj Is BlockReference Then
                 ' Field order must match the writes below: 1 tag, 2 text, 3 side (1-based), 4
                 ' spacing, 5 height, 6 style handle, 7 reverse flag, 8 offset.
-                Dim RbfOld As Array = EntObj.GetXDataForApplication("DSMW_UPDATE").AsArray
+                Dim RbfXdt As ResultBuffer = EntObj.GetXDataForApplication("DSMW_UPDATE")
+                If RbfXdt Is Nothing Then Exit Sub
+                Dim RbfOld As Array = RbfXdt.AsArray
                 Dim TxtInp As String = CStr(DirectCast(RbfOld(1), TypedValue).Value)
                 DlgFrm.TxtStr.Text = CStr(DirectCast(RbfOld(2), TypedValue).Value)
                 ' The side is stored 1-based, but the list index is 0-based.
@@ -43,7 +45,7 @@ Public Module DrwTxtAlong
                 DlgFrm.TxtHgt.Value = CDec(DirectCast(RbfOld(5), TypedValue).Value)
                 Dim TxtSty As ObjectId = SupExtObjectId.ObjMix2Oid(DirectCast(RbfOld(6), TypedValue).Value.ToString)
                 Dim TxtSet As TextStyleTableRecord = _
-                    DirectCast(SupExtDatabase.ActDbs.Textstyle.GetObject(OpenMode.ForRead), TextStyleTableRecord)
+                    DirectCast(TxtSty.GetObject(OpenMode.ForRead), TextStyleTableRecord)
                 DlgFrm.TxtSty.Text = TxtSet.Name
                 DlgFrm.TxtRev.Checked = CBool(DirectCast(RbfOld(7), TypedValue).Value)
                 DlgFrm.VerOfs.Value = CDec(DirectCast(RbfOld(8), TypedValue).Value)
