@@ -14,6 +14,9 @@ Public Class DrwTxtAlongForm
         DialogResult = Windows.Forms.DialogResult.Cancel    'Set Button Result
         Close()                                             'Close Form
     End Sub
+    Private Sub ShoHlp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
+        ShowHelp(ActEdt, "DrwTxtAlo")
+    End Sub
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If DarkTheme(ActEdt) Then GenForms.SetDark(Me, AppUseBlu) 'Dark Theme
     End Sub
