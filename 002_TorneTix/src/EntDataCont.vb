@@ -91,7 +91,7 @@ Public Class EntDataCont
                                                 DatLst.Add(DatRec)
                                             Next KeyDat
 
-                                        Case "AcDbMtext"
+                                        Case "AcDbMText"
                                             Dim MtxObj As MText = ObjId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                             DatRec.VerPos = MtxObj.Location.Y
                                             If OptLay.Checked Then DatRec.FldNam = MtxObj.Layer
