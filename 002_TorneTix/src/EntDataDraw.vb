@@ -98,7 +98,7 @@ Public Class EntDataDraw
                                 ' one test passes, EvnTru stays true for this row.
                                 For Each KvpPtr In LkpDat
                                     Dim KeyStr As String = KvpPtr.Key, ValStr As String = KvpPtr.Value
-                                    If KeyStr.ToUpper = DatLst.Item(0).ToUpper Then
+                                    If DatLst.Count >= 3 AndAlso KeyStr.ToUpper = DatLst.Item(0).ToUpper Then
                                         Dim RLsStr As String()
                                         ' A comma splits the value into a list. Only "><" uses the
                                         ' second entry, as an exclusive upper bound: "AREA ><
@@ -128,7 +128,7 @@ Public Class EntDataDraw
                                                 Case "<>"
                                                     If GenStrings.ToDouble(ValStr) <> GenStrings.ToDouble(RLsStr(0)) Then EvnTru = True
                                                 Case "><"
-                                                    If GenStrings.ToDouble(ValStr) > GenStrings.ToDouble(RLsStr(0)) And GenStrings.ToDouble(ValStr) < GenStrings.ToDouble(RLsStr(1)) Then EvnTru = True
+                                                    If RLsStr.Length > 1 AndAlso (GenStrings.ToDouble(ValStr) > GenStrings.ToDouble(RLsStr(0)) And GenStrings.ToDouble(ValStr) < GenStrings.ToDouble(RLsStr(1))) Then EvnTru = True
                                             End Select
                                         Else
                                             Select Case DatLst.Item(1)
@@ -138,7 +138,7 @@ Public Class EntDataDraw
                                                 Case ">" : If ValStr.ToUpper > RLsStr(0).ToUpper Then EvnTru = True
                                                 Case ">=" : If ValStr.ToUpper >= RLsStr(0).ToUpper Then EvnTru = True
                                                 Case "<>" : If ValStr.ToUpper <> RLsStr(0).ToUpper Then EvnTru = True
-                                                Case "><" : If ValStr.ToUpper > RLsStr(0).ToUpper And ValStr.ToUpper < RLsStr(1).ToUpper Then EvnTru = True
+                                                Case "><" : If RLsStr.Length > 1 AndAlso (ValStr.ToUpper > RLsStr(0).ToUpper And ValStr.ToUpper < RLsStr(1).ToUpper) Then EvnTru = True
                                                 Case "CO" : If ValStr.ToUpper.Contains(RLsStr(0).ToUpper) Then EvnTru = True
                                                 Case "IS" : If ValStr.ToUpper = RLsStr(0).ToUpper Then EvnTru = True
                                                 Case "EW" : If ValStr.ToUpper.EndsWith(RLsStr(0).ToUpper) Then EvnTru = True
@@ -173,7 +173,7 @@ Public Class EntDataDraw
                                                     If NewHid.IsValid Then
                                                         Dim NewHat As Hatch = CType(NewHid.GetObject(OpenMode.ForWrite), Hatch)
                                                         NewHat.LayerId = LayerAdd(ActDbs, DrwLay, -1)
-                                                        If DrwCol.IsValid Then CType(NewHat, Entity).ColorIndex = GenStrings.ToInteger(DrwCol)
+                                                        If DrwCol.IsValid Then CType(NewHat, Entity).ColorIndex = SupExtColor.String2Index(DrwCol)
                                                         NewIds.Add(NewHat.ObjectId) : OpeIds.Add(ObjPtr)
                                                     End If
                                                 End If
@@ -234,11 +234,11 @@ Public Class EntDataDraw
                                             End If
                                             If DrwRot.IsValid Then
                                                 If DrwRot = "{ANGLE}" Then
-                                                    If AppPts.Count >= 2 Then TxtMtx.Rotation = GenConvert.Rad2Deg(AngleMath(AppPts.Item(0), AppPts.Item(1)))
+                                                    If AppPts.Count >= 2 Then TxtMtx.Rotation = AngleMath(AppPts.Item(0), AppPts.Item(1))
                                                 ElseIf DrwRot.Length > 2 And DrwRot.StartsWith("[") And DrwRot.EndsWith("]") Then
                                                     TxtMtx.Rotation = CType(LkpDat(Mid(DrwRot, 2, Len(DrwRot) - 2)), Double)
                                                 Else
-                                                    TxtMtx.Rotation = CDbl(DrwRot)
+                                                    TxtMtx.Rotation = GenMath.Deg2Rad(CDbl(DrwRot))
                                                 End If
                                             End If
                                             TxtMtx.Contents = DrwStr
