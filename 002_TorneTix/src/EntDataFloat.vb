@@ -64,6 +64,9 @@ Public Class EntDataFloat
 
     Private Sub MainForm_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        For Each OpnDoc As Document In Application.DocumentManager
+            RemoveHandler OpnDoc.ImpliedSelectionChanged, AddressOf SelChanged
+        Next
         ' Stores the sync setting so the next load can restore it.
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "SynAtt", SynAtt.Checked)
     End Sub
@@ -307,7 +310,8 @@ Public Class EntDataFloat
 
         Dim GrdCnt As Boolean = CBool(WrkGrd.RowCount > 0)
 
-        ObjSav.Enabled = GrdCnt
+        ' An empty grid can still be saved on an xdata table, which removes the xdata.
+        ObjSav.Enabled = GrdCnt OrElse XdaAct
 
         ' Add, insert and delete depend on the table type, while the other buttons need at least
         ' one row.
