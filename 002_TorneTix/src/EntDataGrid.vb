@@ -20,6 +20,10 @@ Public Class EntDataGrid
   ''' True until Load finishes, and raised again while TblNam_SelectedIndexChanged refills DatTyp.
   ''' </summary>
   Dim IsInit As Boolean = True
+  ''' <summary>
+  ''' True while FldLst_SelectedIndexChanged moves the current cell.
+  ''' </summary>
+  Dim InFld As Boolean = False
   Dim ObjKey As String = "EntDatMan"
   ''' <summary>
   ''' Name of the grid column holding each object's hex handle. That same column is also read by
@@ -194,7 +198,7 @@ Public Class EntDataGrid
         For Idx As Integer = 0 To Cnt - 1
           Row = WrkGrd.SelectedCells(Idx).RowIndex
           Col = WrkGrd.SelectedCells(Idx).ColumnIndex
-          Dim Src As String = CStr(WrkGrd(Col, Row).Value)
+          Dim Src As String = System.Convert.ToString(WrkGrd(Col, Row).Value)
           Dim Res As String = Src.Replace(ValOne.Text, ValTwo.Text)
           WrkGrd(Col, Row).Value = Res
         Next
@@ -213,7 +217,7 @@ Public Class EntDataGrid
         For Idx As Integer = 0 To Cnt - 1
           Row = WrkGrd.SelectedCells(Idx).RowIndex
           Col = WrkGrd.SelectedCells(Idx).ColumnIndex
-          Dim Src As String = CStr(WrkGrd(Col, Row).Value)
+          Dim Src As String = System.Convert.ToString(WrkGrd(Col, Row).Value)
           Dim Res As String = ValOne.Text & Src & ValTwo.Text
           WrkGrd(Col, Row).Value = Res
         Next
@@ -236,7 +240,7 @@ Public Class EntDataGrid
         For Each Pnt As Point In Pts
           Row = Pnt.X
           Col = Pnt.Y
-          Dim Txt As String = CStr(WrkGrd(Col, Row).Value)
+          Dim Txt As String = System.Convert.ToString(WrkGrd(Col, Row).Value)
           ' Only whole-cell matches, ignoring case, stay selected. Their handles from column 0
           ' become the editor selection and are highlighted.
           If ValOne.Text.ToUpper.Equals(Txt.ToUpper) Then
@@ -264,7 +268,7 @@ Public Class EntDataGrid
         For Each Pnt As Point In Pts
           Row = Pnt.X
           Col = Pnt.Y
-          Dim Txt As String = CStr(WrkGrd(Col, Row).Value)
+          Dim Txt As String = System.Convert.ToString(WrkGrd(Col, Row).Value)
           ' Numeric cells are compared as numbers, inclusive at both ends. With Begin 2 and End 10
           ' the value "9" is selected, whereas as strings "9" sorts after "10" and would be
           ' rejected.
@@ -369,7 +373,7 @@ Public Class EntDataGrid
                     ' and are not marked as changed.
                     For Cdx As Integer = 1 To WrkGrd.ColumnCount - 1
                       Dim Cln As String = WrkGrd.Columns(Cdx).Name
-                      If Not IsDBNull(Dar(0)(Cln)) Then
+                      If MySet.Tables(0).Columns.Contains(Cln) AndAlso Not IsDBNull(Dar(0)(Cln)) Then
                         Dim Dat As String = Dar(0)(Cln)
                         WrkGrd(Cln, Rdx).Value = Dat
                         WrkGrd(Cln, Rdx).Style.ForeColor = Color.Red
@@ -456,7 +460,12 @@ Public Class EntDataGrid
       Dim Col As Integer = FldLst.SelectedIndex
       If Col > 0 Then
         WrkGrd.SuspendLayout()
-        WrkGrd.CurrentCell = WrkGrd.Rows(0).Cells(Col)
+        Dim Vis As Integer = WrkGrd.Rows.GetFirstRow(DataGridViewElementStates.Visible)
+        If Vis > -1 Then
+          InFld = True
+          WrkGrd.CurrentCell = WrkGrd.Rows(Vis).Cells(Col)
+          InFld = False
+        End If
         WrkGrd.FirstDisplayedScrollingColumnIndex = Col
         For Row As Integer = 0 To WrkGrd.RowCount - 1
           WrkGrd(Col, Row).Selected = True
@@ -588,9 +597,9 @@ Public Class EntDataGrid
       Next
       If Una.Count = 1 Then
         Dim Lst As New List(Of Reflection.PropertyInfo)
-        ' Properties are read from the first collected object, which stands for all rows only
+        ' Properties are read from the object of the first grid row, which stands for all rows only
         ' because a single DXF type is present.
-        Using Ent As Entity = CType(OidLst(0).GetObject(OpenMode.ForRead), Entity)
+        Using Ent As Entity = CType(ObjMix2Oid(WrkGrd(HndStr, 0).Value).GetObject(OpenMode.ForRead), Entity)
           Lst = Ent.GetType.GetProperties.ToList
         End Using
         If Lst.Count > 0 Then
@@ -625,7 +634,7 @@ Public Class EntDataGrid
   Private Sub WrkGrd_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WrkGrd.CurrentCellChanged
     ' Moving the current cell clears the field selection so it no longer implies a whole selected
     ' column.
-    FldLst.SelectedIndex = -1
+    If Not InFld Then FldLst.SelectedIndex = -1
   End Sub
 
 #End Region
@@ -663,7 +672,7 @@ Public Class EntDataGrid
   End Sub
 
   Private Sub ColDel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ColDel.Click
-    If WrkGrd.ColumnCount > 0 AndAlso FldLst.SelectedIndex > -1 Then
+    If WrkGrd.ColumnCount > 0 AndAlso FldLst.SelectedIndex > 0 Then
       Dim Cln As String = FldLst.Text
       ' The field is deleted from the objects right away rather than at Accept, and every row is
       ' tagged afterwards.
@@ -713,11 +722,11 @@ Public Class EntDataGrid
             Select Case PrpDic(Prp)
               Case "Boolean"
                 Col = WrkTbl.Columns.Add(Prp, GetType(Boolean))
-              Case "Integer"
+              Case "Integer", "Int32"
                 Col = WrkTbl.Columns.Add(Prp, GetType(Int32))
               Case "Double"
                 Col = WrkTbl.Columns.Add(Prp, GetType(Double))
-              Case "String"
+              Case Else
                 Col = WrkTbl.Columns.Add(Prp, GetType(String))
             End Select
             FldLst.Items.Add(Prp)
