@@ -148,7 +148,7 @@ Public Class EntDataLabel
             Dim snm As String = "[" & itm & "]"
 
             ' When LstFld is unchecked, fields A and B insert " [A] [B]".
-            fld = fld & (IIf(LstFld.Checked, itm & ": ", " ") & snm)
+            fld = fld & (IIf(LstFld.Checked, IIf(fld = "", "", vbCrLf) & itm & ": ", " ") & snm)
         Next
 
         ' A line break is added only when the template already has text.
