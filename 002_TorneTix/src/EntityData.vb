@@ -712,6 +712,8 @@ Public Module EntityData
 
                 SupExtEntity.SetExtended(Ent, ExtDic, "DSMW_XDATA")
 
+                SetSuc = True
+
             Case Else
 
 
@@ -827,6 +829,8 @@ Public Module EntityData
                                 EntBas.XData = XdaBuf
 
                             Next
+
+                            XdaBuf.Dispose()
 
                         End If
                         ' Every entity's data must be cleared first. Otherwise the record is still
