@@ -80,7 +80,7 @@ Module EpaSwmmCmdUtils
                     ' table held the Name field. Objects with no tables keep the defaults set in
                     ' the writing loop.
                     Dim _Tables As List(Of String) = EntityData.TableList(_CurObjId)
-                    If _Tables.Count > 0 Then
+                    If _Tables.Count > 0 AndAlso _Parms.ContainsKey(_Name) = False Then
                         _Parms.Add(_Name, EntityData.GetDataDict(_CurObjId, _Tables(0)))
                     End If
                 Next

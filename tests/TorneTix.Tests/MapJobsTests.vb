@@ -259,6 +259,22 @@ Public Class MapJobsTests
         Assert.Matches("(?m)^" & Hnd.ToUpper() & "\s+\t100\.000\s+\t100\.000", Txt)
     End Sub
 
+    <Fact>
+    Public Sub EpaSwmMakWritesOutlinesThatShareANameOnce()
+        PrjKit.Drawing("UTM84-15N")
+        For Each X As Double In {0, 200}
+            Dim Pln As Polyline = PrjKit.Pline(True, X, 0, X + 100, 0, X + 100, 100, X, 100)
+            PrjKit.Add(Pln)
+            Using Trn As Transaction = Pln.Database.TransactionManager.StartTransaction()
+                EntityData.SetDataDict(Pln.ObjectId, EntityData.DataTableKey("DSMW_XDATA"), New Dictionary(Of String, String) From {{"Name", "S1"}, {"%Imperv", "40"}})
+                Trn.Commit()
+            End Using
+        Next
+        Dim InpFil As String = PrjKit.TempPath("named.inp")
+        ShownDialog(PrjKit.Job("EpaSwmmCmdUtils.MakeInput"), Sub(f) PrjKit.AnswerFile(f, InpFil), {"all"})
+        Assert.Single(System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(InpFil), "(?m)^S1\s.*\t2\.471\s*\t40\s"))
+    End Sub
+
 
     <Fact>
     Public Sub MapFilExtOutlinesASurfaceFileWithItsSizeLabel()
