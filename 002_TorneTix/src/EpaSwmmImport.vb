@@ -112,8 +112,8 @@ Partial Public Class EpaSwmmImport
             PntMrk.SetDatabaseDefaults()
             ' Two vertices 0.2 × height apart with bulge 1 form a closed circle drawn with width
             ' 0.1 × height. At height 50 this is a dot about 15 units across.
-            PntMrk.AddVertexAt(0, New Point2d(LabPnt.X - DCatSiz * 0.1, LabPnt.Y), 1, DCatSiz * 0.1, DCatSiz * 0.1)
-            PntMrk.AddVertexAt(1, New Point2d(LabPnt.X + DCatSiz * 0.1, LabPnt.Y), 1, DCatSiz * 0.1, DCatSiz * 0.1)
+            PntMrk.AddVertexAt(0, New Point2d(UsrPnt.X - DCatSiz * 0.1, UsrPnt.Y), 1, DCatSiz * 0.1, DCatSiz * 0.1)
+            PntMrk.AddVertexAt(1, New Point2d(UsrPnt.X + DCatSiz * 0.1, UsrPnt.Y), 1, DCatSiz * 0.1, DCatSiz * 0.1)
             PntMrk.Closed = True
             PntMrk.LayerId = LayGon
             MspRec.AppendEntity(PntMrk)
@@ -295,7 +295,7 @@ Partial Public Class EpaSwmmImport
                           ' included before trimming. With widths 4 and 6, the first field spans
                           ' characters 0 to 4 and the next starts at 5.
                           StrFld += RawStr.Substring(StrIdx, StpIdx - StrIdx + 1).Trim
-                        Else
+                        ElseIf StrIdx < RawStr.Length Then
                           StrFld += RawStr.Substring(StrIdx).Trim
                         End If
                       Next
