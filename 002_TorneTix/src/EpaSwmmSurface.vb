@@ -19,6 +19,7 @@ Public Class EpaSwmmSurface
     Private LinDic As New Dictionary(Of String, Integer)
     Private KeyDic As New Dictionary(Of String, Integer)
     Private StrLst As New List(Of String)
+    Private BasTtl As String = ""
     ''' <summary>
     ''' Only these report section titles are offered; a title must match one of them exactly after
     ''' trimming.
@@ -77,7 +78,7 @@ Public Class EpaSwmmSurface
                 If GenPts.Checked = True Then
                     EchoString(ActEdt, "DS> Posting Points to Drawing ... ", False)
                     GenSystem.DoEvents()
-                    Points.Add(SurPnt, False, GenStrings.StripSpecial(System.IO.Path.GetFileNameWithoutExtension(RepFil.Text), ""))
+                    Points.Add(SurPnt, False, GenStrings.StripSpecial(PntGrp.Text, ""))
                     EchoString(ActEdt, "DS> Posting Points to Drawing ... Done.", True)
                     GenSystem.DoEvents()
                 End If
@@ -138,7 +139,7 @@ Public Class EpaSwmmSurface
             Browse.Title = "Select Input File"
             If Browse.ShowDialog = Windows.Forms.DialogResult.OK Then
                 ReadInputFile(Browse.FileName)
-                Text = Text & " (" & CStr(PntGrd.RowCount) & ") Points"
+                Text = BasTtl & " (" & CStr(PntGrd.RowCount) & ") Points"
                 InpFil.Text = Browse.FileName
             End If
         End Using
@@ -150,6 +151,7 @@ Public Class EpaSwmmSurface
         RegPutValue("MapWorks", ObjKey, "GenSur", GenSur.Checked)
     End Sub
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        BasTtl = Text
         If DarkTheme(ActEdt) Then SetDark(Me, AppUseBlu)
         BegTxt.Text = RegGetValue("MapWorks", ObjKey, "BegTxt", "52")
         LenTxt.Text = RegGetValue("MapWorks", ObjKey, "LenTxt", "7")
@@ -277,6 +279,7 @@ Public Class EpaSwmmSurface
             RawTxt.ResumeLayout()
             LinDic.Clear()
             SecLst.Items.Clear()
+            CalElv.Enabled = False
             ' Only the first character of NewLine (CR) is the separator, so every line after the
             ' first keeps a leading LF; the checks below trim it, but column offsets count it.
             StrLst = New List(Of String)(RptStr.ToString.Split(CChar(Environment.NewLine)))
