@@ -239,7 +239,8 @@ Public Module ExtProperties
         ' The selection is replaced only when at least one object changed. Otherwise the current
         ' selection is kept.
         If OidLst.Count > 0 Then SetSelection(ActEdt, OidLst)
-        ' Sucess is returned exactly as it was set at its declaration.
+        ' Sucess reports whether at least one value was changed.
+        Sucess = (OidCnt > 0)
         Return Sucess
     End Function
 
