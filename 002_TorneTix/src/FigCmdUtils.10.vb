@@ -71,7 +71,7 @@ Partial Module FigCmdUtils
                         ' start 3 and end 2. Exactly 2.0 makes vertex 2 the moved end, with vertex
                         ' 1 fixed.
                         OnSegInt = OnSegDec - Fix(OnSegDec)
-                        If OnSegInt = 0 Then
+                        If OnSegInt = 0 AndAlso OnSegDec > 0 Then
                             OnSegSta = Fix(OnSegDec) - 0
                             OnSegEnd = Fix(OnSegDec) - 1
                         ElseIf OnSegInt < 0.5 Then
@@ -277,7 +277,8 @@ Partial Module FigCmdUtils
                                 ' ObjectId.GetObject opens through the top transaction, so this
                                 ' loop must stay inside the Using block.
                                 For Each FigObjId In SelectRes.Value.GetObjectIds()
-                                    OnFigEnt = FigObjId.GetObject(OpenMode.ForRead)
+                                    OnFigEnt = TryCast(FigObjId.GetObject(OpenMode.ForRead), Curve)
+                                    If OnFigEnt Is Nothing Then Continue For
                                     OnAreVal = SupExtCurve.Area2D(OnFigEnt)
                                     If OnAreVal >= MinAre Then
                                         If OnAreVal <= MaxAre Then
@@ -390,7 +391,8 @@ Partial Module FigCmdUtils
                             Dim OnLenVal As Double
                             Using (TrnAct)
                                 For Each FigObjId In SelectRes.Value.GetObjectIds()
-                                    OnFigEnt = FigObjId.GetObject(OpenMode.ForRead)
+                                    OnFigEnt = TryCast(FigObjId.GetObject(OpenMode.ForRead), Curve)
+                                    If OnFigEnt Is Nothing Then Continue For
                                     OnLenVal = SupExtCurve.Length2D(OnFigEnt)
                                     If OnLenVal >= MinAre Then
                                         If OnLenVal <= MaxAre Then
