@@ -232,6 +232,7 @@ Partial Module FigCmdUtils
         End With
         FigRes = SupExtEditor.ActEdt.GetEntity(FigOpt)
         If (FigRes.Status <> PromptStatus.OK) Then Exit Sub
+        If Array.IndexOf(FigTyp(0).Value.ToString.Split(","c), FigRes.ObjectId.ObjectClass.DxfName) < 0 Then Exit Sub
 
         Dim OriDwg As Database = Application.DocumentManager.MdiActiveDocument.Database
 
@@ -330,7 +331,7 @@ BadRes:
                                 ANGOPT.BasePoint = PNT3D
                                 ANGOPT.UseBasePoint = True
                                 Dim ANGRES As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(ANGOPT)
-                                ANGRAD = GenMath.Math2Azimuth(ANGRES.Value)
+                                If ANGRES.Status = PromptStatus.OK Then ANGRAD = GenMath.Math2Azimuth(ANGRES.Value)
 
                             Case "CLOSE"
                                 CLOLIC = True
