@@ -42,7 +42,9 @@ Partial Module FigCmdUtils
               For Each v As ObjectId In eP2d
                 If Not v.IsErased Then
                   Dim vtx2d As Vertex2d = v.GetObject(openMode.ForRead)
-                  pts.Add(vtx2d.Position)
+                  If vtx2d.VertexType <> Vertex2dType.SplineControlVertex Then
+                    pts.Add(vtx2d.Position)
+                  End If
                 End If
               Next
 
@@ -216,7 +218,8 @@ Partial Module FigCmdUtils
 
           For Each tmp As ObjectId In selRes.Value.GetObjectIds()
 
-            Dim eC As Curve = tmp.GetObject(openMode.ForRead)
+            Dim eC As Curve = TryCast(tmp.GetObject(openMode.ForRead), Curve)
+            If eC Is Nothing Then Continue For
             Dim eE As Entity = tmp.GetObject(openMode.ForWrite)
 
             ' Keys are distances along the curve, so vertices come out in order from the start.
@@ -611,9 +614,9 @@ Partial Module FigCmdUtils
                     ' For example, a vertex 12.0 along the line plus a distance of 5.0 places the
                     ' new vertex 17.0 along.
                     Dim aDs As Double = aD0 + pdr.Value
-                    ' Unlike the Distance option, this point comes from the flattened copy, not
-                    ' the original curve.
-                    Dim pDe As Point3d = eCrv.GetPointAtDist(aDs)
+                    ' As in the Distance option, the parameter found on the flattened copy is
+                    ' applied to the original curve.
+                    Dim pDe As Point3d = eCur.GetPointAtParameter(eCrv.GetParameterAtDistance(aDs))
 
                     Call SupExtEditor.DrawDot(SupExtEditor.ActEdt(), pDe, 8)
 

@@ -1771,6 +1771,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         FitVertex = 2
     End Enum
 
+    Public Enum Vertex2dType
+        SimpleVertex = 0
+        SplineControlVertex = 3
+    End Enum
+
     Public MustInherit Class Vertex
         Inherits Entity
         Friend Overrides Function ExtentsOrEmpty() As Extents3d
@@ -1794,6 +1799,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property StartWidth As Double
         Public Property EndWidth As Double
         Public Property Tangent As Double
+        Public Property VertexType As Vertex2dType = Vertex2dType.SimpleVertex
         Public Overrides Sub TransformBy(transform As Matrix3d)
             Touch()
             Position = Position.TransformBy(transform)

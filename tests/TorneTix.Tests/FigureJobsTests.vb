@@ -449,6 +449,14 @@ Public Class FigureJobsTests
     End Sub
 
     <Fact>
+    Public Sub VertexInsertRelativeAddsTheVertexAtTheFiguresElevation()
+        NewDrawing()
+        Dim H As String = Pline3d(False, 0, 0, 0, 20, 0, 10)
+        Behind(Job("FigCmdUtils.VertexInsert"), H, "Relative", "0,0", "5", "")
+        Assert.Equal({New Point3d(0, 0, 0), New Point3d(5, 0, 2.5), New Point3d(20, 0, 10)}, Rounded(ByHandle(H)))
+    End Sub
+
+    <Fact>
     Public Sub VertexLinearDropsVerticesThatDoNotBend()
         NewDrawing()
         Dim H As String = Pline(False, 0, 0, 10, 0, 20, 0.01, 30, 0, 30, 10)
