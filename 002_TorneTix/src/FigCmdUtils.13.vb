@@ -241,7 +241,7 @@ Partial Friend Module FigCmdUtils
           Dim Mt As MText = CType(PEO1.ObjectId.GetObject(OpenMode.ForWrite), MText)
           Dim DxfKnd() As Short = Nothing
           Dim DxfVal() As Object = Nothing
-          XdataGet(Mt, AppId, DxfKnd, DxfVal)
+          If XdataGet(Mt, AppId, DxfKnd, DxfVal) Then
 
           ' Evaluate the elevation point to be modified
           Dim PntOid As ObjectId = ObjMix2Oid(DxfVal(1))
@@ -260,6 +260,7 @@ Partial Friend Module FigCmdUtils
             SetElevList(Ent, LstZ)
             Mt.Contents = PDR.Value.ToString("F" & Prec.ToString)
             SetElevAbsolute(Mt.Location, PDR.Value)
+          End If
           End If
 
           ' Commit the respective transaction
@@ -473,8 +474,8 @@ Partial Friend Module FigCmdUtils
         ' Get the entity
         Ent = CType(Tr1.GetObject(Oid, OpenMode.ForWrite), Entity)
         Pnts = Vertex3dList.Points(GenFigures.GetData(Ent))
-        ' OldLen counts every selected figure, but NewLen counts only figures that pass
-        ' MultiPoint. Both are UInt32, yet VB's / yields Double, so the later percentage isn't
+        ' OldLen and NewLen both count every selected figure; figures that fail MultiPoint keep
+        ' their vertex count. Both are UInt32, yet VB's / yields Double, so the later percentage isn't
         ' truncated. For example, 200 to 150 vertices gives 25.0%. With no vertices at all, 0/0
         ' yields NaN rather than an error.
         OldLen += Pnts.Count
@@ -493,9 +494,9 @@ Partial Friend Module FigCmdUtils
 
           ' Set the data on the entity
           SetData(Ent, LstVtx)
-          NewLen += Pnts.Count
 
         End If
+        NewLen += Pnts.Count
 
       Next
 
