@@ -53,6 +53,8 @@ Partial Module FigCmdUtils
             PEO.AllowNone = True
             SelType = New List(Of TypedValue)
             SelType.Add(New TypedValue(CInt(DxfCode.Start), "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE"))
+            PEO.SetRejectMessage(vbCrLf & "DS> Selected entity is not a figure.")
+            PEO.AddAllowedClass(GetType(Curve), False)
             '
             SelResult = SupExtEditor.ActEdt.GetEntity(PEO)
             '
