@@ -22,6 +22,8 @@ Partial Module FigCmdUtils
     Const sKey As String = "FigDifCmd"
 
     Dim opt1 As New PromptEntityOptions(ControlChars.CrLf & "DS> Select Primary Figure:")
+    opt1.SetRejectMessage(ControlChars.Lf & "DS> Selection Error !")
+    opt1.AddAllowedClass(GetType(Curve), False)
     Dim fil1 As New List(Of TypedValue)
     fil1.Add(New TypedValue(DxfCode.Start, "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE"))
     Dim res1 As PromptEntityResult = ActEdt.GetEntity(opt1)
@@ -48,6 +50,8 @@ Partial Module FigCmdUtils
           Case "Figure"
 
             Dim opt3 As New PromptEntityOptions(ControlChars.CrLf & "DS> Select Secondary Figure:")
+            opt3.SetRejectMessage(ControlChars.Lf & "DS> Selection Error !")
+            opt3.AddAllowedClass(GetType(Curve), False)
             Dim fil3 As New List(Of TypedValue)
             fil3.Add(New TypedValue(DxfCode.Start, "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE"))
             Dim res3 As PromptEntityResult = ActEdt.GetEntity(opt3)
@@ -99,6 +103,9 @@ Partial Module FigCmdUtils
                   SupExtEditor.DrawDot(ActEdt, ptMatch, 5)
 
                 Next
+
+                ply2.Dispose()
+                ply3.Dispose()
 
                 Trans.Commit()
 
@@ -393,6 +400,7 @@ Partial Module FigCmdUtils
                           End If
                         Next
 
+                        If lstElsPts.Count = 0 Then Continue For
                         dblElv = GenDouble.Average(lstElsPts)
 
                       Case Is = "Centroid"
