@@ -145,10 +145,12 @@ Partial Module FigCmdUtils
                         Using oDbTrans As Transaction = ActDbs.TransactionManager.StartTransaction
                             Dim oEntity As Entity = CType(oItem.Key.GetObject(OpenMode.ForWrite), Entity)
                             Dim oVtx3dLst As New List(Of Vertex3d)
-                            For Each oLine3d As Line In oLinsLst
+                            For Each oLinItm As Line In oLinsLst
+                                Dim oLine3d As Line = CType(oLinItm.ObjectId.GetObject(OpenMode.ForRead), Line)
                                 oVtx3dLst.Add(New Vertex3d(oLine3d.StartPoint))
                                 oVtx3dLst.Add(New Vertex3d(oLine3d.EndPoint))
-                                For Each oArc3d As Arc In oArcsLst
+                                For Each oArcItm As Arc In oArcsLst
+                                    Dim oArc3d As Arc = CType(oArcItm.ObjectId.GetObject(OpenMode.ForRead), Arc)
                                     ' If an arc starts at this line's end, its points already run
                                     ' in travel order. If it ends there, they are reversed so the
                                     ' new vertex list stays in order.
@@ -212,7 +214,10 @@ Partial Module FigCmdUtils
 
         Dim prPntOpts1 As New PromptPointOptions(vbCrLf & "DS> Figure Entry Point:")
         Dim prPntRes1 = ActEdt.GetPoint(prPntOpts1)
-        If prPntRes1.Status <> PromptStatus.OK Then Return
+        If prPntRes1.Status <> PromptStatus.OK Then
+            Call Application.SetSystemVariable("OSMODE", nOsnMod)
+            Return
+        End If
         Call DrawTriangle(ActEdt, prPntRes1.Value, 10)
 
         Dim prPntOpts2 As New PromptPointOptions(vbCrLf & "DS> Figure Exit Point:")
@@ -278,6 +283,7 @@ Partial Module FigCmdUtils
         End If
 
         '--- Return to calling alibi environment ...
+        Call Application.SetSystemVariable("OSMODE", nOsnMod)
         Call DrawClear(ActEdt)
 
     End Sub
