@@ -21,7 +21,7 @@ Partial Module FigCmdUtils
 
     opts.AddAllowedClass(GetType(Polyline3d), True)
     opts.AddAllowedClass(GetType(Line), True)
-    opts.AddAllowedClass(GetType(Polyline3d), True)
+    opts.AddAllowedClass(GetType(Polyline), True)
     opts.AddAllowedClass(GetType(Spline), True)
     Dim res As PromptEntityResult = ActEdt.GetEntity(opts)
     If res.Status <> PromptStatus.OK Then Return
