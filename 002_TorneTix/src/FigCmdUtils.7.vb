@@ -306,7 +306,8 @@ Partial Module FigCmdUtils
       Dim Figure As Curve
       For Each FigId As ObjectId In PrmSelSet.Value.GetObjectIds
         '@@@Get polyline from model space
-        Figure = CType(FigId.GetObject(OpenMode.ForRead), Curve)
+        Figure = TryCast(FigId.GetObject(OpenMode.ForRead), Curve)
+        If Figure Is Nothing Then Continue For
 
         '@@@Create offset figures
         If PrmFlw.StringResult = "Both" Then
@@ -409,7 +410,7 @@ Partial Module FigCmdUtils
           FigDat = GenFigures.GetData(Figure)
           FigNam = GenFigures.GetNameDesc(Figure).Item1
 
-          Crv = CType(Figure, Curve)
+          Crv = TryCast(Figure, Curve)
 
           'Add name row
           Grid.Rows.Add(FigNam, "", "", "", "", "")
@@ -420,8 +421,10 @@ Partial Module FigCmdUtils
           For I As Integer = 0 To FigDat.Count - 1
             Dim Dat As Vertex3d = FigDat(I)
 
-            ' Station is the distance along the curve from its start to this vertex.
-            Dim Sta As Double = Crv.GetDistAtPoint(Dat.Point)
+            ' Station is the distance along the curve from its start to this vertex, and is left
+            ' blank for figures that are not curves.
+            Dim Sta As Object = ""
+            If Crv IsNot Nothing Then Sta = Crv.GetDistAtPoint(Dat.Point)
 
             'Add point row
             If I > 0 Then
