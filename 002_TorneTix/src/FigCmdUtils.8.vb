@@ -232,6 +232,7 @@ Partial Module FigCmdUtils
                                     OutGrd.Columns.Add("COL010", "Description")
                                     For Each FigId As ObjectId In FirRes.Value.GetObjectIds
                                         Dim FigEnt As Entity = FigId.GetObject(OpenMode.ForRead)
+                                        If Not TypeOf FigEnt Is Curve Then Continue For
                                         Dim ExpExt As Extents3d = SupExtExtents3d.ExpandBy(FigEnt.GeometricExtents, 1.1)
                                         Dim FigNam As String = GenFigures.GetNameDesc(FigEnt).Item1
                                         If IsValid(FigNam) Then

@@ -27,6 +27,7 @@ Partial Module FigCmdUtils
 
         Dim PeoBasOp As New PromptEntityOptions(ControlChars.Lf + "DS> Base Object: ")
         PeoBasOp.SetRejectMessage(ControlChars.Lf + "DS> Selection Error !")
+        PeoBasOp.AddAllowedClass(GetType(Curve), False)
 
         Dim PerBasRe As PromptEntityResult = ObjEdt.GetEntity(PeoBasOp)
         If PerBasRe.Status = PromptStatus.OK Then

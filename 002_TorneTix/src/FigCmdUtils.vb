@@ -20,6 +20,8 @@ Partial Module FigCmdUtils
         Call SupExtEditor.DrawClear(SupExtEditor.ActEdt)
 
         Dim entPopObject As New PromptEntityOptions(vbCrLf & "Select Segment:")
+        entPopObject.SetRejectMessage(vbCrLf & "DS> Selected Object Is Not A Curve.")
+        entPopObject.AddAllowedClass(GetType(Curve), False)
         Dim entRes As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(entPopObject)
         If entRes.Status = PromptStatus.OK Then
             Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -27,8 +29,7 @@ Partial Module FigCmdUtils
 
                 Dim vrtData As List(Of Vertex3d) = GenFigures.GetData(figEntity)
 
-                ' This assignment throws InvalidCastException when the picked entity is not a
-                ' Curve.
+                ' The prompt admits only curves, so this assignment always succeeds.
                 Dim figCurve As Curve = figEntity
 
                 If figCurve.Closed Then
@@ -304,6 +305,7 @@ Partial Module FigCmdUtils
                 Select Case keyRetResult.StringResult
                     Case "Distance"
                         Dim pdoPopObject As New PromptDoubleOptions(vbCrLf & "DS> Break Distance:")
+                        pdoPopObject.AllowZero = False
                         Dim pdoRetObject As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(pdoPopObject)
                         If pdoRetObject.Status = PromptStatus.OK Then
                             '   Loop All Figures for Option
@@ -313,10 +315,12 @@ Partial Module FigCmdUtils
                                 ' stay broken if a later one fails.
                                 Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                                     Dim figEnt As Entity = figID.GetObject(OpenMode.ForRead)
-                                    Dim figCrv As Curve = figEnt
-                                    For i As Double = pdoRetObject.Value To SupExtCurve.Length2D(figCrv) Step pdoRetObject.Value
-                                        dblLst.Add(figCrv.GetPointAtDist(i))
-                                    Next
+                                    Dim figCrv As Curve = TryCast(figEnt, Curve)
+                                    If figCrv IsNot Nothing Then
+                                        For i As Double = pdoRetObject.Value To SupExtCurve.Length2D(figCrv) Step pdoRetObject.Value
+                                            dblLst.Add(figCrv.GetPointAtDist(i))
+                                        Next
+                                    End If
                                     Call SupExtEntity.Break(figEnt, dblLst, True)
                                     tr.Commit()
                                 End Using
@@ -360,12 +364,12 @@ Partial Module FigCmdUtils
                             Next
                         End If
                     Case "Surface"
-                        Dim pntColl As New List(Of Point3d)
                         Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                             Dim sel As Surfaces.SurfaceInfo = Surfaces.EditorSelect
                             If sel.ValRes Then
                                 '   Loop All Figures for Option
                                 For Each figID As ObjectId In selectResult.Value.GetObjectIds
+                                    Dim pntColl As New List(Of Point3d)
                                     Dim figEnt As Entity = figID.GetObject(OpenMode.ForRead)
                                     Dim figVer As List(Of Vertex3d) = GenFigures.GetData(figEnt)
                                     Dim pntLst As List(Of Point3d) = Vertex3dList.Points(figVer)
