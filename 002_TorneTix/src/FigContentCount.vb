@@ -232,6 +232,12 @@ Public Class FigContentCount
                     ' The figure's point list is built once and reused for every content object.
                     Dim FigLop As List(Of Point3d) = SupExtEntity.Points(FigEnt, -1)
                     Dim FigLrw() As DataRow = FigTbl.Select("Handle = '" & FigHnd & "'")
+
+                    If FigLrw.Length = 0 Then
+                        ProgressBump(ActEdt)
+                        Continue For
+                    End If
+
                     ' Figures that share a field value share one grid row, so their counts are
                     ' added together.
                     Dim FigKey As String = FigLrw(0).Item(FigFld.Text)
@@ -299,6 +305,10 @@ Public Class FigContentCount
                 ColLst.Sort()
 
                 WrkGrd.Rows.Clear()
+
+                For ColIdx As Integer = WrkGrd.Columns.Count - 1 To 0 Step -1
+                    If WrkGrd.Columns(ColIdx).Name <> "FigNam" Then WrkGrd.Columns.RemoveAt(ColIdx)
+                Next
 
                 For Each ColNam In ColLst
 
