@@ -61,6 +61,7 @@ Public Class FigDetReport
                 FigCrv = CType(AcEnt, Autodesk.AutoCAD.DatabaseServices.Curve)
                 ' This flattened copy serves the station lookups and is disposed with FigCrv when
                 ' the form closes.
+                If FltCrv IsNot Nothing Then FltCrv.Dispose()
                 FltCrv = SupExtCurve.Flattened(FigCrv)
 
                 '../Parse the Crv into a List of Cogo Data
@@ -100,6 +101,7 @@ Public Class FigDetReport
         Dim AvgRat As Double
         Dim AvgDeg As Double
         Dim AvgArc As Double
+        Dim AvgLen As Double
 
         ' Before a figure is picked FigDat is Nothing, so toggles and combo changes do nothing
         ' here.
@@ -377,6 +379,7 @@ Public Class FigDetReport
                             AvgDeg += (TotDeg * PrmLen)
                             AvgPcn += (TotPcn * PrmLen)
                             AvgRat += (TotRat * PrmLen)
+                            AvgLen += PrmLen
                         End If
 
                         If SlpTog.Checked Then
@@ -459,7 +462,7 @@ Public Class FigDetReport
                 If GrdTog.Checked Then
                     HtmlTxt.Append("<tr>")
                     HtmlTxt.Append(CelBeg & "Weighted (Grd):" & CelEnd)
-                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgPcn, OnSta).ToString(StrNum) & "%" & CelEnd)
+                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgPcn, AvgLen).ToString(StrNum) & "%" & CelEnd)
                     HtmlTxt.Append("</tr>")
                 End If
 
@@ -469,7 +472,7 @@ Public Class FigDetReport
                 If DegTog.Checked Then
                     HtmlTxt.Append("<tr>")
                     HtmlTxt.Append(CelBeg & "Weighted (Deg):" & CelEnd)
-                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgDeg, OnSta).ToString(StrNum) & "°" & CelEnd)
+                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgDeg, AvgLen).ToString(StrNum) & "°" & CelEnd)
                     HtmlTxt.Append("</tr>")
                 End If
 
@@ -481,7 +484,7 @@ Public Class FigDetReport
                     HtmlTxt.Append(CelBeg & "Weighted (Rat):" & CelEnd)
                     ' The weighted ratio is always shown to whole units as N:1, whatever the
                     ' decimal setting.
-                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgRat, OnSta).ToString("F0") & ":1" & CelEnd)
+                    HtmlTxt.Append(CelBeg & DotNetSupp.GenDouble.DivideBy(AvgRat, AvgLen).ToString("F0") & ":1" & CelEnd)
                     HtmlTxt.Append("</tr>")
                 End If
             End If
