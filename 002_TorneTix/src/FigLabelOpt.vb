@@ -15,10 +15,10 @@ Partial Public Class FigLabelOpt
         Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
             Dim RowOne As DataGridViewRow = x
             Dim RowTwo As DataGridViewRow = y
-            ' Orders rows by column 0 through late-bound comparison, because Option Strict is off
-            ' and the cells hold Object.
-            If RowOne.Cells(0).Value > RowTwo.Cells(0).Value Then Return 1
-            If RowOne.Cells(0).Value < RowTwo.Cells(0).Value Then Return -1
+            ' Orders rows by column 0 as numbers, because the cells hold Object, as text or as
+            ' Double.
+            If CDbl(RowOne.Cells(0).Value) > CDbl(RowTwo.Cells(0).Value) Then Return 1
+            If CDbl(RowOne.Cells(0).Value) < CDbl(RowTwo.Cells(0).Value) Then Return -1
             Return 0
         End Function
     End Class
@@ -97,7 +97,7 @@ Partial Public Class FigLabelOpt
                     ' Fraction of the way from Min to Max, from 0 to 1. With Min 0, Max 10 and Int
                     ' 2.5, the row for 5 gets 0.5, so red runs from Gray's 128 to Silver's 192 and
                     ' lands on 160.
-                    Dim clrMul As Double = (CntVlu - MinVlu) / (MaxVlu - MinVlu)
+                    Dim clrMul As Double = If(MaxVlu = MinVlu, 0, (CntVlu - MinVlu) / (MaxVlu - MinVlu))
                     ' Stored as text with two decimals, while rows loaded from file hold a Double.
                     WrkGrd.Item(0, iRow).Value = CntVlu.ToString("f2")
                     WrkGrd.Item(1, iRow).Value = CInt(MinClr.R + CorRed * clrMul)
@@ -254,7 +254,12 @@ Partial Public Class FigLabelOpt
     '*** GENERATE NEW SAMPLE COLOR FOR EACH ROW IN GRID ***
     Private Sub WrkGrd_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
         Handles WrkGrd.CellEndEdit
-        GenerateSample(e.RowIndex)
+        Try
+            GenerateSample(e.RowIndex)
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is ArgumentException _
+            OrElse TypeOf ex Is OverflowException
+            MsgBox("Color Values Must Be Whole Numbers From 0 To 255", MsgBoxStyle.Exclamation, Text)
+        End Try
     End Sub
     '*** GENERATE SMAPLE COLOR ***
     Private Sub GenerateSample(ByVal GrdRow As Integer)
