@@ -23,7 +23,7 @@ Public Class FigSubdivide
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", OidLst.Count)
 
             For Each ObjOid As ObjectId In OidLst
-                Call BndProcess(ObjOid)
+                If Not BndProcess(ObjOid) Then VldPls = True
                 SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
             Next
 
@@ -38,6 +38,7 @@ Public Class FigSubdivide
             ' The dialog is hidden so that points can be picked in the drawing.
             Me.Hide()
 
+            Try
             Dim KeepGoing As Boolean = True
 
             ' The loop ends at the first prompt that does not return a point, such as Enter or
@@ -80,7 +81,7 @@ Public Class FigSubdivide
                                 ' Runs before BndProcess, which handles only polylines with
                                 ' exactly four vertices.
                                 Call SupExtPolyline.RemoveInline(Ply)
-                                Call BndProcess(NewOid)
+                                If Not BndProcess(NewOid) Then VldPls = True
                             End If
 
                             Trans.Commit()
@@ -96,8 +97,9 @@ Public Class FigSubdivide
                     KeepGoing = False
                 End If
             End While
-
+            Finally
             Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CMDECHO", CmdEcho)
+            End Try
         End If
 
         If VldPls = True Then
@@ -130,10 +132,10 @@ Public Class FigSubdivide
         ' the inner commit comes first.
         Using ObjTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             Dim BlkTblRec As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
-            Dim Pline As Polyline = CType(ObjOid.GetObject(OpenMode.ForRead), Polyline)
+            Dim Pline As Polyline = TryCast(ObjOid.GetObject(OpenMode.ForRead), Polyline)
 
             ' Polylines with any vertex count other than four are skipped without changes.
-            If Pline.NumberOfVertices = 4 Then
+            If Pline IsNot Nothing AndAlso Pline.NumberOfVertices = 4 Then
                 Dim SpcColA As Double
                 Dim ColCnt As Int16
                 Dim SpcRowA As Double
@@ -249,6 +251,8 @@ Public Class FigSubdivide
 
                     '--------------------------------------------------------------------------------------
                 End If
+            Else
+                BndProcess = False
             End If
 
             ObjTrn.Commit()
