@@ -73,7 +73,7 @@ Public Module GenFigures
                 If Poly3d.PolyType = Poly3dType.SimplePoly AndAlso BulFlg = False Then
                     ' Steps by 1, so one point is sampled per whole parameter value, which for a
                     ' simple 3D polyline means one per vertex.
-                    For ParItr As Double = 0 To Poly3d.EndParam
+                    For ParItr As Double = 0 To CDbl(IIf(Poly3d.Closed, Poly3d.EndParam - 1, Poly3d.EndParam))
 
                         Dim ParVal As Double = ParItr
                         ' Only the first and last samples are pulled inward by 1e-8, keeping them
@@ -98,6 +98,7 @@ Public Module GenFigures
                         TrsFlg = True
                     End If
 
+                    Try
                     For Each VtxOid As ObjectId In Poly3d
                         If VtxOid.IsErased = False Then
                             Dim BulVal As Double = 0.0#
@@ -113,8 +114,9 @@ Public Module GenFigures
                             VtxLst.Add(New Vertex3d(PlyVtx.Position, BulVal, VtxFlg))
                         End If
                     Next
-
+                    Finally
                     If TrsFlg = True Then LocTrn.Dispose()
+                    End Try
                 End If
 
             Case "Spline"
@@ -273,19 +275,19 @@ Public Module GenFigures
         FigPrp.Add("GrdAvg", DotNetSupp.GenDouble.Average(LenLst))
         FigPrp.Add("GrdMax", DotNetSupp.GenDouble.Maximum(LenLst))
         FigPrp.Add("GrdMin", DotNetSupp.GenDouble.Minimum(LenLst))
-        FigPrp.Add("GrdOvr", IIf(LenXY > 0.0#, (LenVrt / LenXY) * 100.0#, 0.0#))
+        FigPrp.Add("GrdOvr", IIf(LenSum > 0.0#, (LenVrt / LenSum) * 100.0#, 0.0#))
         FigPrp.Add("GrdWgt", DotNetSupp.GenDouble.DivideBy(GrdWgt, LenSum))
         FigPrp.Add("LenFlt", SupExtCurve.Length2D(PrcEnt))
         FigPrp.Add("LenSlp", SupExtCurve.Length3D(PrcEnt))
         FigPrp.Add("RatAvg", DotNetSupp.GenDouble.Average(RatLst))
         FigPrp.Add("RatMax", DotNetSupp.GenDouble.Maximum(RatLst))
         FigPrp.Add("RatMin", DotNetSupp.GenDouble.Minimum(RatLst))
-        FigPrp.Add("RatOvr", IIf(LenVrt <> 0, Math.Abs(LenXY) / Math.Abs(LenVrt), 0.0#))
+        FigPrp.Add("RatOvr", IIf(LenVrt <> 0, Math.Abs(LenSum) / Math.Abs(LenVrt), 0.0#))
         FigPrp.Add("RatWgt", DotNetSupp.GenDouble.DivideBy(RatWgt, LenSum))
         FigPrp.Add("SlpAvg", DotNetSupp.GenDouble.Average(SlpLst))
         FigPrp.Add("SlpMax", DotNetSupp.GenDouble.Maximum(SlpLst))
         FigPrp.Add("SlpMin", DotNetSupp.GenDouble.Minimum(SlpLst))
-        FigPrp.Add("SlpOvr", IIf(LenXY > 0.0#, DotNetSupp.GenConvert.Rad2Deg(Math.Atan(LenVrt / LenXY)), 0.0#))
+        FigPrp.Add("SlpOvr", IIf(LenSum > 0.0#, DotNetSupp.GenConvert.Rad2Deg(Math.Atan(LenVrt / LenSum)), 0.0#))
         FigPrp.Add("SlpWgt", DotNetSupp.GenDouble.DivideBy(SlpArc, LenSum))
         FigPrp.Add("VtxCnt", VtxLst.Count)
         FigPrp.Add("VtxClk", SupExtPoint3d.Clockwise(Vertex3dList.Points(VtxLst)))
@@ -377,6 +379,8 @@ Public Module GenFigures
                     PlyRsb.Add(New TypedValue(1001, BulApp))
                     PlyRsb.Add(New TypedValue(1000, "1.0"))
                     PrcPly3d.XData = PlyRsb
+                ElseIf SupExtEntity.XdataNames(PrcPly3d).Contains(BulApp) Then
+                    PrcPly3d.XData = New ResultBuffer(New TypedValue(1001, BulApp))
                 End If
 
                 ' All live vertices are erased and the polyline rebuilt from the list, so the
@@ -433,7 +437,12 @@ Public Module GenFigures
 
             Case "Face"
                 Dim Face3d As Face = PrcEnt
-                SetElevList(Face3d, ElvLst)
+                ' One elevation per distinct corner, in the order GetData reads them.
+                Dim UniPnt As List(Of Point3d) = SupExtFace.UniquePoints(Face3d)
+                For VtxItr As Short = 0 To 3
+                    Dim FacPnt As Point3d = Face3d.GetVertexAt(VtxItr)
+                    Face3d.SetVertexAt(VtxItr, SupExtPoint3d.Flattened(FacPnt, ElvLst(UniPnt.FindIndex(Function(P) P.IsEqualTo(FacPnt)))))
+                Next
             Case "Line"
                 Dim PrcLin As Line = PrcEnt
                 SupExtPoint3d.SetElevAbsolute(PrcLin.StartPoint, ElvLst(0))
@@ -694,6 +703,7 @@ Public Module GenFigures
             End If
         Next SegItr
 
+        If FigSeg.Closed = False Then FigPar.Add(FigSeg.EndParam)
         FigPar.Sort()
 
         Dim FigPnt As New List(Of Point3d)

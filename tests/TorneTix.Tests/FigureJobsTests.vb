@@ -333,6 +333,10 @@ Public Class FigureJobsTests
         Dim H As String = Pline3d(False, 0, 0, 1, 10, 0, 2, 10, 10, 3)
         Behind(Job("FigCmdUtils.Reverse"), H)
         Assert.Equal({New Point3d(10, 10, 3), New Point3d(10, 0, 2), New Point3d(0, 0, 1)}, Rounded(ByHandle(H)))
+        ' A closed one keeps its three corners: its closing course adds no vertex.
+        Dim C As String = Pline3d(True, 0, 0, 1, 10, 0, 2, 10, 10, 3)
+        Behind(Job("FigCmdUtils.Reverse"), C)
+        Assert.Equal({New Point3d(10, 10, 3), New Point3d(10, 0, 2), New Point3d(0, 0, 1)}, Rounded(ByHandle(C)))
     End Sub
 
     <Fact>
@@ -401,8 +405,8 @@ Public Class FigureJobsTests
         Assert.StartsWith("40", Row(3))
         Assert.StartsWith("10", Row(4))
         Assert.StartsWith("40", Row(8))
-        ' An open 3d polyline of three vertices has no gap to measure: 0.
-        Assert.Equal({"3", "0.000", "0.000"}, {Tbl.Cells(Tbl.Rows.Count - 2, 1).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 5).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 6).TextString})
+        ' An open 3d polyline of three vertices has one gap, from its first vertex to its last.
+        Assert.Equal({"3", "20.616", "20.616"}, {Tbl.Cells(Tbl.Rows.Count - 2, 1).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 5).TextString, Tbl.Cells(Tbl.Rows.Count - 2, 6).TextString})
     End Sub
 
     <Fact>
