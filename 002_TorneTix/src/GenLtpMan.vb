@@ -186,7 +186,7 @@ Public Class GenLtpMan
                 If GenStrings.IsValid(TxtStr.Text.Trim) = True Then
                     ' Slashes are replaced because symbol table names cannot contain them. For
                     ' example, "A/B" becomes "AFSB". The trimmed text is used for the name.
-                    Dim LtpNme As String = TxtStr.Text.Trim.Replace("/", "FS").Replace("\", "BS")
+                    Dim LtpNme As String = SymbolUtilityServices.RepairSymbolName(TxtStr.Text.Trim.Replace("/", "FS").Replace("\", "BS"), False)
                     If ActLtpTbl.Has(LtpNme) = False Then
 
                         'Create The New LinetypeTableRecord
@@ -209,7 +209,7 @@ Public Class GenLtpMan
                         Dim AcTxsTbx As TextStyleTableRecord = CType(ActTxsTbl.Item(TxtSty.Text).GetObject(OpenMode.ForRead), TextStyleTableRecord)
                         NewLnTyp.SetShapeStyleAt(0, AcTxsTbx.ObjectId)
                         NewLnTyp.SetShapeOffsetAt(0, New Vector2d(0.1, -0.03125))
-                        NewLnTyp.PatternLength = 0.625
+                        NewLnTyp.PatternLength = 3.0 + 0.185 * TxtStr.Text.Length
 
                         ActLtpTbl.Add(NewLnTyp)
                         AcTrans.AddNewlyCreatedDBObject(NewLnTyp, True)

@@ -895,6 +895,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Shared Function GetLinetypeContinuousId(db As Database) As ObjectId
             Return db.ContinuousLinetype
         End Function
+        ''' <summary>Replaces each character that a symbol name may not hold by an underscore.</summary>
+        Public Shared Function RepairSymbolName(name As String, allowVerticalBar As Boolean) As String
+            Dim Bad As String = "<>/\"":;?*,=`" & If(allowVerticalBar, "", "|")
+            Return New String(name.Select(Function(c) If(Bad.IndexOf(c) >= 0, "_"c, c)).ToArray())
+        End Function
     End Class
 
 End Namespace

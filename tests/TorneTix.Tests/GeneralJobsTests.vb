@@ -134,7 +134,7 @@ Public Class GeneralJobsTests
             Assert.Equal(2, Ltp.NumDashes)
             Assert.Equal(-0.555, Ltp.DashLengthAt(1), 9)
             Assert.Equal("GAS", Ltp.Comments)
-            Assert.Equal(0.625, Ltp.PatternLength)
+            Assert.Equal(3.555, Ltp.PatternLength, 9)
             Trn.Commit()
         End Using
     End Sub
