@@ -21,7 +21,7 @@ Public Class GenSymMan
                 'INSERT BLOCK INTO CAD
                 If SupExtEditor.ProductType(SupExtEditor.ActEdt) = SupExtEditor.ProductEnum.IntelliCAD Then
                     InsNam = InsNam.Replace("\", "/")
-                    SupExtEditor.SendCommand(SupExtEditor.ActEdt, "_-Insert " & InsNam & " ", False, True, True)
+                    SupExtEditor.SendCommand(SupExtEditor.ActEdt, "_-Insert """ & InsNam & """ ", False, True, True)
                 Else
                     SupExtEditor.SendCommand(SupExtEditor.ActEdt, "_-Insert" & vbCr & InsNam & vbCr, False, True, True)
                 End If
@@ -185,7 +185,14 @@ Public Class GenSymMan
         Dim FilNam As String
 
         FilGrd.SuspendLayout()
+        Dim OldImg As New System.Collections.Generic.List(Of Image)
+        For Each OldRow As DataGridViewRow In FilGrd.Rows
+            If TypeOf OldRow.Cells(0).Value Is Image Then OldImg.Add(CType(OldRow.Cells(0).Value, Image))
+        Next
         FilGrd.Rows.Clear()
+        For Each Img As Image In OldImg
+            Img.Dispose()
+        Next
 
         If FilLst.Length > 0 Then
             'SET THUMBNAIL TO SCALE * SIZE
@@ -206,7 +213,7 @@ Public Class GenSymMan
         Dim FolArr() As String = IO.Directory.GetDirectories(SymFol, "*.*")
         Dim FolNam As String
         For Each FolNam In FolArr
-            FolLst.Items.Add(FolNam.Substring(SymFol.Length + 1))
+            FolLst.Items.Add(FolNam.Substring(SymFol.TrimEnd("\"c).Length + 1))
         Next
         IsInit = False
     End Sub
