@@ -192,7 +192,7 @@ Public Class GeoBoreColumns
                     ' Name enlarged on the first line, collar elevation to two decimals on the
                     ' next.
                     MtxStr = LabFnt & "\H2.0x;" & _
-                        BreName & "\P\H0.5x" & _
+                        BreName & "\P\H0.5x;" & _
                         BorElv.ToString("F2")
 
                     BlkId = SupExtBlockRec.AddMtext(BlkRec, MtxPnt, 0.0, AttachmentPoint.BottomCenter, MtxStr)
@@ -244,8 +244,8 @@ Public Class GeoBoreColumns
 
                             Dim PtcLst As New List(Of Point3d)
                             PtcLst.Add(New Point3d(p1, pm1, 0.0))
-                            PtcLst.Add(New Point3d(p1, pm1 + ElvThk, 0.0))
-                            PtcLst.Add(New Point3d(p2, pm1 + ElvThk, 0.0))
+                            PtcLst.Add(New Point3d(p1, pm1 - ElvThk, 0.0))
+                            PtcLst.Add(New Point3d(p2, pm1 - ElvThk, 0.0))
                             PtcLst.Add(New Point3d(p2, pm1, 0.0))
 
                             Dim CHatch As Hatch
@@ -280,10 +280,10 @@ Public Class GeoBoreColumns
                         If ElvThk >= LabMin.Tag AndAlso IntLst.Count > 0 Then
                             Dim MtxLab As String = ""
                             For Each IntStr As String In IntLst
-                                ' Each field name must be a column of this hole's data or the
-                                ' lookup fails. FieldsUpdate offers the union of columns over all
+                                ' Field names that are not columns of this hole's data are
+                                ' skipped. FieldsUpdate offers the union of columns over all
                                 ' selected holes, so a field may be missing from some of them.
-                                MtxLab &= IIf(MtxLab.Length > 0, "  ", "") : MtxLab &= HolDat.Rows(j).Item(IntStr)
+                                If HolDat.Columns.Contains(IntStr) Then MtxLab &= IIf(MtxLab.Length > 0, "  ", "") : MtxLab &= HolDat.Rows(j).Item(IntStr)
                             Next
                             ' Labels sit 1.5 label heights right of the core, at mid-stratum.
                             ' Example: p2 5 and LblSiz 0.8 give X 6.2.

@@ -161,7 +161,7 @@ Public Class CivilViewJobsTests
         Dim Parts As List(Of Entity) = Inside(Col)
         ' Lines 10 wide across the collar and each stratum's foot, each stratum labelled beside.
         Assert.Equal({50.0, 47.5, 43.5}, Parts.OfType(Of Line)().Where(Function(l) l.Length = 10).Select(Function(l) l.StartPoint.Y))
-        Assert.Equal({"\H2.0x;B-1\P\H0.5x50.00", "Topsoil", "Clay"}, Parts.OfType(Of MText)().Select(Function(t) t.Contents))
+        Assert.Equal({"\H2.0x;B-1\P\H0.5x;50.00", "Topsoil", "Clay"}, Parts.OfType(Of MText)().Select(Function(t) t.Contents))
     End Sub
 
     <Fact>
