@@ -82,7 +82,7 @@ Public Class GeoBoreEditor
    Private Sub BorGrd_KeyDown(sender As Object, e As KeyEventArgs) Handles BorGrd.KeyDown
 
       '  Ctrl Enter Moves To Next Row
-      If e.Control = True AndAlso e.KeyCode = Keys.Return Then
+      If e.Control = True AndAlso e.KeyCode = Keys.Return AndAlso BorGrd.CurrentCell.RowIndex < BorGrd.RowCount - 1 Then
          ' Jumps to the first column of the next row.
          BorGrd.CurrentCell = BorGrd(0, BorGrd.CurrentCell.RowIndex + 1)
 
@@ -114,6 +114,7 @@ Public Class GeoBoreEditor
 
             '  Entity
             BoreEnt = PtRes.ObjectId.GetObject(OpenMode.ForRead)
+            PrcOid = PtRes.ObjectId
             ' The entity options only accept block references, so this assignment holds a
             ' BlockReference.
             Dim BoreRef As BlockReference = BoreEnt
@@ -377,6 +378,7 @@ Public Class GeoBoreEditor
 
       '  Prompt For Column
       Dim NewName As String = InputBox("Column Name:", Me.Text)
+      If NewName.Length = 0 Then Exit Sub
       If BorGrd.Columns.Contains(NewName) = False Then
 
          '  Add Column
@@ -415,6 +417,7 @@ Public Class GeoBoreEditor
 
          '  Name Of New Column
          Dim NewName As String = InputBox("Column Name:", Me.Text)
+         If NewName.Length = 0 Then Exit Sub
          If BorGrd.Columns.Contains(NewName) = False Then
 
             '  Add Column
@@ -678,7 +681,7 @@ Public Class GeoBoreEditor
       End If
 
       '  Beginning Elevation (If Asked For)
-      Dim CurElv As Double = BorCol.Text
+      Dim CurElv As Double = GenStrings.ToDouble(BorCol.Text)
       If BegRow > 0 Then
          CurElv = BorGrd(4, BegRow - 1).Value
       End If
