@@ -72,6 +72,7 @@ Public Class GeoBoreExport
             ' Loop for Each Selected Core
             '
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", CorLst.SelectedItems.Count)
+            Using ExpTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             ' Progress is sized by the selected count and bumped once per selected hole.
             For Cnt As Integer = 0 To CorLst.Items.Count - 1
                 If CorLst.GetSelected(Cnt) Then
@@ -143,6 +144,8 @@ Public Class GeoBoreExport
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                 End If
             Next
+                ExpTrn.Commit()
+            End Using
             SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
             If OptExl.Checked Then
                 Dim ExcApp As Object
@@ -298,7 +301,7 @@ Public Class GeoBoreExport
     ' --------------------------------------------------------------------------------
     '
     Private Sub HdrDnn_Click(sender As Object, e As EventArgs) Handles HdrDnn.Click
-        If HdrLst.SelectedIndex < HdrLst.Items.Count - 1 Then
+        If HdrLst.SelectedIndex >= 0 AndAlso HdrLst.SelectedIndex < HdrLst.Items.Count - 1 Then
             ' Inserting shifts the selection along with the selected item. With A,B,C and B
             ' selected, insert C at 1 to get A,C,B,C. B is now at 2, and removing index 3 leaves
             ' A,C,B. With several items selected, only the lowest-indexed one moves.
@@ -345,7 +348,7 @@ Public Class GeoBoreExport
     ' --------------------------------------------------------------------------------
     '
     Private Sub HolDnn_Click(sender As Object, e As EventArgs) Handles HolDnn.Click
-        If HolLst.SelectedIndex < HolLst.Items.Count - 1 Then
+        If HolLst.SelectedIndex >= 0 AndAlso HolLst.SelectedIndex < HolLst.Items.Count - 1 Then
             ' Same shift as the header list. A,B,C with B selected becomes A,C,B.
             HolLst.Items.Insert(HolLst.SelectedIndex, HolLst.Items(HolLst.SelectedIndex + 1))
             HolLst.Items.RemoveAt(HolLst.SelectedIndex + 1)
