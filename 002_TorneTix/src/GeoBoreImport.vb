@@ -324,7 +324,7 @@ Public Class GeoBoreImport
 
                 ' Matching rows keep the file's order with no sort, so each hole's layers must be
                 ' listed top down. Depth and elevation accumulate in that order.
-                Dim StrRow As DataRow() = GeoTbl.Select(AscIds.Text & " = '" & HdrRow(AscIds.Text) & "'")
+                Dim StrRow As DataRow() = GeoTbl.Select(AscIds.Text & " = '" & ThaId.Replace("'", "''") & "'")
                 If StrRow.Length > 0 Then
 
                     'Get the thickness value
@@ -742,7 +742,7 @@ Public Class GeoBoreImport
                     Dim TmpTbl As DataTable = NewBoreEmpty()
 
                     'Load the geology information
-                    Dim StrAry As DataRow() = GeoTbl.Select("HOLE_ID = '" & ThaId & "'")
+                    Dim StrAry As DataRow() = If(GeoTbl.Columns.Contains("HOLE_ID"), GeoTbl.Select("HOLE_ID = '" & ThaId.Replace("'", "''") & "'"), New DataRow() {})
                     If StrAry.Length > 0 Then
 
                         ' Layers keep file order, and depth and elevation accumulate by thickness
@@ -764,7 +764,7 @@ Public Class GeoBoreImport
 
                             ' The description comes from ABBR only when exactly one code matches;
                             ' otherwise GEOL_GEOL is used.
-                            Dim StrRef As DataRow() = HdrTbl.Select("ABBR_CODE = '" & StrRow("GEOL_LEG") & "'")
+                            Dim StrRef As DataRow() = If(HdrTbl.Columns.Contains("ABBR_CODE"), HdrTbl.Select("ABBR_CODE = '" & StrRow("GEOL_LEG") & "'"), New DataRow() {})
                             If StrRef.Length = 1 Then
                                 NewRow("Description") = StrRef(0)("ABBR_DESC")
                             Else
@@ -966,7 +966,7 @@ Public Class GeoBoreImport
                                 Dim TmpTbl As DataTable = NewBoreEmpty()
 
                                 'Set the output values
-                                Dim StrFld As String = GinNam.Text & " = '" & ThaId & "'"
+                                Dim StrFld As String = GinNam.Text & " = '" & ThaId.Replace("'", "''") & "'"
                                 ' Unlike the CSV and AGS paths, sample rows are sorted by depth,
                                 ' so file order does not matter here.
                                 Dim OrdFld As String = GinDep.Text & " ASC"
@@ -998,7 +998,7 @@ Public Class GeoBoreImport
                                             dDif = ValTop - ValBtm
 
                                             'Get the strata
-                                            Dim CodOut As String = dRef(GinCod.Text)
+                                            Dim CodOut As String = dRef(GinCod.Text).ToString
                                             If CodOut.Length = 0 Then CodOut = "???"
 
                                             Dim StrOut As String = ""
@@ -1006,7 +1006,7 @@ Public Class GeoBoreImport
                                             ' else from the code table when exactly one code
                                             ' matches, else "NO DESCRIPTION".
                                             If GinDes.Text.Length > 0 Then
-                                                StrOut = dRef(GinDes.Text)
+                                                StrOut = dRef(GinDes.Text).ToString
 
                                             ElseIf StrTbl IsNot Nothing Then
 
@@ -1025,7 +1025,7 @@ Public Class GeoBoreImport
 
                                             'Get the comment value
                                             Dim ComOut As String = ""
-                                            If GinCom.Text.Length > 0 Then ComOut = dRef(GinCom.Text)
+                                            If GinCom.Text.Length > 0 Then ComOut = dRef(GinCom.Text).ToString
 
                                             'Add the row to the input table
                                             Dim NewRow As DataRow = TmpTbl.NewRow
@@ -1133,12 +1133,14 @@ Public Class GeoBoreImport
                 Dim AvlLst As List(Of String) = DbGetTableList(GinDbs.Text)
 
                 'Add the available tables
+                GinPts.Items.Clear()
                 GinPts.Items.AddRange(AvlLst.ToArray)
                 ' Setting Text fires SelectedIndexChanged, which loads the field lists for the
                 ' chosen table.
                 If Includes(GinPts, "POINT") Then GinPts.Text = "POINT"
 
                 'Add the available tables
+                GinSmp.Items.Clear()
                 GinSmp.Items.AddRange(AvlLst.ToArray)
                 ' LITHOLOGY is preferred over SAMPLE when both tables exist.
                 If Includes(GinSmp, "LITHOLOGY") Then

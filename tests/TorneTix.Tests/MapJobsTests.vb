@@ -341,6 +341,32 @@ Public Class MapJobsTests
         Assert.Equal("6.5", CStr(Dat.Rows(1)("Depth")))
     End Sub
 
+    <Fact>
+    Public Sub GeoBorImpReadsAnAgsFileThatHasNoAbbreviationGroup()
+        PrjKit.Drawing("")
+        Dim AgsFil As String = PrjKit.TempPath("site.ags")
+        File.WriteAllLines(AgsFil, {"""**HOLE""", """*HOLE_ID"",""*HOLE_NATE"",""*HOLE_NATN"",""*HOLE_GL""", """BH1"",""2000"",""1000"",""50""", "",
+                                    """**GEOL""", """*HOLE_ID"",""*GEOL_TOP"",""*GEOL_BASE"",""*GEOL_DESC"",""*GEOL_LEG"",""*GEOL_GEOL""",
+                                    """BH1"",""0"",""2.5"",""Brown topsoil"",""TS"",""TOPSOIL""", """BH1"",""2.5"",""6.5"",""Stiff clay"",""CL"",""CLAY"""}, System.Text.Encoding.Default)
+        ShownDialog(Sub() Application.ShowModalDialog(New GeoBoreImport),
+            Sub(f)
+                Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                Tab.SelectedTab = Tab.TabPages("ImpAgs")
+                Find(Of TextBox)(f, "AgsDbs").Text = AgsFil
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        ' The ABBR group is optional: each layer takes its description from GEOL_GEOL.
+        Dim Bor As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Assert.Equal(New Point3d(2000, 1000, 50), Bor.Position)
+        Dim Sup As Type = GetType(Project).Assembly.GetType("TorneTix.GeoBoreSupport")
+        Dim Dat As System.Data.DataTable = Nothing
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dat = CType(Sup.GetMethod("GetBoreData").Invoke(Nothing, {Bor.ObjectId}), System.Data.DataTable)
+            Trn.Commit()
+        End Using
+        Assert.Equal({"TS 2.5 TOPSOIL", "CL 6.5 CLAY"}, Dat.Rows.Cast(Of System.Data.DataRow).Select(Function(r) r("Code") & " " & r("Depth") & " " & r("Description")))
+    End Sub
+
 
     <Fact>
     Public Sub EpaSwmImpDrawsTheSubcatchmentPolygonsOfAnInputFile()
