@@ -258,6 +258,7 @@ Module GeoBoreSupport
                 End If
                 DatRec.Dispose()
                 BorDic.Dispose()
+                RetVal = True
             End Using
         End Using
         Return RetVal
@@ -341,6 +342,7 @@ Module GeoBoreSupport
                 Dim MoiSum, AshSum, SulSum, BtuSum, NpSum, PaSum, SdiSum As Double
                 Dim FilRef As Integer = FreeFile()
                 FileOpen(FilRef, FilNam, Microsoft.VisualBasic.OpenMode.Binary) 'Open in 'Binary' so we get one char per access
+                Try
                 FileGet(FilRef, version_id)
                 FileGet(FilRef, core_header)
                 HdrDic.Add("Name", core_header.Core.TrimEnd)
@@ -393,7 +395,7 @@ Module GeoBoreSupport
                     HolDat.Columns.Add(ColPrt, GetType(String))
                 Next
                 For RecIdx As Integer = 1 To core_header.Items
-                    FileGet(1, record)
+                    FileGet(FilRef, record)
                     Dim HolRcd As DataRow = HolDat.NewRow
                     HolRcd("Code") = record.Tcd.Trim
                     HolRcd("Description") = record.Des.Trim
@@ -415,7 +417,9 @@ Module GeoBoreSupport
                     HolRcd("*") = record.Mark.ToString
                     HolDat.Rows.Add(HolRcd)
                 Next
-                FileClose(FilRef)
+                Finally
+                    FileClose(FilRef)
+                End Try
                 RetVal = True
             Case "3.0"
                 Using StmRea As New StreamReader(FilNam, System.Text.Encoding.Default)
@@ -504,7 +508,8 @@ Module GeoBoreSupport
             For Each HolRec As DataRow In HolDat.Rows
                 Dim RowDat As String = ""
                 For Each ItmObj As Object In HolRec.ItemArray
-                    Dim ItmStr As String = ItmObj
+                    Dim ItmStr As String = ""
+                    If IsDBNull(ItmObj) = False Then ItmStr = ItmObj
                     RowDat &= IIf(RowDat.Length > 0, "¦", "")
                     RowDat &= ItmStr
                 Next
