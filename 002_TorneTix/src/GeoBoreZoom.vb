@@ -15,7 +15,7 @@ Public Class GeoBoreZoom
             Using aTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 ' The list text is the key into WrkDic; every listed name came from its keys.
                 Dim WrkBlk As BlockReference = WrkDic(CorLst.Text).GetObject(OpenMode.ForRead)
-                ZoomCenter(ActEdt, WrkBlk.Position, 0.05)
+                ZoomCenter(ActEdt, WrkBlk.Position, Me.ZomScl.Text.ToDouble)
                 aTrn.Commit()
             End Using
         End Using
