@@ -66,12 +66,13 @@ Public Class GeoStrataEditor
 
     Private Sub HilCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HilCol.Click
         'Display existing color dialog box
-        Dim result As ColorDialog = New ColorDialog()
-        If result.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            ' Needs a current cell in the grid. The colour is stored as decimal R,G,B text in that
-            ' row's Highlight column, so orange is stored as "255,128,0".
-            PrcGrd.Item("Highlight", PrcGrd.CurrentCell.RowIndex).Value = result.Color.R.ToString & "," & result.Color.G.ToString & "," & result.Color.B.ToString
-        End If
+        Using result As ColorDialog = New ColorDialog()
+            If result.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                ' Needs a current cell in the grid. The colour is stored as decimal R,G,B text in that
+                ' row's Highlight column, so orange is stored as "255,128,0".
+                PrcGrd.Item("Highlight", PrcGrd.CurrentCell.RowIndex).Value = result.Color.R.ToString & "," & result.Color.G.ToString & "," & result.Color.B.ToString
+            End If
+        End Using
     End Sub
 
     ''' <summary>
