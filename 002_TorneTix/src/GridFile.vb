@@ -546,8 +546,8 @@ Public Class GridFile
                         _MinElv = Double.MaxValue ' min elevation
                         _MaxElv = Double.MinValue ' max elevation
 
-                        If GenStrings.ToSingle(Header2) > 1.1 Then IdxCod = BinFil.ReadInt16() ' index flag
-                        If GenStrings.ToSingle(Header2) > 1.2 Then DtgVer = BinFil.ReadSingle()
+                        If GenStrings.ToSingle(Header2) > 1.1F Then IdxCod = BinFil.ReadInt16() ' index flag
+                        If GenStrings.ToSingle(Header2) > 1.2F Then DtgVer = BinFil.ReadSingle()
 
                         _CelWid = (_MaxEas - _MinEas) / (_NumCol - 1) : _CelHgt = (_MaxNor - _MinNor) / (_NumRow - 1)
 
@@ -580,11 +580,11 @@ Public Class GridFile
 
                         _NulVal = -32768
                         _PrjCod = IIf(MapUni > 100, MapUni.ToString, "")
-                        _DesStr = "Horz Units: " & Choose(DatCod, "Degrees", "Meters", "International Feet", "US Survey Feet")
+                        _DesStr = "Horz Units: " & Choose(DatCod + 1, "Degrees", "Meters", "International Feet", "US Survey Feet")
+                        _ValSur = True
                     End If
                     BinFil.Close()
                 End Using
-                _ValSur = True
             Case ".DT0", ".DT1"
                 'DTED (Digital Terrain Elevation Data) Format
                 'Record 1 (User Header Label) 80 bytes
@@ -592,9 +592,10 @@ Public Class GridFile
                 'Record 3 (Accuracy Description) 2700 bytes
                 'Record 4 (Data Records) one per column
                 Dim RecStr As String, LatStr As String, LonStr As String, SenStr As String, CntStr As String, ChkStr As String
-                Dim LonCnt As Long, LatCnt As Long, ElvVal As Short
+                Dim LonCnt As Short, LatCnt As Short, ElvVal As Short
 
                 FileOpen(1, FilNam, OpenMode.Binary)
+                Try
 
                 RecStr = InputString(1, 3)
                 If RecStr = "UHL" Then
@@ -608,11 +609,11 @@ Public Class GridFile
                     If Right(UCase(LonStr), 1) = "W" Then _MinEas = 0 - _MinEas
                     _NumRow = Mid(RecStr, 282, 4) ' Number of Latitude Lines
                     _NumCol = Mid(RecStr, 286, 4) ' Number of Longitude Lines
+                    _CelHgt = Val(Mid(RecStr, 274, 4)) / 36000 ' Latitude Interval (tenths of seconds)
+                    _CelWid = Val(Mid(RecStr, 278, 4)) / 36000 ' Longitude Interval (tenths of seconds)
                     RecStr = InputString(1, 2700) ' Accuracy Description
 
                     Select Case IO.Path.GetExtension(FilNam).ToUpper
-                        Case ".DT0" : _CelWid = 1000 : _CelHgt = 1000
-                        Case ".DT1" : _CelWid = 100 : _CelHgt = 100
                         Case ".DT2" : _CelWid = 30 : _CelHgt = 30
                     End Select
 
@@ -635,7 +636,7 @@ Public Class GridFile
                             FileGet(1, LatCnt)
                             For RowInd As Long = 1 To _NumRow
                                 FileGet(1, ElvVal)
-                                ElvVal = GenConvert.EndianInt32(ElvVal)
+                                ElvVal = System.Net.IPAddress.NetworkToHostOrder(ElvVal)
                                 _ElvDat(RowInd - 1, ColInd) = ElvVal
                             Next
                             ChkStr = InputString(1, 4) ' Checksum
@@ -643,7 +644,9 @@ Public Class GridFile
                     End If
                 End If
 
-                FileClose(1)
+                Finally
+                    FileClose(1)
+                End Try
                 _ValSur = True
             Case ".E00"
                 'Arc/Info Export Grid
@@ -998,7 +1001,7 @@ Public Class GridFile
                             _MaxNor = GenStrings.ToDouble(GrdFil.ReadLine) : _MaxEas = GenStrings.ToDouble(GrdFil.ReadLine)
                             _NumRow = GenStrings.ToInteger(GrdFil.ReadLine) : _NumCol = GenStrings.ToInteger(GrdFil.ReadLine)
 
-                            _CelHgt = (_MaxNor - _MinNor) / GenInteger.ToDouble(_NumCol) : _CelWid = (_MaxEas - _MinEas) / GenInteger.ToDouble(_NumRow)
+                            _CelHgt = (_MaxNor - _MinNor) / GenInteger.ToDouble(_NumRow) : _CelWid = (_MaxEas - _MinEas) / GenInteger.ToDouble(_NumCol)
 
                             _NumRow += 1 : _NumCol += 1 : _NulVal = -32767
 
@@ -1215,13 +1218,19 @@ Public Class GridFile
                         ScaVal = Tif.GetField(CType(33550, TiffTag)) ' ModelPixelScale
                         TieVal = Tif.GetField(CType(33922, TiffTag)) ' ModelTiePoints
 
-                        BytA = ScaVal(1).GetBytes()
-                        _CelWid = Math.Abs(BitConverter.ToDouble(BytA, 0))
-                        _CelHgt = Math.Abs(BitConverter.ToDouble(BytA, 8) * -1)
+                        If Not ScaVal Is Nothing Then
+                            BytA = ScaVal(1).GetBytes()
+                            _CelWid = Math.Abs(BitConverter.ToDouble(BytA, 0))
+                            _CelHgt = Math.Abs(BitConverter.ToDouble(BytA, 8) * -1)
+                        Else
+                            _CelWid = 1 : _CelHgt = 1 ' Raster space (one pixel)
+                        End If
 
-                        TieByt = TieVal(1).GetBytes()
-                        CrnEas = BitConverter.ToDouble(TieByt, 24)
-                        CrnRow = BitConverter.ToDouble(TieByt, 32)
+                        If Not TieVal Is Nothing Then
+                            TieByt = TieVal(1).GetBytes()
+                            CrnEas = BitConverter.ToDouble(TieByt, 24)
+                            CrnRow = BitConverter.ToDouble(TieByt, 32)
+                        End If
 
                         _NumCol = Tif.GetField(TiffTag.IMAGEWIDTH)(0).ToInt
                         _NumRow = Tif.GetField(TiffTag.IMAGELENGTH)(0).ToInt
@@ -1254,6 +1263,8 @@ Public Class GridFile
                                         If Not Single.IsNaN(FltBuf) Then
                                             _ElvDat((_NumRow - (offsetY + 1)), ColInd) = FltBuf
                                             _NulVal = Math.Min(_NulVal, FltBuf)
+                                        Else
+                                            _ElvDat((_NumRow - (offsetY + 1)), ColInd) = Double.NaN
                                         End If
 
                                         offsetX += 4
@@ -1261,6 +1272,11 @@ Public Class GridFile
 
                                     End While
 
+                                Next
+                                For RowInd As Integer = 0 To _NumRow - 1
+                                    For ColInd As Integer = 0 To _NumCol - 1
+                                        If Double.IsNaN(_ElvDat(RowInd, ColInd)) Then _ElvDat(RowInd, ColInd) = _NulVal
+                                    Next
                                 Next
                             ElseIf Tif.IsTiled Then
 

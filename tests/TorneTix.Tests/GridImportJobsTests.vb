@@ -43,6 +43,41 @@ Public Class GridImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurFilCvtReadsTheElevationsOfADtedFile()
+        NewDrawing()
+        ' A DTED level 0 cell of 3 longitude by 2 latitude lines every 30 seconds from 45N 93W,
+        ' each column a data record of big-endian heights 100 + 10 * column + row.
+        Dim Dir As String = SdScratch()
+        Dim Src As String = Path.Combine(Dir, "cell.dt0"), Tar As String = Path.Combine(Dir, "cell.csv")
+        Dim Dsi As Char() = ("DSI" & New String(" "c, 645)).ToCharArray()
+        For Each Fld In {(186, "450000.0N"), (195, "0930000.0W"), (274, "0300"), (278, "0300"), (282, "0002"), (286, "0003")}
+            Fld.Item2.CopyTo(0, Dsi, Fld.Item1 - 1, Fld.Item2.Length)
+        Next
+        Using Bw As New BinaryWriter(File.Create(Src))
+            Bw.Write(System.Text.Encoding.ASCII.GetBytes("UHL1" & New String(" "c, 76) & New String(Dsi) & New String(" "c, 2700)))
+            For Col As Integer = 0 To 2
+                Bw.Write(New Byte() {&HAA, 0, 0, CByte(Col), 0, CByte(Col), 0, 0})
+                For Row As Integer = 0 To 1
+                    Bw.Write(New Byte() {0, CByte(100 + 10 * Col + Row)})
+                Next
+                Bw.Write(New Byte(3) {})
+            Next
+        End Using
+        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("CnvSng")
+                    Find(Of RadioButton)(f, "TarCsv").Checked = True
+                    Find(Of TextBox)(f, "SrcFil").Text = Src
+                    Find(Of TextBox)(f, "TarFil").Text = Tar
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Dim Pts As List(Of Double()) = File.ReadAllLines(Tar).Select(Function(l) l.Split(","c).Select(Function(s) Double.Parse(s, Globalization.CultureInfo.InvariantCulture)).ToArray()).ToList()
+        Assert.Equal({100.0, 101.0, 110.0, 111.0, 120.0, 121.0}, Pts.Select(Function(p) p(2)).OrderBy(Function(z) z))
+        Assert.Equal(2 / 120.0, Pts.Max(Function(p) p(0)) - Pts.Min(Function(p) p(0)), 6)
+    End Sub
+
+    <Fact>
     Public Sub MapFilGdbDrawsTheFeatureClassesOnPrefixedLayers()
         NewDrawing()
         Dim Dir As String = SdScratch()
