@@ -155,9 +155,9 @@ Partial Public Class GridSurface
                         If (Math.Abs(Pt3d.X - ColPnt) < HitTol) AndAlso _
                            (Math.Abs(Pt3d.Y - RowPnt) < HitTol) Then
                             SetElv = Pt3d.Z          ' Exact hit
-                            ' SumVal is set to -1 as a marker, so the weighted average below does
+                            ' SumWgt is cleared as a marker, so the weighted average below does
                             ' not replace the exact hit.
-                            SumVal = -1.0#
+                            SumWgt = 0.0#
                             Exit For
                         Else
                             Dim DelEas As Double = Pt3d.X - ColPnt
@@ -174,12 +174,12 @@ Partial Public Class GridSurface
                 Next Pt3d
 
                 ' Averages or Exact hits set elevation value
-                If (SumVal > -1.0#) AndAlso (SumWgt > 0) Then
+                If (SumWgt > 0) Then
                     SetElv = (SumVal / SumWgt)
                 End If
 
                 ' Set if found
-                If (SetElv <> -32767) Then
+                If (SetElv <> _NulVal) Then
                     MinElv = Math.Min(MinElv, SetElv)
                     MaxElv = Math.Max(MaxElv, SetElv)
                 End If
@@ -266,9 +266,12 @@ Partial Public Class GridSurface
            TriSid(2) = TriSid(0) Then
                             AssPrc = True
 
-                        ElseIf TriSid(0) = 0.0# OrElse _
+                        ElseIf (TriSid(0) = 0.0# OrElse _
                TriSid(1) = 0.0# OrElse _
-               TriSid(2) = 0.0# Then
+               TriSid(2) = 0.0#) AndAlso _
+               TriSid(0) * TriSid(1) >= 0 AndAlso _
+               TriSid(1) * TriSid(2) >= 0 AndAlso _
+               TriSid(2) * TriSid(0) >= 0 Then
                             AssPrc = True
 
                         End If
@@ -703,8 +706,8 @@ Partial Public Class GridSurface
             Next
         End If
 
-        ' If previous entities exist, insert block reference
-        If ItmCnt > 0 Then
+        ' If previous entities exist and the block is not yet referenced, insert block reference
+        If ItmCnt > 0 AndAlso Btr.GetBlockReferenceIds(True, False).Count = 0 Then
 
             ' Add the Block Reference
             Dim Mst As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs(), OpenMode.ForWrite)
@@ -767,13 +770,17 @@ Partial Public Class GridSurface
             ElseIf MinRow.Equals(MaxRow) Then
                 Dim LinStr As Point3d = NodeLocation(MinRow, MinCol)
                 Dim LinEnd As Point3d = NodeLocation(MinRow, MaxCol)
-                SurElv = SupExtPoint3d.PntElevOnLine(LinStr, LinEnd, ChkPnt)
+                If LinStr.Z <> _NulVal AndAlso LinEnd.Z <> _NulVal Then
+                    SurElv = SupExtPoint3d.PntElevOnLine(LinStr, LinEnd, ChkPnt)
+                End If
 
                 ' Point is in vertical line
             ElseIf MinCol.Equals(MaxCol) Then
                 Dim LinStr As Point3d = NodeLocation(MinRow, MinCol)
                 Dim LinEnd As Point3d = NodeLocation(MaxRow, MinCol)
-                SurElv = SupExtPoint3d.PntElevOnLine(LinStr, LinEnd, ChkPnt)
+                If LinStr.Z <> _NulVal AndAlso LinEnd.Z <> _NulVal Then
+                    SurElv = SupExtPoint3d.PntElevOnLine(LinStr, LinEnd, ChkPnt)
+                End If
 
                 ' Interior point in a Quadrangle
             Else
@@ -1220,7 +1227,7 @@ Partial Public Class GridSurface
     End Sub
 
     ''' <summary>
-    ''' Sizes the grid so nodes fall on both edges of BoxExt. Calling it discards all elevations and
+    ''' Sizes the grid so nodes reach or pass both edges of BoxExt. Calling it discards all elevations and
     ''' resets NulVal to -32767.
     ''' </summary>
     Public Sub SetParms _
@@ -1243,10 +1250,10 @@ Partial Public Class GridSurface
         '
         _CurNam = SurNam
         _ExtBox = BoxExt
-        ' CInt rounds to the nearest integer. Example: width 100 at 25 gives 5 columns at 0, 25,
-        ' 50, 75, 100, and width 110 gives 5.4 and so still 5 columns.
-        _NumCol = CInt((SupExtExtents3d.Width(_ExtBox) / ColWid) + 1)
-        _NumRow = CInt((SupExtExtents3d.Height(_ExtBox) / RowHgt) + 1)
+        ' The cell count rounds up. Example: width 100 at 25 gives 5 columns at 0, 25,
+        ' 50, 75, 100, and width 110 gives 4.4 cells, rounded up to 5, and so 6 columns.
+        _NumCol = CInt(Math.Ceiling(SupExtExtents3d.Width(_ExtBox) / ColWid)) + 1
+        _NumRow = CInt(Math.Ceiling(SupExtExtents3d.Height(_ExtBox) / RowHgt)) + 1
         _CelWid = ColWid
         _CelHgt = RowHgt
         ' Must follow the row and column counts, because SetNull sizes the array from them.
@@ -1405,11 +1412,11 @@ Partial Public Class GridSurface
                     GdBot = _ElvDat(Row + 1, Col)
                     GdRgt = _ElvDat(Row + 1, Col + 1)
                     GdLft = _ElvDat(Row, Col + 1)
-                    ' CmpGrd values are read by index, not by location.
-                    CmpTop = CmpGrd.ElevationAt(Row, Col)
-                    CmpBot = CmpGrd.ElevationAt(Row + 1, Col)
-                    CmpRgt = CmpGrd.ElevationAt(Row + 1, Col + 1)
-                    CmpLft = CmpGrd.ElevationAt(Row, Col + 1)
+                    ' CmpGrd values are read at the locations of this grid's nodes.
+                    CmpTop = CmpElevation(CmpGrd, Row, Col)
+                    CmpBot = CmpElevation(CmpGrd, Row + 1, Col)
+                    CmpRgt = CmpElevation(CmpGrd, Row + 1, Col + 1)
+                    CmpLft = CmpElevation(CmpGrd, Row, Col + 1)
 
                     'Calculate heights
                     DifTop = CmpTop - GdTop
@@ -1532,6 +1539,13 @@ Partial Public Class GridSurface
 
     End Function
 
+    ' Returns the comparison grid's height at a node of this grid, as NulVal when it has none
+    Private Function CmpElevation(ByVal CmpGrd As GridSurface, ByVal RowInd As Integer, ByVal ColInd As Integer) As Double
+        Dim CmpElv As Double = CmpGrd.ElevationAt(NodeLocation(RowInd, ColInd))
+        If CmpElv = CmpGrd.NulVal OrElse CmpElv = -32767 Then CmpElv = _NulVal
+        Return CmpElv
+    End Function
+
     ' Extracts the grid information associated with the surface
     Private Sub HeaderGet _
         (ByVal UseHed As GridSupport.GridHeader)
@@ -1547,10 +1561,9 @@ Partial Public Class GridSurface
         _CelWid = UseHed.CelWid
         _CelHgt = UseHed.CelHgt
         _DatTim = UseHed.DatTim
-        ' AddPoint enlarges the current extents, so a grid that already had extents ends up
-        ' covering both the old box and the file's box.
-        _ExtBox.AddPoint(New Point3d(UseHed.EasMin, UseHed.NorMin, UseHed.ElvMin))
-        _ExtBox.AddPoint(New Point3d(UseHed.EasMax, UseHed.NorMax, UseHed.ElvMax))
+        ' The current extents are replaced by the file's box.
+        _ExtBox = New Extents3d(New Point3d(UseHed.EasMin, UseHed.NorMin, UseHed.ElvMin), _
+                                New Point3d(UseHed.EasMax, UseHed.NorMax, UseHed.ElvMax))
         _NumRow = UseHed.NumRow
         _NumCol = UseHed.NumCol
         _Rotate = UseHed.Rotate

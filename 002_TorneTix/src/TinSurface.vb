@@ -822,7 +822,7 @@ Public Class TinSurface
         End If
 
         ' Append Block Definition
-        If IntCnt > 0 Then
+        If IntCnt > 0 AndAlso BtrRec.GetBlockReferenceIds(True, False).Count = 0 Then
             Dim BrrTbl As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
             ' The block geometry is in world coordinates, so the reference sits at the origin.
             Dim BrrRfr As BlockReference = New BlockReference(Point3d.Origin, BtrRec.ObjectId) : BrrRfr.SetDatabaseDefaults()

@@ -527,6 +527,33 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurGrdMak_InverseDistanceFillsNodesBelowZero()
+        ' The plane lowered by 200 (-100 to -94): a node between the points still gets their weighted mean.
+        NewDrawing()
+        For Each P As Point3d In SdPlanePoints()
+            SdAdd(New DBPoint(New Point3d(P.X, P.Y, P.Z - 200)))
+        Next
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGridCreate),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("SngPag")
+                    Find(Of RadioButton)(f, "SngObj").Checked = True
+                    Find(Of RadioButton)(f, "MthInv").Checked = True
+                    Find(Of ComboBox)(f, "InvVal").Text = "2"
+                    Find(Of TextBox)(f, "InvRad").Text = ""
+                    Find(Of CheckBox)(f, "AppBnd").Checked = False
+                    Find(Of Button)(f, "SrcSel").PerformClick()
+                    Find(Of TextBox)(f, "CelSiz").Text = "5"
+                    Find(Of RadioButton)(f, "SngDwg").Checked = True
+                    Find(Of ComboBox)(f, "SngNam").Text = "Low"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"all"})
+        Dim Grd As New GridSurface
+        Behind(Sub() Grd.LoadGrid(Surfaces.KeyName("Low")))
+        Assert.InRange(Grd.ElevationAt(New Point3d(5, 5, 0)), -100.0, -94.0)
+    End Sub
+
+    <Fact>
     Public Sub SurTinRec_RebuildsTinFromFaces()
         NewDrawing()
         SdDrawPlaneFaces()
