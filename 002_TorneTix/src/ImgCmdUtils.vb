@@ -175,7 +175,7 @@ Public Module ImgCmdUtils
                             ' overwritten for each block.
                             Dim TmpFil As String = Path.GetTempPath() & "tempfile.jpg"
                             File.Copy(JpgFil, TmpFil, True)
-                            Dim GpsImg As New Bitmap(TmpFil)
+                            Using GpsImg As New Bitmap(TmpFil)
                             PropItemPost(GpsImg, &H0, 1, 4, "2200")     'GPSVER
                             PropItemPost(GpsImg, &H12, 2, 7, "WGS-84")  'GPSMAPDATUM - WGS-84
                             PropItemPost(GpsImg, &H2, 5, 24, GeoLtl.Y.ToString)      'GPSLATITUDE
@@ -195,7 +195,7 @@ Public Module ImgCmdUtils
                             GpsImg.Save(JpgFil)
                             ' Disposing before File.Delete releases the bitmap's hold on the
                             ' temporary copy so it can be deleted.
-                            GpsImg.Dispose()
+                            End Using
                             File.Delete(TmpFil)
                             UpdCnt += 1
                         Else
@@ -296,7 +296,7 @@ Public Module ImgCmdUtils
                         GeoAbs = (GeoAbs - GeoMin) * 60
                         Dim GeoSec As Double = GeoAbs
 
-                        Dim ValBuf(24) As Byte
+                        Dim ValBuf(23) As Byte
                         Array.Copy(BitConverter.GetBytes(CInt32(GeoDeg)), 0, ValBuf, 0, 4)      'Degree Numerator
                         Array.Copy(BitConverter.GetBytes(CInt32(1)), 0, ValBuf, 4, 4)           'Degree Denominator
                         Array.Copy(BitConverter.GetBytes(CInt32(GeoMin)), 0, ValBuf, 8, 4)      'Minutes Numerator
