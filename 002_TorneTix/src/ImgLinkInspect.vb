@@ -9,7 +9,8 @@ Public Class ImgLinkInspect
     Private ExtLst As New List(Of String)(New String() {"BMP", "EMF", "GIF", "JPG", "PNG", "TIF", "TIFF", "WMF"})
 
     Private Sub DocCreated(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
-        AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf HoverCallBack
+        Dim doc As Document = If(e Is Nothing, Application.DocumentManager.MdiActiveDocument, e.Document)
+        AddHandler doc.Editor.PointMonitor, AddressOf HoverCallBack
     End Sub
 
     Private Sub ImgClr_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImgClr.Click
@@ -69,9 +70,11 @@ Public Class ImgLinkInspect
                                 Case Else
                                     ' ReadWrite sharing lets the picture open even while another
                                     ' program holds it open for writing.
-                                    Dim AFS As New IO.FileStream(strHyp, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                                    PicBox.Image = Image.FromStream(AFS)
-                                    AFS.Close()
+                                    Using AFS As New IO.FileStream(strHyp, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                                        Using tmpImg As Image = Image.FromStream(AFS)
+                                            PicBox.Image = New Bitmap(tmpImg)
+                                        End Using
+                                    End Using
 
                             End Select
 
@@ -92,6 +95,10 @@ Public Class ImgLinkInspect
         AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         ' Attach the hover handler for the document that is already active.
         DocCreated(Nothing, Nothing)
+    End Sub
+
+    Private Sub MainForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
     End Sub
 
     Private Sub ShoHlp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
