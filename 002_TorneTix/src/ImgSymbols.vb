@@ -69,6 +69,7 @@ Public Class ImgSymbols
                             Using AcBlkRef As New BlockReference(NewPnt, AcBlaTed.ObjectId)
                                 AcBlkRef.SetDatabaseDefaults(SupExtDatabase.ActDbs)
                                 AcBlkRef.ScaleFactors = New Scale3d(System.Convert.ToDouble(BlkScl.Value), System.Convert.ToDouble(BlkScl.Value), System.Convert.ToDouble(BlkScl.Value))
+                                AcBlkRef.Rotation = NewVue
 
                                 'Parse any parameter(s)
                                 If GenStrings.IsValid(BlkLay.Text) Then
@@ -91,11 +92,11 @@ Public Class ImgSymbols
 
                                         ' Only the first "[" ... "]" token left in the name is
                                         ' examined on each pass. The loop ends when no "["
-                                        ' remains, or when the token starts at index 0. Which
+                                        ' remains. Which
                                         ' branch runs depends on that token, not on the current
                                         ' key.
                                         ParPos = AdkLay.IndexOf("[")
-                                        If ParPos <= 0 Then Exit For
+                                        If ParPos < 0 Then Exit For
                                         ParClo = AdkLay.IndexOf("]", ParPos)
                                         InnStr = AdkLay.Substring(ParPos, (ParClo - ParPos) + 1)
                                         'Array
@@ -172,9 +173,8 @@ Public Class ImgSymbols
                                                 Using AcAtrDef As AttributeDefinition = CType(AcBlaEnt, AttributeDefinition)
                                                     Using AcAtrRef As New AttributeReference
                                                         AcAtrRef.SetDatabaseDefaults(SupExtDatabase.ActDbs)
-                                                        ' BlockTransform at this point carries position and
-                                                        ' scale only. Rotation is applied after the
-                                                        ' attributes, at the end of the row.
+                                                        ' BlockTransform at this point carries position,
+                                                        ' scale and rotation.
                                                         AcAtrRef.SetAttributeFromBlock(AcAtrDef, AcBlkRef.BlockTransform)
                                                         ' Tags are upper-cased before lookup. They match
                                                         ' only the numeric ids and the upper-case keys added
@@ -191,7 +191,6 @@ Public Class ImgSymbols
                                         Next
                                     End If
                                 End If
-                                AcBlkRef.Rotation = NewVue
                             End Using
                         End If
                     End If
