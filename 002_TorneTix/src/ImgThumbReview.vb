@@ -81,6 +81,11 @@ Public Class ImgThumbReview
         GenRegistry.RegPutValue("MapWorks", ObjKey, "ImgInf", ImgInf.Checked)
         GenRegistry.RegPutValue("MapWorks", ObjKey, "ZomOpt", ZomOpt.Checked)
     End Sub
+    Private Sub MainForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocToBeDestroyed
+    End Sub
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If DarkTheme(ActEdt) Then GenForms.SetDark(Me, AppUseBlu)
         ImgInf.Checked = CBool(GenRegistry.RegGetValue("MapWorks", ObjKey, "ImgInf", True))
@@ -131,12 +136,17 @@ Public Class ImgThumbReview
         Dim L As New List(Of String)(F)
         L.Sort()
         FilGrd.SuspendLayout()
+        For Each Row As DataGridViewRow In FilGrd.Rows
+            Dim Old As Image = TryCast(Row.Cells(0).Value, Image)
+            If Old IsNot Nothing Then Old.Dispose()
+        Next
         FilGrd.Rows.Clear()
         If L.Count > 0 Then
             For Each C As String In L
                 Dim Bmp As Bitmap, Img As Image = Image.FromFile(C)
                 Dim H As Integer = CInt(W * Img.Height / Img.Width)
                 Bmp = Img.GetThumbnailImage(W, H, Nothing, Nothing)
+                Img.Dispose()
                 Dim R As Integer = FilGrd.Rows.Add(Bmp)
                 FilGrd.Rows(R).Tag = C
                 ' The grid allows no added rows, so RowCount - 1 is the row R just added.
