@@ -257,9 +257,11 @@ Partial Public Class ImgTmsTiles
         ZomLev.SelectedIndex = -1
         ZomLev.Items.Clear()
 
-        For Lop As Integer = CInt(ZomMin.Text) To CInt(ZomMax.Text)
-            ZomLev.Items.Add(Lop)
-        Next
+        If IsNumeric(ZomMin.Text) AndAlso IsNumeric(ZomMax.Text) Then
+            For Lop As Integer = CInt(ZomMin.Text) To CInt(ZomMax.Text)
+                ZomLev.Items.Add(Lop)
+            Next
+        End If
     End Sub
 
 #End Region
@@ -439,6 +441,7 @@ Partial Public Class ImgTmsTiles
             TilWin = TileWindow(GeoExt, CInt(ZomLev.Text))
             WindowViewReset()
             TileDrawGrid()
+            ImgIns.Enabled = False
         End If
     End Sub
 
@@ -493,7 +496,7 @@ Partial Public Class ImgTmsTiles
                             Dim myTilFil As String
                             myTilFil = MapDefault.GenWebFol & "\" & mySrv & "-" & myZom & "-" & Lop & "-" & Lop1 & "." & FilExt.Text.ToLower
 
-                            Dim myTilImg As Bitmap = New Bitmap(256, 256)
+                            Dim myTilImg As Bitmap = Nothing
 
                             If File.Exists(myTilFil) = False Then
                                 Dim myUsr As String = UsrNam.Text
@@ -525,22 +528,26 @@ Partial Public Class ImgTmsTiles
                                     armywebrequest.Credentials = New NetworkCredential(myUsr, myPsw)
                                 End If
 
-                                Dim armywebresponse = CType(armywebrequest.GetResponse(), HttpWebResponse)
-                                Dim myCrt As Image = Image.FromStream(armywebresponse.GetResponseStream)
+                                Using armywebresponse = CType(armywebrequest.GetResponse(), HttpWebResponse)
+                                    Using myCrt As Image = Image.FromStream(armywebresponse.GetResponseStream)
 
-                                myTilImg = CType(myCrt.Clone, Bitmap)
+                                        myTilImg = New Bitmap(myCrt)
 
-                                myCrt.Save(myTilFil)
-                                armywebresponse.Close()
+                                        myCrt.Save(myTilFil)
+                                    End Using
+                                End Using
 
                                 myWeb = myWeb + 1
                             Else
-                                myTilImg = CType(Image.FromFile(myTilFil), Bitmap)
+                                Using myFil As Image = Image.FromFile(myTilFil)
+                                    myTilImg = New Bitmap(myFil)
+                                End Using
                             End If
 
                             myTilPut = New Rectangle(New Point(myTioX, myTioY), New Size(256, 256))
 
                             myGrp.DrawImage(myTilImg, myTilPut)
+                            myTilImg.Dispose()
                             myTioX += 256
 
                             ProgressBump(ActEdt)
@@ -556,9 +563,12 @@ Partial Public Class ImgTmsTiles
                 TmpFil = Path.GetTempPath & "tempfile." & FilExt.Text.ToLower
 
                 myImg.Save(TmpFil, GenImage.FormatByExt(TmpFil))
+                myImg.Dispose()
 
                 Using myStm As New FileStream(TmpFil, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    VuePic.Image = Image.FromStream(myStm)
+                    Using myVue As Image = Image.FromStream(myStm)
+                        VuePic.Image = New Bitmap(myVue)
+                    End Using
 
                     myStm.Close()
                 End Using
