@@ -43,6 +43,9 @@ Public Class ImgWmsBuild
     '=================================================================================
     Private Sub ImgIns_Click(sender As Object, e As EventArgs) Handles ImgIns.Click
 
+        ' Nothing to insert until an image has been fetched...
+        If Not File.Exists(TmpFil) Then Exit Sub
+
         ' Copy downloaded file to project folder...
         Dim TmpNam As String = SupExtEditor.Prefix(SupExtEditor.ActEdt) & _
             "WMS" & DotNetSupp.GenDateTime.DateTimeKey(Nothing) & Path.GetExtension(TmpFil)
@@ -292,9 +295,11 @@ Public Class ImgWmsBuild
     Private Sub WmsCap_Click(sender As Object, e As EventArgs) Handles WmsCap.Click
 
         ' The filter needs a row whose KEY equals the selected text; Select returns no rows
-        ' otherwise and indexing (0) throws. Doubling single quotes keeps an apostrophe in a key
+        ' otherwise and the handler returns. Doubling single quotes keeps an apostrophe in a key
         ' from ending the filter literal.
-        Dim WmsRec As DataRow = DatSet.Tables("WmsServers").Select("KEY = '" & WmsSrv.Text.Replace("'", "''") & "'")(0)
+        Dim WmsRws As DataRow() = DatSet.Tables("WmsServers").Select("KEY = '" & WmsSrv.Text.Replace("'", "''") & "'")
+        If WmsRws.Length = 0 Then Exit Sub
+        Dim WmsRec As DataRow = WmsRws(0)
         WmsUrl.Text = WmsRec("GetCap")
         Dim PassRec As DataRow '=   For iterating through the password list
 
@@ -465,10 +470,10 @@ Public Class ImgWmsBuild
             Dim GetMap As String = WmsRec("GetMap")
 
             ' Replace parameters...
-            GetMap = GetMap.Replace("[x1]", LlcPnt.X)
-            GetMap = GetMap.Replace("[y1]", LlcPnt.Y)
-            GetMap = GetMap.Replace("[x2]", UrcPnt.X)
-            GetMap = GetMap.Replace("[y2]", UrcPnt.Y)
+            GetMap = GetMap.Replace("[x1]", LlcPnt.X.ToString("R", System.Globalization.CultureInfo.InvariantCulture))
+            GetMap = GetMap.Replace("[y1]", LlcPnt.Y.ToString("R", System.Globalization.CultureInfo.InvariantCulture))
+            GetMap = GetMap.Replace("[x2]", UrcPnt.X.ToString("R", System.Globalization.CultureInfo.InvariantCulture))
+            GetMap = GetMap.Replace("[y2]", UrcPnt.Y.ToString("R", System.Globalization.CultureInfo.InvariantCulture))
             GetMap = GetMap.Replace("[LayStr]", Lyrs)
             GetMap = GetMap.Replace("[ImgWid]", ImgWid)
             GetMap = GetMap.Replace("[ImgHgt]", ImgHgt)
@@ -492,7 +497,9 @@ Public Class ImgWmsBuild
                     FileMode.Open, _
                     FileAccess.Read, _
                     FileShare.ReadWrite)
-                    VuePic.Image = Image.FromStream(ImgStr)
+                    Using StrImg As Image = Image.FromStream(ImgStr)
+                        VuePic.Image = New Bitmap(StrImg)
+                    End Using
                     ImgStr.Close()
                 End Using
             End If
@@ -644,14 +651,16 @@ Public Class ImgWmsBuild
                 Then WmsReq.Credentials = New NetworkCredential(UsrNam, PasWrd)
 
             ' Save the result to a disk file...
-            Dim WmsRes As WebResponse = WmsReq.GetResponse()
+            Using WmsRes As WebResponse = WmsReq.GetResponse()
 
-            ' Assume that the MIME type is correct and save the image based on the
-            ' return value from the host and the file extension...
-            Dim ImgRes As Bitmap = New Bitmap(WmsRes.GetResponseStream)
-            ' The response is decoded and re-encoded in the format chosen by the file extension,
-            ' not saved as the raw bytes the server sent.
-            ImgRes.Save(FilNam, DotNetSupp.GenImage.FormatByExt(Path.GetExtension(FilNam)))
+                ' Assume that the MIME type is correct and save the image based on the
+                ' return value from the host and the file extension...
+                Using ImgRes As Bitmap = New Bitmap(WmsRes.GetResponseStream)
+                    ' The response is decoded and re-encoded in the format chosen by the file extension,
+                    ' not saved as the raw bytes the server sent.
+                    ImgRes.Save(FilNam, DotNetSupp.GenImage.FormatByExt(Path.GetExtension(FilNam)))
+                End Using
+            End Using
             RtnCod = True
 
             ' Catch errors generally...
