@@ -30,12 +30,14 @@ Public Class LidarWriter : Implements IDisposable
     ''' </summary>
     Public Sub AddPoint()
         If Not _HasInt AndAlso Not _HasCol Then
-            _TarStr.WriteLine(String.Format("{0},{1},{2},{3}", _PntEas, _PntNor, _PntElv, _PntCla))
+            _TarStr.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3}", _PntEas, _PntNor, _PntElv, _PntCla))
         ElseIf Not _HasInt AndAlso _HasCol Then
-            _TarStr.WriteLine(String.Format("{0},{1},{2},{3},{4},{5},{6}", _PntEas, _PntNor, _PntElv, _PntCla, _PntCol.R, _PntCol.G, _PntCol.B))
+            _TarStr.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4},{5},{6}", _PntEas, _PntNor, _PntElv, _PntCla, _PntCol.R, _PntCol.G, _PntCol.B))
+        ElseIf _HasInt AndAlso Not _HasCol Then
+            _TarStr.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4}", _PntEas, _PntNor, _PntElv, _PntInt, _PntCla))
         ElseIf _HasInt AndAlso _HasCol Then
             ' Intensity goes before class here, matching "xyzic".
-            _TarStr.WriteLine(String.Format("{0},{1},{2},{3},{4},{5},{6},{7}", _PntEas, _PntNor, _PntElv, _PntInt, _PntCla, _PntCol.R, _PntCol.G, _PntCol.B))
+            _TarStr.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4},{5},{6},{7}", _PntEas, _PntNor, _PntElv, _PntInt, _PntCla, _PntCol.R, _PntCol.G, _PntCol.B))
         End If
         _PntCnt += 1
     End Sub
@@ -165,11 +167,12 @@ Public Class LidarWriter : Implements IDisposable
     Private _BegTim As Date = Nothing
 
     ''' <summary>
-    ''' The temp stream is not closed here, so finish with SaveAs or Abort.
+    ''' The temp stream is closed here, but the points are only packed by SaveAs.
     ''' </summary>
     Protected Overridable Overloads Sub Dispose(ByVal Disposing As Boolean)
         If Disposed Then Exit Sub
-        ' IDisposable - Nothing To Do - Just Mark All Disposed -  Garbage Collection Will Do The Rest
+        If Disposing AndAlso _TarStr IsNot Nothing Then _TarStr.Dispose()
+        ' IDisposable - Close The Temp Stream - Then Mark All Disposed -  Garbage Collection Will Do The Rest
         ' Some Objects May Require Disposal Instead Of Setting To Nothing - Depends On The Implementation
 
         Disposed = True
