@@ -189,7 +189,7 @@ Module MapCommon
             ' Spaces use up arc length but produce no text object.
             If DbtChr.TextString <> " " Then CltCrv.Add(DbtChr)
             NxtAzi += StpRad - WidOLD
-            CrntW += StpRad * 2
+            CrntW += StpRad * (DegCar + 1)
         Next
         ' Every glyph is rotated back by half of CrntW, so the run sits across the starting
         ' azimuth instead of beginning at it.
