@@ -220,6 +220,7 @@ Partial Public Class MapPublish
             If OpnFil.ShowDialog = Windows.Forms.DialogResult.OK Then
 
                 'Save it
+                If IsNothing(KmlGrd.CurrentCell) Then KmlGrd.Rows.Add(1)
                 KmlGrd.Item("ImgFil", KmlGrd.CurrentCell.RowIndex).Value = OpnFil.FileName
                 KmlGrd.NotifyCurrentCellDirty(True)
             End If
