@@ -40,6 +40,9 @@ Partial Public Class MapPublish
         TabCon.Enabled = False
         GenSystem.DoEvents()
 
+        Dim strOutDir As String = Nothing
+        Try
+
         Dim sngGeoFpv As Single = CSng(CDbl(GeoFpv.Value) / 100)
 
         ' All drawing coordinates are projected from the DwgCod system to LL84. The projection is
@@ -112,8 +115,6 @@ Partial Public Class MapPublish
             For Each objEnt In OidLst
 
               Dim entObj As Entity = DirectCast(objEnt.GetObject(OpenMode.ForRead), Entity)
-              Dim objCol As New DBObjectCollection
-
               Dim objCol2 As New DBObjectCollection
 
               Select Case objEnt.ObjectClass.Name
@@ -127,7 +128,6 @@ Partial Public Class MapPublish
 
                     Case "MapWorks Surface Geometry Block"
                       binBlk.UpgradeOpen()
-                      entObj.Explode(objCol)
                       entObj.Explode(objCol2)
 
                   End Select
@@ -177,6 +177,7 @@ Partial Public Class MapPublish
 
               For Each kvpLay As KeyValuePair(Of String, List(Of ObjectId)) In dctBlkOid
 
+                If Not dctLayOid.ContainsKey(kvpLay.Key) Then Continue For
                 Dim lstAllOid As List(Of ObjectId) = dctLayOid.Item(kvpLay.Key)
 
                 For Each objEnt In kvpLay.Value
@@ -197,6 +198,7 @@ Partial Public Class MapPublish
 
               For Each kvpLay As KeyValuePair(Of String, List(Of ObjectId)) In dctBlkCon
 
+                If Not dctLayOid.ContainsKey(kvpLay.Key) Then Continue For
                 Dim lstAllOid As List(Of ObjectId) = dctLayOid.Item(kvpLay.Key)
 
                 For Each objEnt In kvpLay.Value
@@ -345,9 +347,9 @@ Partial Public Class MapPublish
                           sbrEnt.AppendLine(StrDup(7, vbTab) & "<coordinates>")
 
                           For intVtx As Integer = 0 To lstVtx.Count - 1
-                            ' Z is formatted to 16 significant digits, while X and Y use plain
-                            ' ToString.
-                            sbrEnt.AppendLine(StrDup(8, vbTab) & lstVtx(intVtx).X.ToString & "," & lstVtx(intVtx).Y.ToString & "," & GenFormat.FormatSig(lstVtx(intVtx).Z, 16))
+                            ' Z is formatted to 16 significant digits, while X and Y use
+                            ' invariant-culture ToString.
+                            sbrEnt.AppendLine(StrDup(8, vbTab) & lstVtx(intVtx).X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & lstVtx(intVtx).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GenFormat.FormatSig(lstVtx(intVtx).Z, 16))
                           Next
 
                           sbrEnt.AppendLine(StrDup(7, vbTab) & "</coordinates>")
@@ -415,7 +417,7 @@ Partial Public Class MapPublish
                     sbrEnt.AppendLine(StrDup(7, vbTab) & "<coordinates>")
 
                     For intVtx As Integer = 0 To lstVtx.Count - 1
-                      sbrEnt.AppendLine(StrDup(8, vbTab) & lstVtx(intVtx).X.ToString & "," & lstVtx(intVtx).Y.ToString & "," & lstVtx(intVtx).Z.ToString)
+                      sbrEnt.AppendLine(StrDup(8, vbTab) & SupExtPoint3d.ToStringXYZ(lstVtx(intVtx), ""))
                     Next
 
                     sbrEnt.AppendLine(StrDup(7, vbTab) & "</coordinates>")
@@ -557,7 +559,7 @@ Partial Public Class MapPublish
                     ' the href keeps only the file name, so it resolves inside the archive.
                     ' Otherwise the href is the full path of the image file.
                     If KmlZip.Checked Then
-                      lstImgOut.Add(imfRas.ActiveFileName)
+                      If Not lstImgOut.Contains(imfRas.ActiveFileName) Then lstImgOut.Add(imfRas.ActiveFileName)
                       strImf = Path.GetFileName(strImf)
                     End If
 
@@ -567,10 +569,10 @@ Partial Public Class MapPublish
                     sbrEnt.AppendLine(StrDup(5, vbTab) & "<href>" & strImf & "</href>")
                     sbrEnt.AppendLine(StrDup(4, vbTab) & "</Icon>")
                     sbrEnt.AppendLine(StrDup(4, vbTab) & "<LatLonBox>")
-                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<north>" & entExt.MaxPoint.Y.ToString & "</north>")
-                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<south>" & entExt.MinPoint.Y.ToString & "</south>")
-                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<east>" & entExt.MaxPoint.X.ToString & "</east>")
-                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<west>" & entExt.MinPoint.X.ToString & "</west>")
+                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<north>" & entExt.MaxPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</north>")
+                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<south>" & entExt.MinPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</south>")
+                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<east>" & entExt.MaxPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</east>")
+                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<west>" & entExt.MinPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</west>")
                     sbrEnt.AppendLine(StrDup(4, vbTab) & "</LatLonBox>")
                     sbrEnt.AppendLine(StrDup(3, vbTab) & "</GroundOverlay>")
 
@@ -667,11 +669,11 @@ Partial Public Class MapPublish
               ' A GUID-named folder under the temp path keeps each run's staging files apart; the
               ' whole folder is deleted once it is zipped.
               Dim guiFol As Guid = Guid.NewGuid()
-              Dim strOutDir As String = Path.Combine(strTmpDir, guiFol.ToString())
+              strOutDir = Path.Combine(strTmpDir, guiFol.ToString())
               Directory.CreateDirectory(strOutDir)
               ' doc.kml is the conventional name for the root document of a KMZ archive.
               strTmpFilNam = strOutDir & "\doc.kml"
-              Using stmOut As New StreamWriter(strTmpFilNam, False, System.Text.Encoding.Default)
+              Using stmOut As New StreamWriter(strTmpFilNam, False, New System.Text.UTF8Encoding(False))
                 stmOut.Write(sbrEnt.ToString())
                 stmOut.Close()
               End Using
@@ -684,7 +686,7 @@ Partial Public Class MapPublish
               GenCompression.CompressZip(strOutDir, strFilNam)
               Directory.Delete(strOutDir, True)
             Else
-              Using stmOut As New StreamWriter(strFilNam, False, System.Text.Encoding.Default)
+              Using stmOut As New StreamWriter(strFilNam, False, New System.Text.UTF8Encoding(False))
                 stmOut.Write(sbrEnt.ToString())
                 stmOut.Close()
               End Using
@@ -701,8 +703,13 @@ Partial Public Class MapPublish
 
         End Using
 
-        TabCon.Enabled = True
-        GenSystem.DoEvents()
+        Finally
+          If strOutDir IsNot Nothing AndAlso Directory.Exists(strOutDir) Then
+            Directory.Delete(strOutDir, True)
+          End If
+          TabCon.Enabled = True
+          GenSystem.DoEvents()
+        End Try
 
       Else
         MsgBox("Output file is blank!", MsgBoxStyle.Exclamation, Text)

@@ -306,8 +306,8 @@ Partial Public Class MapPublish
                     ' KML coordinates are longitude, latitude, altitude, so X carries longitude
                     ' and Y latitude here. Leaflet and Google Maps take latitude first, which is
                     ' why the script outputs use ToStringYX.
-                    PthStr.AppendLine(StrDup(9, vbTab) & LatLst(PntCtr).X.ToString & "," &
-                                      LatLst(PntCtr).Y.ToString & "," &
+                    PthStr.AppendLine(StrDup(9, vbTab) & LatLst(PntCtr).X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
+                                      LatLst(PntCtr).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
                                       GenFormat.FormatSig(LatLst(PntCtr).Z, 16))
                 Next PntCtr
                 PthStr.AppendLine(StrDup(8, vbTab) & "</coordinates>")
