@@ -302,7 +302,7 @@ Partial Public Class MapPublish
                     If Not dctExt.ContainsKey(kvpEio.Key) Then
                       dctExt.Add(kvpEio.Key, kvpEio.Value.Replace("&", "-"))
                     Else
-                      dctExt.Item(kvpEio.Key) = kvpEio.Value.Replace("&", "&amp;")
+                      dctExt.Item(kvpEio.Key) = kvpEio.Value
                     End If
                     sbrEnt.Append("<tr><td align='right'>" & kvpEio.Key.Replace("&", "&amp;") & ":</td><td><b>" & kvpEio.Value.Replace("&", "&amp;") & "</b></td></tr>")
                   Next

@@ -40,7 +40,7 @@ Partial Public Class MapPublish
                               ByVal GeoPnt As Autodesk.AutoCAD.Geometry.Point3d, _
                               ByVal PrpDic As Dictionary(Of String, String))
         StrBld.AppendLine(StrDup(3, ControlChars.Tab) & "<Placemark>")
-        StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & SvyPnt.Point & "</name>")
+        StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & System.Security.SecurityElement.Escape(SvyPnt.Point) & "</name>")
         StrBld.Append(StrDup(4, ControlChars.Tab) & "<description><![CDATA[<table>")
         StrBld.Append("<tr><td align='right'>Point:</td><td><b>" & SvyPnt.Point & "</b></td></tr>")
         StrBld.Append("<tr><td align='right'>Northing:</td><td><b>" & SvyPnt.Location.Y.ToString & "</b></td></tr>")
@@ -87,7 +87,7 @@ Partial Public Class MapPublish
         If KmlPrp.Checked Then
             ' When properties are enabled, PrpDic must contain "Name", or the lookup throws
             ' KeyNotFoundException.
-            StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & PrpDic("Name") & "</name>")
+            StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & System.Security.SecurityElement.Escape(PrpDic("Name")) & "</name>")
             StrBld.Append(StrDup(4, ControlChars.Tab) & "<description><![CDATA[<table>")
             For Each PrpItm As KeyValuePair(Of String, String) In PrpDic
                 StrBld.Append("<tr><td align='right' valign='top'>" & PrpItm.Key & _
@@ -142,7 +142,7 @@ Partial Public Class MapPublish
                                  ByVal PrpDic As Dictionary(Of String, String))
         StrBld.AppendLine(StrDup(3, ControlChars.Tab) & "<Placemark>")
         If KmlPrp.Checked Then
-            StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & PrpDic("Name") & "</name>")
+            StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<name>" & System.Security.SecurityElement.Escape(PrpDic("Name")) & "</name>")
             StrBld.AppendLine(StrDup(4, ControlChars.Tab) & "<description><![CDATA[<table>")
             For Each PrpItm As KeyValuePair(Of String, String) In PrpDic
                 StrBld.Append("<tr><td align='right' valign='top'>" & PrpItm.Key.Replace("&", "&amp;") & _
