@@ -36,8 +36,9 @@ Partial Public Class MapPublish
 		lOut = FilNam.Text
 
 		' The tabs stay disabled while exporting so settings can't change mid-run. They are
-		' enabled again after the file is written.
+		' enabled again when the export ends, even if it fails.
 		TabCon.Enabled = False
+		Try
 		GenSystem.DoEvents()
 
 		' The field is a percentage, so 25 becomes 0.25.
@@ -106,7 +107,7 @@ Partial Public Class MapPublish
 			sbr.AppendLine(StrDup(3, ChrW(9)) & "function initialize() {")
 			' The Maps API takes latitude first, so Y comes before X here and in every point
 			' written below.
-			sbr.AppendLine(StrDup(4, ChrW(9)) & "var mapOptions = {zoom: " & ZomIni.Text & ", center: new google.maps.LatLng(" & MedPnt.Y.ToString & ", " & MedPnt.X.ToString & "), mapTypeId: google.maps.MapTypeId." & SplitFirst(GmpOpt.Text, "") & "};")
+			sbr.AppendLine(StrDup(4, ChrW(9)) & "var mapOptions = {zoom: " & ZomIni.Text & ", center: new google.maps.LatLng(" & MedPnt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & MedPnt.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "), mapTypeId: google.maps.MapTypeId." & SplitFirst(GmpOpt.Text, "") & "};")
 			sbr.AppendLine(StrDup(4, ChrW(9)) & "var map = new google.maps.Map(document.getElementById('map-canvas'), mapOptions);")
 
 			Dim jObj As ObjectId
@@ -287,8 +288,10 @@ Partial Public Class MapPublish
 			End If
 		End Using
 		End Using
+		Finally
 		TabCon.Enabled = True
 		GenSystem.DoEvents()
+		End Try
 
 ' The elapsed time is echoed only while a debugger is attached.
 e_p:	If Debugger.IsAttached Then SupExtEditor.EchoString(SupExtEditor.ActEdt, "GEN:" & Now.Subtract(StrDat).TotalSeconds.ToString("0.000000"), True)

@@ -23,9 +23,10 @@ Partial Public Class MapPublish
         If FilNam.TextLength > 0 Then
             Dim DwgFil As String = FilNam.Text
 
-            ' Tabs stay disabled while the page is built and are re-enabled after the file is
-            ' written. DoEvents lets the form repaint before the long loop starts.
+            ' Tabs stay disabled while the page is built and are re-enabled when it ends, even if
+            ' it fails. DoEvents lets the form repaint before the long loop starts.
             Me.TabCon.Enabled = False
+            Try
             DotNetSupp.GenSystem.DoEvents()
             Dim GeoMin As Single = CDbl(GeoFpv.Value) / 100
 
@@ -389,8 +390,10 @@ Partial Public Class MapPublish
                 End Using
             End Using
 
+            Finally
             Me.TabCon.Enabled = True
             DotNetSupp.GenSystem.DoEvents()
+            End Try
         Else
             MsgBox("Output file is blank!", MsgBoxStyle.Exclamation, Me.Text)
         End If
