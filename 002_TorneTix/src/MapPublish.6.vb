@@ -132,7 +132,7 @@ Partial Public Class MapPublish
 								' with a single row writes no symbol. Names are compared
 								' upper-cased, so the match ignores case.
 								For KmlIdx As Integer = 0 To KmlGrd.RowCount - 2
-									If KmlGrd.Item("BlkNam", KmlIdx).Value.ToString.ToUpper = BrnNam Then
+									If System.Convert.ToString(KmlGrd.Item("BlkNam", KmlIdx).Value).ToUpper = BrnNam Then
 										Dim Ptc As Point3d = prj.ToLatLon(brEnt.Position)
 										Dim Img As String = KmlGrd.Item("ImgFil", KmlIdx).Value
 										Dim Scl As Single = KmlGrd.Item("ImgScl", KmlIdx).Value

@@ -202,7 +202,7 @@ Partial Public Class MapPublish
                                         For RcdNdx As Integer = 0 To Me.KmlGrd.RowCount - 2
                                             ' Block names are compared without regard to case, and
                                             ' the first matching row wins.
-                                            If Me.KmlGrd.Item("BlkNam", RcdNdx).Value.ToString.ToUpper = BlkNam Then
+                                            If System.Convert.ToString(Me.KmlGrd.Item("BlkNam", RcdNdx).Value).ToUpper = BlkNam Then
                                                 Dim BlkPos As Point3d = ProLat.ToLatLon(BlkRef.Position)
                                                 Dim IcoSrc As String = Me.KmlGrd.Item("ImgFil", RcdNdx).Value
                                                 Dim IcoScl As Single = Me.KmlGrd.Item("ImgScl", RcdNdx).Value
