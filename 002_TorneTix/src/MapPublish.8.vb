@@ -165,7 +165,7 @@ Partial Public Class MapPublish
         For LeaCtr = 0 To LeaOvl.RowCount - 1
             If LeaOvl.Item(0, LeaCtr).Value = True Then
                 OvlDat = GetTileLayer(LeaOvl.Item(1, LeaCtr).Value)
-                MinZom = Math.Min(MinZom, OvlDat.MinZom)
+                MinZom = Math.Max(MinZom, OvlDat.MinZom)
                 ' The upper limit is the smallest maxZoom of the base and every checked overlay,
                 ' so no layer is asked for tiles past its own limit. For example
                 ' OpenStreetMap.Topo (17) with Stamen.TonerLabels (20) gives 17.
@@ -218,10 +218,9 @@ Partial Public Class MapPublish
 
                 'Read first line and check header key
                 TxtBuf = RdrTxt.ReadLine
-                ' ReadLine gives Nothing on an empty file, and StartsWith then throws instead of
-                ' returning False. A first line without the key leaves the grid untouched and
-                ' returns False.
-                If TxtBuf.StartsWith(FilKey) Then
+                ' ReadLine gives Nothing on an empty file, which returns False. A first line
+                ' without the key leaves the grid untouched and returns False.
+                If TxtBuf IsNot Nothing AndAlso TxtBuf.StartsWith(FilKey) Then
 
                     'Get count of object
                     PubCnt = CInt(RdrTxt.ReadLine)
