@@ -34,6 +34,10 @@ Public Class MapSetForm
     ''' then rebuilds and writes both tables before closing.
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
+        If Not AutNumOk() Then
+            MsgBox("Scale and rotation must be numbers", MsgBoxStyle.Exclamation, Me.Text)
+            Exit Sub
+        End If
         'assign values from user
         MapDefault.AliStaFmt = SetObj.AliStaFmtValue
         MapDefault.AliLeaFmt = SetObj.AliLeaFmtValue
@@ -115,8 +119,8 @@ Public Class MapSetForm
             ' RowCount - 2 skips the trailing new-row placeholder. When only that placeholder
             ' remains, the dictionary is not cleared and the default file is not rewritten.
             For i = 0 To DrtGrd.RowCount - 2
-                desKey = DrtGrd.Item(0, i).Value.ToString.Trim
-                desVal = DrtGrd.Item(1, i).Value.ToString.Trim
+                desKey = System.Convert.ToString(DrtGrd.Item(0, i).Value).Trim
+                desVal = System.Convert.ToString(DrtGrd.Item(1, i).Value).Trim
                 ' Keys are trimmed before the check, so "A" and " A " collide. The first row wins
                 ' and later duplicates are dropped without notice.
                 If Not Points.DesDic.ContainsKey(desKey) Then Points.DesDic.Add(desKey, desVal)
@@ -127,22 +131,21 @@ Public Class MapSetForm
         If AutGrd.RowCount > 1 Then
             Points.AutDic.Clear()
             For j = 0 To AutGrd.RowCount - 2
-                autKey = AutGrd("AutFnd", j).Value.ToString.Trim
+                autKey = System.Convert.ToString(AutGrd("AutFnd", j).Value).Trim
                 ' Duplicate match keys keep the first row's format; later rows with the same
                 ' trimmed key are ignored.
                 If Not Points.AutDic.ContainsKey(autKey) Then
                     autVal = New Points.PointFormat
-                    autVal.VisSta = AutGrd("AutVis", j).Value.ToString.Trim
-                    autVal.InsLay = AutGrd("AutIns", j).Value.ToString.Trim
-                    autVal.InsCol = AutGrd("AutCol", j).Value.ToString.Trim
-                    autVal.PntLay = AutGrd("AutPnt", j).Value.ToString.Trim
-                    autVal.ElvLay = AutGrd("AutElv", j).Value.ToString.Trim
-                    autVal.DesLay = AutGrd("AutDes", j).Value.ToString.Trim
-                    ' CDbl parses with the current culture and throws on text that is not a
-                    ' number. The description file has already been written by then, and the
-                    ' dialog stays open.
-                    autVal.SclFac = CDbl(AutGrd("AutScl", j).Value.ToString.Trim)
-                    autVal.RotAng = CDbl(AutGrd("AutRot", j).Value.ToString.Trim)
+                    autVal.VisSta = System.Convert.ToString(AutGrd("AutVis", j).Value).Trim
+                    autVal.InsLay = System.Convert.ToString(AutGrd("AutIns", j).Value).Trim
+                    autVal.InsCol = System.Convert.ToString(AutGrd("AutCol", j).Value).Trim
+                    autVal.PntLay = System.Convert.ToString(AutGrd("AutPnt", j).Value).Trim
+                    autVal.ElvLay = System.Convert.ToString(AutGrd("AutElv", j).Value).Trim
+                    autVal.DesLay = System.Convert.ToString(AutGrd("AutDes", j).Value).Trim
+                    ' CDbl parses with the current culture. Text that is not a number was
+                    ' rejected at the start of Accept, before anything was written.
+                    autVal.SclFac = CDbl(System.Convert.ToString(AutGrd("AutScl", j).Value).Trim)
+                    autVal.RotAng = CDbl(System.Convert.ToString(AutGrd("AutRot", j).Value).Trim)
                     Points.AutDic.Add(autKey, autVal)
                 End If
             Next
@@ -155,6 +158,29 @@ Public Class MapSetForm
         AppDynUpd = SetObj.GenDynUpdValue
         Me.Close()
     End Sub
+
+    ''' <summary>
+    ''' True when every scale and rotation cell that Accept or export would read converts with CDbl.
+    ''' </summary>
+    Private Function AutNumOk() As Boolean
+        Dim numKey As New List(Of String)
+        Dim numVal As Double
+        For k As Integer = 0 To AutGrd.RowCount - 2
+            Dim numFnd As String = System.Convert.ToString(AutGrd("AutFnd", k).Value).Trim
+            If Not numKey.Contains(numFnd) Then
+                numKey.Add(numFnd)
+                Try
+                    numVal = CDbl(System.Convert.ToString(AutGrd("AutScl", k).Value).Trim)
+                    numVal = CDbl(System.Convert.ToString(AutGrd("AutRot", k).Value).Trim)
+                Catch ex As InvalidCastException
+                    Return False
+                Catch ex As OverflowException
+                    Return False
+                End Try
+            End If
+        Next
+        Return True
+    End Function
 
     Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
         Me.Close()
@@ -317,6 +343,10 @@ Public Class MapSetForm
                 DiaReg.Title = "Export File"
                 If DiaReg.ShowDialog = Windows.Forms.DialogResult.OK Then
                     'write new autoformat file
+                    If Not AutNumOk() Then
+                        MsgBox("Scale and rotation must be numbers", MsgBoxStyle.Exclamation, Me.Text)
+                        Exit Sub
+                    End If
                     Dim AutDic As New Dictionary(Of String, Points.PointFormat)
                     Dim autKey As String
                     Dim i As Integer
@@ -324,19 +354,19 @@ Public Class MapSetForm
                     ' Exported rows are built the same way as in Accept, but into a separate
                     ' dictionary, so Points.AutDic and the default file are untouched.
                     For i = 0 To AutGrd.RowCount - 2
-                        autKey = AutGrd("AutFnd", i).Value.ToString.Trim
+                        autKey = System.Convert.ToString(AutGrd("AutFnd", i).Value).Trim
                         If Not AutDic.ContainsKey(autKey) Then
                             autVal = New Points.PointFormat
-                            autVal.VisSta = AutGrd("AutVis", i).Value.ToString.Trim
-                            autVal.InsLay = AutGrd("AutIns", i).Value.ToString.Trim
-                            autVal.InsCol = AutGrd("AutCol", i).Value.ToString.Trim
-                            autVal.PntLay = AutGrd("AutPnt", i).Value.ToString.Trim
-                            autVal.ElvLay = AutGrd("AutElv", i).Value.ToString.Trim
-                            autVal.DesLay = AutGrd("AutDes", i).Value.ToString.Trim
-                            ' Non-numeric scale or rotation text throws here, before the file is
-                            ' written.
-                            autVal.SclFac = CDbl(AutGrd("AutScl", i).Value.ToString.Trim)
-                            autVal.RotAng = CDbl(AutGrd("AutRot", i).Value.ToString.Trim)
+                            autVal.VisSta = System.Convert.ToString(AutGrd("AutVis", i).Value).Trim
+                            autVal.InsLay = System.Convert.ToString(AutGrd("AutIns", i).Value).Trim
+                            autVal.InsCol = System.Convert.ToString(AutGrd("AutCol", i).Value).Trim
+                            autVal.PntLay = System.Convert.ToString(AutGrd("AutPnt", i).Value).Trim
+                            autVal.ElvLay = System.Convert.ToString(AutGrd("AutElv", i).Value).Trim
+                            autVal.DesLay = System.Convert.ToString(AutGrd("AutDes", i).Value).Trim
+                            ' Non-numeric scale or rotation text was rejected above, before the
+                            ' file is written.
+                            autVal.SclFac = CDbl(System.Convert.ToString(AutGrd("AutScl", i).Value).Trim)
+                            autVal.RotAng = CDbl(System.Convert.ToString(AutGrd("AutRot", i).Value).Trim)
                             AutDic.Add(autKey, autVal)
                         End If
                     Next
