@@ -30,9 +30,14 @@ Partial Public Class MapShapeMan
         End If
         ' get the files list
         ShpLst = New List(Of String)(Directory.GetFiles(ImpFol.Text, "*.shp"))
-        ' With no shapefiles this returns before the grid and ImpDat are cleared, so results from
-        ' the previous folder stay on screen.
-        If ShpLst.Count <= 0 Then Return
+        ' With no shapefiles the grids and ImpDat are cleared before returning, so results from
+        ' the previous folder do not stay on screen.
+        If ShpLst.Count <= 0 Then
+            ImpGrd.Rows.Clear()
+            FldGrd.DataSource = Nothing
+            ImpDat = New DataSet With {.DataSetName = GenDateTime.DateTimeKey(Nothing)}
+            Return
+        End If
         Dim DtmBeg As DateTime = Now
         ' Drops the last character before splitting on "\", so ImpFol.Text is expected to end with
         ' a trailing backslash, e.g. "C:\Data\Roads\" gives the folder name from "C:\Data\Roads".
