@@ -126,7 +126,7 @@ Partial Public Class MapShapeMan
                                                     End If
                                                 End If
                                             End If
-                                            If PrpDic.ContainsKey("Description") Then SrvPnt.RawDescription = FldDic(PrpDic("Description"))
+                                            If PrpDic.ContainsKey("Description") Then SrvPnt.RawDescription = FieldParse(PrpDic("Description"), FldDic)
                                             ImpTmp.AddRange(Points.Add(New List(Of SurveyPoint)(New SurveyPoint() {SrvPnt}), False, ImpTbl))
                                         Case "Point"
                                             Dim DbPnt As New acb.DBPoint
@@ -243,10 +243,8 @@ Partial Public Class MapShapeMan
                                         ' Placeholders are replaced with the record's values, e.g.
                                         ' "Roads_[TYPE]" with TYPE = Main gives "Roads_Main".
                                         If CrtLay.Contains("[") AndAlso CrtLay.Contains("]") Then
-                                            ' FldDic is translated in place further down, so for
-                                            ' the second and later entities of one record these
-                                            ' placeholders, and the translation itself, see the
-                                            ' already translated keys.
+                                            ' FldDic keeps the original field names; each entity's
+                                            ' translation is made on its own copy further down.
                                             For Each FldPar As KeyValuePair(Of String, String) In FldDic
                                                 CrtLay = CrtLay.Replace("[" & FldPar.Key & "]", FldPar.Value)
                                             Next
@@ -255,9 +253,10 @@ Partial Public Class MapShapeMan
                                     CrtEnt.LayerId = SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs(), CrtLay, -1)
 
                                     '\\ Translate
+                                    Dim EntDic As New Dictionary(Of String, String)(FldDic)
                                     If TraDic.Count > 0 Then
                                         Dim TraNew As New Dictionary(Of String, String)
-                                        For Each FldPar As KeyValuePair(Of String, String) In FldDic
+                                        For Each FldPar As KeyValuePair(Of String, String) In EntDic
                                             Dim NewKey As String = FldPar.Key
                                             Dim NewVal As String = FldPar.Value
                                             If TraDic.ContainsKey(NewKey) Then NewKey = TraDic(NewKey)
@@ -265,17 +264,17 @@ Partial Public Class MapShapeMan
                                             ' to the same name.
                                             TraNew.Add(NewKey, NewVal)
                                         Next
-                                        FldDic.Clear()
+                                        EntDic.Clear()
                                         For Each NewPar As KeyValuePair(Of String, String) In TraNew
-                                            FldDic.Add(NewPar.Key, NewPar.Value)
+                                            EntDic.Add(NewPar.Key, NewPar.Value)
                                         Next
                                     End If
 
                                     '\\ Field Data
-                                    Call EntityData.SetDataDict(EntIdn, DatTbl, FldDic)
+                                    Call EntityData.SetDataDict(EntIdn, DatTbl, EntDic)
 
                                     '\\ Hyperlink
-                                    Call ImportHyperCheck(CrtEnt, FldDic)
+                                    Call ImportHyperCheck(CrtEnt, EntDic)
 
                                 Next
 

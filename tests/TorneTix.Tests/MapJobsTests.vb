@@ -199,6 +199,30 @@ Public Class MapJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MapShpManGivesImportedPointsTheDescriptionOfTheirField()
+        PrjKit.Drawing("")
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "shpdesc")
+        Directory.CreateDirectory(Dir)
+        Using Shp As New ShapeFile()
+            Shp.Create(Path.Combine(Dir, "wells.shp"), ShapeType.PointZ)
+            Shp.AddField("DESC", "C", 8)
+            Shp.WritePoint(New Point3d(5, 6, 7))
+            Shp.WriteData(New Dictionary(Of String, String) From {{"DESC", "WELL"}})
+        End Using
+        ShownDialog(Sub() Application.ShowModalDialog(New MapShapeMan),
+            Sub(f)
+                Find(Of TextBox)(f, "ImpFol").Text = Dir & Path.DirectorySeparatorChar
+                PrjKit.ClickTool(f, "ImpFil")
+                Find(Of DataGridView)(f, "ImpGrd").Rows(0).Cells("PrpCol").Value = "Description:[DESC]"
+                PrjKit.ClickTool(f, "ImpPrc")
+                f.Close()
+            End Sub)
+        Dim Pnt As SurveyPoint = Nothing
+        PointDrawing.PtTrans(Sub() Pnt = Points.GetAll().Single())
+        Assert.Equal("WELL", Pnt.RawDescription)
+    End Sub
+
     ' ---- image, storm-water jobs ----
 
     ' A raster image of 20 x 10 pixels drawn one unit a pixel, its definition loaded, in model
