@@ -400,8 +400,7 @@ Partial Public Class MapShapeMan
                 If ImpGrd.Item(FilCol.Index, Row).Value.Equals(DatRow("Fil")) Then
 
                     'Update all controls
-                    If DrwCol.Items.Contains(DatRow(1)) Then ImpGrd.Item(FilCol.Index, Row).Value = DatRow("Fil")
-                    ImpGrd.Item(DrwCol.Index, Row).Value = DatRow("Drw")
+                    If DrwCol.Items.Contains(DatRow("Drw")) Then ImpGrd.Item(DrwCol.Index, Row).Value = DatRow("Drw")
                     ImpGrd.Item(PrpCol.Index, Row).Value = DatRow("Prp")
                     ' Column 0 is left out. Empty fields read from the file arrive as DBNull and
                     ' are turned into empty strings so the cells hold text.
