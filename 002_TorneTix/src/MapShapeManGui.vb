@@ -164,10 +164,10 @@ Partial Public Class MapShapeMan
                     ' groups.
                     Dim GrpNod As TreeNode = RooNod.Nodes.Add(GrpNam,GrpNam)
                     GenForms.TreeViewExt.HideCheckBox(GrpNod)
-                    ' Each collection is assumed to hold at least one id, and the class of its
+                    ' An empty collection records an empty class name, otherwise the class of its
                     ' first object stands for the whole collection. The node name is the key, so
                     ' collection names must be unique.
-                    TypDic.Add(GrpNod.Name,GrpIds(0).ObjectClass.Name)
+                    TypDic.Add(GrpNod.Name,If(GrpIds.Count > 0,GrpIds(0).ObjectClass.Name,""))
                     '=== data node
                     Dim DatNod As TreeNode = GrpNod.Nodes.Add(GrpNam & "_DATA","Object Data")
                     GenForms.TreeViewExt.HideCheckBox(DatNod)
@@ -346,8 +346,8 @@ Partial Public Class MapShapeMan
 '---GrpNam looks like: LineSymbol (11)
         Dim ObjStr As String = ""
         For Each ObjKvp As KeyValuePair(Of String,List(Of ObjectId)) In ExpDic
-            ' The key is matched case-insensitively, but its stripped form is compared as written
-            ' with the upper-cased table name. An empty return means no table matched, which the
+            ' The key is matched case-insensitively, and its stripped form is upper-cased before
+            ' comparing with the upper-cased table name. An empty return means no table matched, which the
             ' caller tests with IsValid.
             If ObjKvp.Key.ToUpper = GrpNam.ToUpper Then ObjStr = StripShapeCode(ObjKvp.Key) : Exit For
         Next
@@ -357,7 +357,7 @@ Partial Public Class MapShapeMan
             ' characters makes Substring throw, and a name of exactly three compares as an empty
             ' string.
             Dim TblNam As String = ExpTbl.TableName.ToUpper.Substring(3)
-            If TblNam.Equals(ObjStr) Then TblRet = ExpTbl.TableName.ToUpper : Exit For
+            If TblNam.Equals(ObjStr.ToUpper) Then TblRet = ExpTbl.TableName.ToUpper : Exit For
         Next
         Return TblRet
     End Function
