@@ -228,8 +228,8 @@ Public Class PadBuilder
 
       Next
 
-      'One overlapping segment found
-      If OrgCnt = 2 Then
+      'One overlapping segment found, handled once per pair
+      If OrgCnt = 2 AndAlso Not ColOvrLap.Contains(OrgSeg) Then
 
         '...Build replacement segment
 
@@ -263,9 +263,8 @@ Public Class PadBuilder
 
     'Initialize
     Dim RepDic As New Dictionary(Of String, String)
-    ' This is the list PrjLst itself, not a copy, so the closing segment added below also lands in
-    ' PrjLst.
-    Dim OrgLst As List(Of Segment) = GetVectors()
+    ' This is a copy of PrjLst, so the closing segment added below stays out of PrjLst.
+    Dim OrgLst As List(Of Segment) = New List(Of Segment)(GetVectors())
 
     'Check for crossing segments
     If SegmentList.HasIntersects(OrgLst) Then
