@@ -178,6 +178,7 @@ Module ParCmdUtils
 
                     Else
                         'Could not set parcel!
+                        objPLn.UpgradeOpen()
                         objPLn.ColorIndex = 1
 
                         ' A polyline that failed is left highlighted and reported below so the
@@ -422,7 +423,7 @@ Module ParCmdUtils
 
                                                         priVal = GenConvert.Dms2DD(priVal.ToString)
 
-                                                        cirArc = CircularArcBy.DeltaLength(curEnt, cirCen, priVal, secVal, _
+                                                        cirArc = CircularArcBy.DeltaTangent(curEnt, cirCen, priVal, secVal, _
                                                                  ExtCircularArc.TurnFromString(clkStr))
 
                                                     Case "LR"
@@ -468,8 +469,6 @@ Module ParCmdUtils
 
                                                 Call DrawDot(ActEdt, ParPnt.Last, 8)
                                                 Call ActEdt.UpdateScreen()
-
-                                                totDis = totDis + ExtCircularArc.ArcLength2D(cirArc)
 
                                                 scrLis.Add("C")
                                                 scrLis.Add(clkStr.Substring(0, 1))
@@ -565,6 +564,12 @@ Module ParCmdUtils
 
                                 Call DrawClear(ActEdt)
 
+                                Using undTra As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                                    Dim undCrv As Curve = ParObj(ParObj.Count - 1).GetObject(OpenMode.ForWrite)
+                                    totDis = totDis - undCrv.GetDistanceAtParameter(undCrv.EndParam)
+                                    undCrv.Erase()
+                                    undTra.Commit()
+                                End Using
                                 ParObj.RemoveAt(ParObj.Count - 1)
                                 Dim fldCnt As Integer = ParNum(ParNum.Count - 1)
                                 ' Each segment adds a fixed number of script fields: two for a
@@ -811,6 +816,10 @@ Module ParCmdUtils
                                         ' parcel name is the group name after its first five
                                         ' characters.
                                         parDat = Parcels.GetData(strLis(0).Substring(5), False)
+                                    Else
+                                        Call EchoString(ActEdt, "DS> Selection Error !", True)
+                                        Call Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("OSMODE", ordNum)
+                                        Continue Do
                                     End If
 
                                     ' Making the outline clockwise keeps every span's offset on
@@ -908,6 +917,7 @@ Module ParCmdUtils
 
                                         'Sid->Bak
                                         Dim pntBIN As Point3d
+                                        intCol.Clear()
                                         sidOne.IntersectWith(bakCrv, Intersect.ExtendBoth, intCol, IntPtr.Zero, IntPtr.Zero)
                                         If intCol.Count > 0 Then
                                             pntBIN = SupExtPoint3d.ClosestTo(SupExtPntCollection.ToList3D(intCol), sidOne.EndPoint, 0.0)
@@ -915,6 +925,7 @@ Module ParCmdUtils
 
                                         'Bak->Sid
                                         Dim pntSOU As Point3d
+                                        intCol.Clear()
                                         bakCrv.IntersectWith(sidTwo, Intersect.ExtendBoth, intCol, IntPtr.Zero, IntPtr.Zero)
                                         If intCol.Count > 0 Then
                                             pntSOU = SupExtPoint3d.ClosestTo(SupExtPntCollection.ToList3D(intCol), bakCrv.EndPoint, 0.0)
@@ -922,6 +933,7 @@ Module ParCmdUtils
 
                                         'Sid->Frt
                                         Dim pntFOU As Point3d
+                                        intCol.Clear()
                                         sidTwo.IntersectWith(frtCrv, Intersect.ExtendBoth, intCol, IntPtr.Zero, IntPtr.Zero)
                                         If intCol.Count > 0 Then
                                             pntFOU = SupExtPoint3d.ClosestTo(SupExtPntCollection.ToList3D(intCol), sidTwo.EndPoint, 0.0)

@@ -164,6 +164,18 @@ Public Class ParcelJobsTests
         File.Delete(Scr)
     End Sub
 
+    <Fact>
+    Public Sub ParDedInpCountsACurveOnceAndUndoTakesTheLastSegmentAway()
+        NewDrawing()
+        MapDefault.GenUseAzi = False
+        ' East 100, a left curve of delta 90 and tangent 50 (radius 50), north 30 undone.
+        Dim Out As String = Behind(Sub() CivJob("ParCmdUtils", "DeedEntry"), "LOT8", "0,0", "190.0000", "100", "Curve", "Left", "DT", "90", "50", "100.0000", "30", "Undo", "End")
+        Assert.Contains("TotDis: 178.5398", Out)
+        Assert.Single(CivEntities().OfType(Of Line)())
+        CivNear(50, CivEntities().OfType(Of Arc)().Single().Radius)
+        File.Delete(CStr(Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("DWGPREFIX")) & "LOT8.scr")
+    End Sub
+
 End Class
 
 ''' <summary>The rules the parcel jobs rest on: area and perimeter with arcs, outlines built from pieces.</summary>
