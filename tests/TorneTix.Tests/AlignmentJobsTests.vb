@@ -223,7 +223,7 @@ Public Class AlignmentJobsTests
         Dim Ali As String = EastLine()
         Behind(Sub() CivJob("AliCmdUtils", "LabelStaOfs"), Ali, "50,-5", "")
         Dim Blk As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
-        Assert.Equal({"STATION=10+50.00", "OFFSET=" & (5.0).ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Lunits, False))}, CivAttributes(Blk))
+        Assert.Equal({"STATION=10+50.00", "OFFSET=" & (5.0).ToString(DotNetSupp.GenFormat.FormatStr(SupExtDatabase.ActDbs.Luprec, False))}, CivAttributes(Blk))
         Assert.Contains("SO1", CivXdata(Blk, "DSMW_UPDATE"))
     End Sub
 
@@ -347,6 +347,26 @@ Public Class AlignmentJobsTests
     End Sub
 
     <Fact>
+    Public Sub AliBlkPlcPlacesTheRowsThatHaveAStationAndOffset()
+        EastLine()
+        CivTrans(Function()
+                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
+                     Tbl.Add(Def)
+                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                     Return 0
+                 End Function)
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AliBlkPlace),
+                   Sub(f)
+                       Find(Of DataGridView)(f, "WrkGrd").Rows.Add("TREE", 1050.0, "", "1.0", "0.0", "TREES", "")
+                       Find(Of DataGridView)(f, "WrkGrd").Rows.Add("TREE", 1100.0, 3.0, "1.0", "0.0", "TREES", "")
+                       Find(Of Button)(f, "Accept").PerformClick()
+                   End Sub)
+        Dim Blk As BlockReference = CivEntities().OfType(Of BlockReference)().Single()
+        CivNear(100, Blk.Position.X) : CivNear(-3, Blk.Position.Y)
+    End Sub
+
+    <Fact>
     Public Sub AliPntAddPlacesPointsAtStationsAlongAnOffset()
         PointDrawing.NewWithPoints()
         CivAlign("CL", 1000, 0, 0, 200, 0)
@@ -466,11 +486,11 @@ Public Class DrawingProjectJobsTests
 
     ' A drawing with alignment CL (stations 1000 to 1200) and parcel LOT1 (100 x 60), written
     ' to LandXML by the DwgXmlExp dialog; the file.
-    Private Function Export() As String
+    Private Function Export(Optional Des As String = "Corner lot") As String
         NewDrawing()
         CivAlign("CL", 1000, 0, 0, 200, 0)
         Dim Outline As String = CivPline(True, 0, 10, 100, 10, 100, 70, 0, 70)
-        CivTrans(Function() Parcels.AddPolyline("LOT1", CivByHandle(Outline).ObjectId, "Corner lot"))
+        CivTrans(Function() Parcels.AddPolyline("LOT1", CivByHandle(Outline).ObjectId, Des))
         Dim Fil As String = Path.Combine(CivFolder(), "site.xml")
         File.Delete(Fil)
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AppXmlExport),
@@ -492,6 +512,13 @@ Public Class DrawingProjectJobsTests
         Dim Par As System.Xml.XmlElement = Xml.GetElementsByTagName("Parcel")(0)
         Assert.Equal("LOT1", Par.GetAttribute("name"))
         Assert.Equal("6000", Par.GetAttribute("area"))
+    End Sub
+
+    <Fact>
+    Public Sub DwgXmlExpKeepsAnAmpersandInADescription()
+        Dim Xml As New System.Xml.XmlDocument()
+        Xml.Load(Export("Smith & Sons"))
+        Assert.Equal("Smith & Sons", CType(Xml.GetElementsByTagName("Parcel")(0), System.Xml.XmlElement).GetAttribute("desc"))
     End Sub
 
     <Fact>

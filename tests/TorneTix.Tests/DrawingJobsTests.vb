@@ -45,6 +45,17 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub PolylineMidwayPairsEverySampleOfTwoLinesOfDifferentLengths()
+        NewDrawing()
+        Pline(False, 0, 0, 100, 0)
+        Pline(False, 0, 10, 90, 10)
+        Behind(Job("DrwCmdUtils.PolylineMidway"), "all", "Sampling", "100")
+        Dim Mid As Point3d() = Rounded(OfType(Of Polyline)().Last())
+        Assert.Equal(101, Mid.Length)
+        Assert.Equal(New Point3d(95, 5, 0), Mid.Last())
+    End Sub
+
+    <Fact>
     Public Sub CurveComplementDrawsTheRestOfTheCircle()
         NewDrawing()
         Dim H As String = Add(New Arc(New Point3d(5, 5, 0), 10, 0, Math.PI / 2))
@@ -182,6 +193,16 @@ Public Class DrawingJobsTests
         Assert.Equal(10, Lines.Count)
         Assert.Equal(9, Lines.Where(Function(l) Math.Abs(l.Length - 19) < 0.000001).Count())
         Assert.Contains(Lines, Function(l) Math.Abs(l.Length - 90) < 0.000001)
+    End Sub
+
+    <Fact>
+    Public Sub ParkingStoresTheAreaOfTheRowAsEdgeTimesStallLength()
+        NewDrawing()
+        Behind(Job("DrwParkMod.Parking"), "Single", "10,0", "100,0")
+        Dim Xd As String = String.Join("|", OfType(Of BlockReference)().Single().XData.AsArray().Select(Function(t) Convert.ToString(t.Value)))
+        ' A 90 long edge with 9 wide, 19 long stalls at 90 degrees: 10 stalls on 1710.
+        Assert.Contains("Stalls" & ChrW(166) & "10|", Xd)
+        Assert.Contains("Area" & ChrW(166) & "1710.000", Xd)
     End Sub
 
     <Fact>

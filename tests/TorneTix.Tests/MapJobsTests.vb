@@ -155,6 +155,24 @@ Public Class MapJobsTests
 
 
     <Fact>
+    Public Sub MapFilImpDrawsTheOuterRingOfAKmlPolygonWithAHole()
+        PrjKit.Drawing("")
+        Dim KmlFil As String = PrjKit.TempPath("lot.kml")
+        File.WriteAllText(KmlFil, "<kml xmlns=""http://www.opengis.net/kml/2.2""><Placemark><Polygon>" &
+            "<outerBoundaryIs><LinearRing><coordinates>0,0,0 100,0,0 100,100,0 0,100,0 0,0,0</coordinates></LinearRing></outerBoundaryIs>" &
+            "<innerBoundaryIs><LinearRing><coordinates>40,40,0 60,40,0 60,60,0 40,60,0 40,40,0</coordinates></LinearRing></innerBoundaryIs>" &
+            "</Polygon></Placemark></kml>")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapImport),
+            Sub(f)
+                Find(Of DataGridView)(f, "PrcGrd").Rows.Add("lot.kml", "LOT", "", Path.GetDirectoryName(KmlFil) & Path.DirectorySeparatorChar)
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Pln As Polyline = PrjKit.Entities().OfType(Of Polyline)().Single()
+        Assert.True(Pln.Closed)
+        Assert.Contains(New Point3d(100, 100, 0), SupExtEntity.Points(Pln, 0.0))
+    End Sub
+
+    <Fact>
     Public Sub MapShpManImportsTheShapefilesOfAFolderWithTheirData()
         PrjKit.Drawing("")
         Dim Dir As String = Path.Combine(PrjKit.Folder, "shpman")
@@ -179,6 +197,30 @@ Public Class MapJobsTests
             Assert.Equal("P-1", EntityData.GetDataDict(Pln.ObjectId, Tbl)("NAME"))
             Trn.Commit()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub MapShpManGivesImportedPointsTheDescriptionOfTheirField()
+        PrjKit.Drawing("")
+        Dim Dir As String = Path.Combine(PrjKit.Folder, "shpdesc")
+        Directory.CreateDirectory(Dir)
+        Using Shp As New ShapeFile()
+            Shp.Create(Path.Combine(Dir, "wells.shp"), ShapeType.PointZ)
+            Shp.AddField("DESC", "C", 8)
+            Shp.WritePoint(New Point3d(5, 6, 7))
+            Shp.WriteData(New Dictionary(Of String, String) From {{"DESC", "WELL"}})
+        End Using
+        ShownDialog(Sub() Application.ShowModalDialog(New MapShapeMan),
+            Sub(f)
+                Find(Of TextBox)(f, "ImpFol").Text = Dir & Path.DirectorySeparatorChar
+                PrjKit.ClickTool(f, "ImpFil")
+                Find(Of DataGridView)(f, "ImpGrd").Rows(0).Cells("PrpCol").Value = "Description:[DESC]"
+                PrjKit.ClickTool(f, "ImpPrc")
+                f.Close()
+            End Sub)
+        Dim Pnt As SurveyPoint = Nothing
+        PointDrawing.PtTrans(Sub() Pnt = Points.GetAll().Single())
+        Assert.Equal("WELL", Pnt.RawDescription)
     End Sub
 
     ' ---- image, storm-water jobs ----
@@ -239,6 +281,22 @@ Public Class MapJobsTests
         Assert.Contains("[SUBCATCHMENTS]", Txt)
         Assert.Matches("(?m)^" & Hnd.ToUpper() & "\s.*\t2\.471", Txt)
         Assert.Matches("(?m)^" & Hnd.ToUpper() & "\s+\t100\.000\s+\t100\.000", Txt)
+    End Sub
+
+    <Fact>
+    Public Sub EpaSwmMakWritesOutlinesThatShareANameOnce()
+        PrjKit.Drawing("UTM84-15N")
+        For Each X As Double In {0, 200}
+            Dim Pln As Polyline = PrjKit.Pline(True, X, 0, X + 100, 0, X + 100, 100, X, 100)
+            PrjKit.Add(Pln)
+            Using Trn As Transaction = Pln.Database.TransactionManager.StartTransaction()
+                EntityData.SetDataDict(Pln.ObjectId, EntityData.DataTableKey("DSMW_XDATA"), New Dictionary(Of String, String) From {{"Name", "S1"}, {"%Imperv", "40"}})
+                Trn.Commit()
+            End Using
+        Next
+        Dim InpFil As String = PrjKit.TempPath("named.inp")
+        ShownDialog(PrjKit.Job("EpaSwmmCmdUtils.MakeInput"), Sub(f) PrjKit.AnswerFile(f, InpFil), {"all"})
+        Assert.Single(System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(InpFil), "(?m)^S1\s.*\t2\.471\s*\t40\s"))
     End Sub
 
 
@@ -305,6 +363,32 @@ Public Class MapJobsTests
         Assert.Equal(2, Dat.Rows.Count)
         Assert.Equal("CLAY", CStr(Dat.Rows(1)("Strata")))
         Assert.Equal("6.5", CStr(Dat.Rows(1)("Depth")))
+    End Sub
+
+    <Fact>
+    Public Sub GeoBorImpReadsAnAgsFileThatHasNoAbbreviationGroup()
+        PrjKit.Drawing("")
+        Dim AgsFil As String = PrjKit.TempPath("site.ags")
+        File.WriteAllLines(AgsFil, {"""**HOLE""", """*HOLE_ID"",""*HOLE_NATE"",""*HOLE_NATN"",""*HOLE_GL""", """BH1"",""2000"",""1000"",""50""", "",
+                                    """**GEOL""", """*HOLE_ID"",""*GEOL_TOP"",""*GEOL_BASE"",""*GEOL_DESC"",""*GEOL_LEG"",""*GEOL_GEOL""",
+                                    """BH1"",""0"",""2.5"",""Brown topsoil"",""TS"",""TOPSOIL""", """BH1"",""2.5"",""6.5"",""Stiff clay"",""CL"",""CLAY"""}, System.Text.Encoding.Default)
+        ShownDialog(Sub() Application.ShowModalDialog(New GeoBoreImport),
+            Sub(f)
+                Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                Tab.SelectedTab = Tab.TabPages("ImpAgs")
+                Find(Of TextBox)(f, "AgsDbs").Text = AgsFil
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        ' The ABBR group is optional: each layer takes its description from GEOL_GEOL.
+        Dim Bor As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Assert.Equal(New Point3d(2000, 1000, 50), Bor.Position)
+        Dim Sup As Type = GetType(Project).Assembly.GetType("TorneTix.GeoBoreSupport")
+        Dim Dat As System.Data.DataTable = Nothing
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dat = CType(Sup.GetMethod("GetBoreData").Invoke(Nothing, {Bor.ObjectId}), System.Data.DataTable)
+            Trn.Commit()
+        End Using
+        Assert.Equal({"TS 2.5 TOPSOIL", "CL 6.5 CLAY"}, Dat.Rows.Cast(Of System.Data.DataRow).Select(Function(r) r("Code") & " " & r("Depth") & " " & r("Description")))
     End Sub
 
 
