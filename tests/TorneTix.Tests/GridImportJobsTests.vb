@@ -26,6 +26,15 @@ Public Class GridImportJobsTests
                 Next
             Next
         End Using
+        Dim Pts As List(Of Double()) = ConvertToCsv(Src, Tar)
+        Assert.Equal(6, Pts.Count)
+        Assert.Equal({105.0, 205.0}, Pts(0).Take(2))
+        Assert.Equal({125.0, 215.0}, Pts(5).Take(2))
+        Assert.All(Pts, Sub(p) Assert.Equal(SdPlane(p(0), p(1)), p(2), 4))
+    End Sub
+
+    ' Converts Src to the CSV file Tar on SurConvert's single-file tab and reads its points back.
+    Private Function ConvertToCsv(Src As String, Tar As String) As List(Of Double())
         SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
                 Sub(f)
                     Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
@@ -35,12 +44,8 @@ Public Class GridImportJobsTests
                     Find(Of TextBox)(f, "TarFil").Text = Tar
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub)
-        Dim Pts As List(Of Double()) = File.ReadAllLines(Tar).Select(Function(l) l.Split(","c).Select(Function(s) Double.Parse(s, Globalization.CultureInfo.InvariantCulture)).ToArray()).ToList()
-        Assert.Equal(6, Pts.Count)
-        Assert.Equal({105.0, 205.0}, Pts(0).Take(2))
-        Assert.Equal({125.0, 215.0}, Pts(5).Take(2))
-        Assert.All(Pts, Sub(p) Assert.Equal(SdPlane(p(0), p(1)), p(2), 4))
-    End Sub
+        Return File.ReadAllLines(Tar).Select(Function(l) l.Split(","c).Select(Function(s) Double.Parse(s, Globalization.CultureInfo.InvariantCulture)).ToArray()).ToList()
+    End Function
 
     <Fact>
     Public Sub SurFilCvtReadsTheElevationsOfADtedFile()
@@ -63,16 +68,7 @@ Public Class GridImportJobsTests
                 Bw.Write(New Byte(3) {})
             Next
         End Using
-        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
-                Sub(f)
-                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
-                    Tab.SelectedTab = Tab.TabPages("CnvSng")
-                    Find(Of RadioButton)(f, "TarCsv").Checked = True
-                    Find(Of TextBox)(f, "SrcFil").Text = Src
-                    Find(Of TextBox)(f, "TarFil").Text = Tar
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub)
-        Dim Pts As List(Of Double()) = File.ReadAllLines(Tar).Select(Function(l) l.Split(","c).Select(Function(s) Double.Parse(s, Globalization.CultureInfo.InvariantCulture)).ToArray()).ToList()
+        Dim Pts As List(Of Double()) = ConvertToCsv(Src, Tar)
         Assert.Equal({100.0, 101.0, 110.0, 111.0, 120.0, 121.0}, Pts.Select(Function(p) p(2)).OrderBy(Function(z) z))
         Assert.Equal(2 / 120.0, Pts.Max(Function(p) p(0)) - Pts.Min(Function(p) p(0)), 6)
     End Sub
