@@ -34,7 +34,8 @@ Public Class MapSetForm
     ''' then rebuilds and writes both tables before closing.
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
-        If Not AutNumOk() Then
+        Dim NewAut As Dictionary(Of String, Points.PointFormat) = AutFormats()
+        If NewAut Is Nothing Then
             MsgBox("Scale and rotation must be numbers", MsgBoxStyle.Exclamation, Me.Text)
             Exit Sub
         End If
@@ -110,9 +111,6 @@ Public Class MapSetForm
         Dim desKey As String
         Dim desVal As String
         Dim i As Integer
-        Dim autKey As String
-        Dim j As Integer
-        Dim autVal = New Points.PointFormat
         'full descriptions
         If DrtGrd.RowCount > 1 Then
             Points.DesDic.Clear()
@@ -130,24 +128,8 @@ Public Class MapSetForm
         'auto formats
         If AutGrd.RowCount > 1 Then
             Points.AutDic.Clear()
-            For j = 0 To AutGrd.RowCount - 2
-                autKey = System.Convert.ToString(AutGrd("AutFnd", j).Value).Trim
-                ' Duplicate match keys keep the first row's format; later rows with the same
-                ' trimmed key are ignored.
-                If Not Points.AutDic.ContainsKey(autKey) Then
-                    autVal = New Points.PointFormat
-                    autVal.VisSta = System.Convert.ToString(AutGrd("AutVis", j).Value).Trim
-                    autVal.InsLay = System.Convert.ToString(AutGrd("AutIns", j).Value).Trim
-                    autVal.InsCol = System.Convert.ToString(AutGrd("AutCol", j).Value).Trim
-                    autVal.PntLay = System.Convert.ToString(AutGrd("AutPnt", j).Value).Trim
-                    autVal.ElvLay = System.Convert.ToString(AutGrd("AutElv", j).Value).Trim
-                    autVal.DesLay = System.Convert.ToString(AutGrd("AutDes", j).Value).Trim
-                    ' CDbl parses with the current culture. Text that is not a number was
-                    ' rejected at the start of Accept, before anything was written.
-                    autVal.SclFac = CDbl(System.Convert.ToString(AutGrd("AutScl", j).Value).Trim)
-                    autVal.RotAng = CDbl(System.Convert.ToString(AutGrd("AutRot", j).Value).Trim)
-                    Points.AutDic.Add(autKey, autVal)
-                End If
+            For Each AutEly As KeyValuePair(Of String, Points.PointFormat) In NewAut
+                Points.AutDic.Add(AutEly.Key, AutEly.Value)
             Next
             Points.AutoFormatWrite(Points.AutDic, MapDefault.GenDatFol + "\default.aft")
         End If
@@ -160,26 +142,36 @@ Public Class MapSetForm
     End Sub
 
     ''' <summary>
-    ''' True when every scale and rotation cell that Accept or export would read converts with CDbl.
+    ''' The auto formats of the grid's rows, as Accept and export write them. Nothing when a scale or
+    ''' rotation is not a number, so that neither writes anything.
     ''' </summary>
-    Private Function AutNumOk() As Boolean
-        Dim numKey As New List(Of String)
-        Dim numVal As Double
-        For k As Integer = 0 To AutGrd.RowCount - 2
-            Dim numFnd As String = System.Convert.ToString(AutGrd("AutFnd", k).Value).Trim
-            If Not numKey.Contains(numFnd) Then
-                numKey.Add(numFnd)
+    Private Function AutFormats() As Dictionary(Of String, Points.PointFormat)
+        Dim AutDic As New Dictionary(Of String, Points.PointFormat)
+        For i As Integer = 0 To AutGrd.RowCount - 2
+            Dim autKey As String = System.Convert.ToString(AutGrd("AutFnd", i).Value).Trim
+            ' Duplicate match keys keep the first row's format; later rows with the same
+            ' trimmed key are ignored.
+            If Not AutDic.ContainsKey(autKey) Then
+                Dim autVal As New Points.PointFormat
+                autVal.VisSta = System.Convert.ToString(AutGrd("AutVis", i).Value).Trim
+                autVal.InsLay = System.Convert.ToString(AutGrd("AutIns", i).Value).Trim
+                autVal.InsCol = System.Convert.ToString(AutGrd("AutCol", i).Value).Trim
+                autVal.PntLay = System.Convert.ToString(AutGrd("AutPnt", i).Value).Trim
+                autVal.ElvLay = System.Convert.ToString(AutGrd("AutElv", i).Value).Trim
+                autVal.DesLay = System.Convert.ToString(AutGrd("AutDes", i).Value).Trim
+                ' CDbl parses with the current culture.
                 Try
-                    numVal = CDbl(System.Convert.ToString(AutGrd("AutScl", k).Value).Trim)
-                    numVal = CDbl(System.Convert.ToString(AutGrd("AutRot", k).Value).Trim)
+                    autVal.SclFac = CDbl(System.Convert.ToString(AutGrd("AutScl", i).Value).Trim)
+                    autVal.RotAng = CDbl(System.Convert.ToString(AutGrd("AutRot", i).Value).Trim)
                 Catch ex As InvalidCastException
-                    Return False
+                    Return Nothing
                 Catch ex As OverflowException
-                    Return False
+                    Return Nothing
                 End Try
+                AutDic.Add(autKey, autVal)
             End If
         Next
-        Return True
+        Return AutDic
     End Function
 
     Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
@@ -343,33 +335,13 @@ Public Class MapSetForm
                 DiaReg.Title = "Export File"
                 If DiaReg.ShowDialog = Windows.Forms.DialogResult.OK Then
                     'write new autoformat file
-                    If Not AutNumOk() Then
+                    ' Exported rows are built the same way as in Accept, but into a separate
+                    ' dictionary, so Points.AutDic and the default file are untouched.
+                    Dim AutDic As Dictionary(Of String, Points.PointFormat) = AutFormats()
+                    If AutDic Is Nothing Then
                         MsgBox("Scale and rotation must be numbers", MsgBoxStyle.Exclamation, Me.Text)
                         Exit Sub
                     End If
-                    Dim AutDic As New Dictionary(Of String, Points.PointFormat)
-                    Dim autKey As String
-                    Dim i As Integer
-                    Dim autVal = New Points.PointFormat
-                    ' Exported rows are built the same way as in Accept, but into a separate
-                    ' dictionary, so Points.AutDic and the default file are untouched.
-                    For i = 0 To AutGrd.RowCount - 2
-                        autKey = System.Convert.ToString(AutGrd("AutFnd", i).Value).Trim
-                        If Not AutDic.ContainsKey(autKey) Then
-                            autVal = New Points.PointFormat
-                            autVal.VisSta = System.Convert.ToString(AutGrd("AutVis", i).Value).Trim
-                            autVal.InsLay = System.Convert.ToString(AutGrd("AutIns", i).Value).Trim
-                            autVal.InsCol = System.Convert.ToString(AutGrd("AutCol", i).Value).Trim
-                            autVal.PntLay = System.Convert.ToString(AutGrd("AutPnt", i).Value).Trim
-                            autVal.ElvLay = System.Convert.ToString(AutGrd("AutElv", i).Value).Trim
-                            autVal.DesLay = System.Convert.ToString(AutGrd("AutDes", i).Value).Trim
-                            ' Non-numeric scale or rotation text was rejected above, before the
-                            ' file is written.
-                            autVal.SclFac = CDbl(System.Convert.ToString(AutGrd("AutScl", i).Value).Trim)
-                            autVal.RotAng = CDbl(System.Convert.ToString(AutGrd("AutRot", i).Value).Trim)
-                            AutDic.Add(autKey, autVal)
-                        End If
-                    Next
                     Points.AutoFormatWrite(AutDic, DiaReg.FileName)
                 End If
             End Using
