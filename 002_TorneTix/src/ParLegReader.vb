@@ -214,6 +214,7 @@ Partial Public Class ParLegReader
                 ' each time instead of piling up.
                 Me.Text = DiaCap & " [" & fleFil & "]"
                 PrcTxt.PerformClick()
+                WrkGrd.ResumeLayout()
             End If
         End With
 
@@ -520,9 +521,6 @@ Partial Public Class ParLegReader
                                                  intOfs + wrdLst(frgRad.Item2).WrdEnd, Color.Black)
                                 End If
 
-                                ' Needs strBrg to be at least seven characters, a letter plus
-                                ' DDMMSS; shorter bearing text makes Substring throw.
-                                Dim dblCbr As Double = Brg2Az(strBrg.Substring(1, 2) & "." & strBrg.Substring(3, 4))
                                 ' Chord and radius give the bulge for this course.
                                 Dim extCur As New ExtCurveX("CR", ToDouble(strCur), dblRad)
                                 strBul = extCur.BulFac.ToString
@@ -591,8 +589,10 @@ Partial Public Class ParLegReader
 
                                                 strBul = CStr(IIf(frgRgt.Item1 > 0, Inverted(dblHsc).ToString, dblHsc.ToString))
 
-                                                SetBackColor(DesTxt, intOfs + wrdLst(frgCur.Item1).WrdBeg, _
-                                                             intOfs + wrdLst(frgCur.Item2).WrdEnd, ClrFnd)
+                                                If frgCur.Item1 > -1 AndAlso frgCur.Item2 > -1 Then
+                                                    SetBackColor(DesTxt, intOfs + wrdLst(frgCur.Item1).WrdBeg, _
+                                                                 intOfs + wrdLst(frgCur.Item2).WrdEnd, ClrFnd)
+                                                End If
 
                                                 SetBackColor(DesTxt, intOfs + wrdLst(frgRad.Item1).WrdBeg, _
                                                              intOfs + wrdLst(frgRad.Item2).WrdEnd, ClrFnd)
@@ -601,8 +601,10 @@ Partial Public Class ParLegReader
                                                              intOfs + wrdLst(frgDis.Item2).WrdEnd, ClrFnd)
 
                                                 If FrmDrk = True Then
-                                                    SetForeColor(DesTxt, intOfs + wrdLst(frgCur.Item1).WrdBeg, _
-                                                                 intOfs + wrdLst(frgCur.Item2).WrdEnd, Color.Black)
+                                                    If frgCur.Item1 > -1 AndAlso frgCur.Item2 > -1 Then
+                                                        SetForeColor(DesTxt, intOfs + wrdLst(frgCur.Item1).WrdBeg, _
+                                                                     intOfs + wrdLst(frgCur.Item2).WrdEnd, Color.Black)
+                                                    End If
 
                                                     SetForeColor(DesTxt, intOfs + wrdLst(frgRad.Item1).WrdBeg, _
                                                                  intOfs + wrdLst(frgRad.Item2).WrdEnd, Color.Black)
@@ -909,11 +911,11 @@ Partial Public Class ParLegReader
             ParTxt = ParTxt.Replace("; ", ";" & vbCrLf)
             ParTxt = ParTxt.Replace("%%d", "°")
             ParTxt = ParTxt.Replace("º", "°")
-            ParTxt = ParTxt.Replace("DEG ", "DEGREES")
+            ParTxt = ParTxt.Replace("DEG ", "DEGREES ")
             ParTxt = ParTxt.Replace("DEG.", "DEGREES")
-            ParTxt = ParTxt.Replace("MIN ", "MINUTES")
+            ParTxt = ParTxt.Replace("MIN ", "MINUTES ")
             ParTxt = ParTxt.Replace("MIN.", "MINUTES")
-            ParTxt = ParTxt.Replace("SEC ", "SECONDS")
+            ParTxt = ParTxt.Replace("SEC ", "SECONDS ")
             ParTxt = ParTxt.Replace("SEC.", "SECONDS")
 
             For I As Integer = 0 To 9
@@ -958,6 +960,13 @@ Partial Public Class ParLegReader
         Else
             ParTxt = ParTxt.Replace("COURSE:", "")
             ParTxt = ParTxt.Replace(vbTab, " ")
+
+            ' Splits a direction letter from digits it touches, e.g. "N45" becomes "N 45", so the
+            ' displayed text matches the word offsets used for colouring.
+            For I As Integer = 0 To 9
+                ParTxt = ParTxt.Replace("N" & I.ToString, "N " & I.ToString)
+                ParTxt = ParTxt.Replace("S" & I.ToString, "S " & I.ToString)
+            Next
 
             Dim strChr As String = ""
 

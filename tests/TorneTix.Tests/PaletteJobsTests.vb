@@ -392,6 +392,20 @@ Public Class PaletteJobsTests
         Assert.True(Ink > 0, "POB cell ink: " & Ink)
     End Sub
 
+    <Fact>
+    Public Sub ParRedTxtReadsABearingInWordsAndACurveByItsChordBearing()
+        NewDrawing()
+        Dim Rows As String() = Nothing
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New ParLegReader),
+                   Sub(f)
+                       Find(Of RichTextBox)(f, "DesRaw").Text = "THENCE N 45 DEG 30 MIN 15 SEC E 100.00 FEET TO A POINT; " &
+                           "THENCE ALONG A CURVE TO THE RIGHT HAVING A RADIUS OF 100.00 FEET AND A CHORD BEARING OF N 45 E 70.71 FEET TO A POINT"
+                       PtPart(Of ToolStripButton)(f, "PrcTxt").PerformClick()
+                       Rows = Find(Of DataGridView)(f, "WrkGrd").Rows.Cast(Of DataGridViewRow)().Skip(1).Select(Function(r) CStr(r.Cells(0).Value) & "|" & CStr(r.Cells(1).Value)).ToArray()
+                   End Sub)
+        Assert.Equal({"N453015E|100", "N45E|70.71"}, Rows)
+    End Sub
+
     ' A LandXML pipe network: MH1 (rim 100, sump 94) drains through P1 (0.5, PVC) to MH2, and MH2
     ' through P2 to MH3.
     Private Shared Function PipeXml() As String
