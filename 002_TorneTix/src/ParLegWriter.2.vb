@@ -79,6 +79,7 @@ Partial Public Class ParLegWriter
         Call GenRegistry.RegPutValue("MapWorks", ObjKey, "TolVal", TolVal.Value)
         Call GenRegistry.RegPutValue("MapWorks", ObjKey, "FntNam", FntNam.Text)
         Call GenRegistry.RegPutValue("MapWorks", ObjKey, "FntSiz", FntSiz.Text)
+        Call GenRegistry.RegPutValue("MapWorks", ObjKey, "ParMul", ParMul.Checked)
         ' The boundary and reference polylines are disposed when the form closes.
         If RefPln IsNot Nothing Then RefPln.Dispose()
         If BndPln IsNot Nothing Then BndPln.Dispose()
