@@ -160,7 +160,7 @@ Partial Public Class ParLegWriter
             ElseIf VarDic("DesSrc") = 1 Then
                 Pas = tmpPnt.RawDescription.Length
             End If
-            If tmpPnt.FullDescription.Length > 0 Then
+            If Pas > 0 Then
                 PntDes.LocNor = tmpPnt.Northing
                 PntDes.LocEas = tmpPnt.Easting
                 If VarDic("DesSrc") = 0 Then
@@ -356,7 +356,7 @@ Partial Public Class ParLegWriter
             Try
                 ' Keeps the style of the current selection so a font change does not drop bold or
                 ' italic.
-                RtfBox.Font = New Font(FntNam.Text, GenStrings.ToSingle(FntSiz.Text), RtfBox.SelectionFont.Style)
+                RtfBox.Font = New Font(FntNam.Text, GenStrings.ToSingle(FntSiz.Text), If(RtfBox.SelectionFont IsNot Nothing, RtfBox.SelectionFont.Style, RtfBox.Font.Style))
             Catch ex As ArgumentException
                 MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Finally
@@ -388,6 +388,7 @@ Partial Public Class ParLegWriter
     Private Sub RtbChangeStyle(ByVal fs As FontStyle)
         ' Xor toggles only the requested style bit. For example, Bold|Italic Xor Bold leaves
         ' Italic.
+        If RtfBox.SelectionFont Is Nothing Then Return
         RtfBox.SelectionFont = New Font(RtfBox.SelectionFont.Name, RtfBox.SelectionFont.Size, RtfBox.SelectionFont.Style Xor fs)
     End Sub
 
@@ -450,7 +451,7 @@ Partial Public Class ParLegWriter
         Dim SleOpenFileDialog As OpenFileDialog
         Dim ImgFmn As DataFormats.Format
         Dim ImgFln As String
-        Dim ImgObj As Image
+        Dim ImgObj As Image = Nothing
         SleOpenFileDialog = New OpenFileDialog()
         SleOpenFileDialog.Filter = "All Supported Images|*.jpg;*.bmp;*.emf;*.gif;*.png;*.tif|" & "Joint Photographic Experts Group (*.jpg)|*.jpg|" & "CompuServe Gif (*.gif)|*.gif|" & "Portable Network Graphics (*.png)|*.png|" & "Tagged Image File (*.tif)|*.tif|" & "Enhanced Metafile (*.emf)|*.emf|" & "ZSoft PaintBrush (*.pcx)|*.pcx|" & "Windows Bitmap (*.bmp)|*.bmp"
         SleOpenFileDialog.Title = "Insert Image File"
@@ -461,13 +462,15 @@ Partial Public Class ParLegWriter
                     ImgObj = Image.FromFile(ImgFln)
                     ' RichTextBox has no direct image insert, so the image goes through the
                     ' clipboard as a bitmap. Whatever was on the clipboard before is replaced.
-                    Clipboard.SetDataObject(ImgObj)
+                    Clipboard.SetDataObject(ImgObj, True)
                     ImgFmn = DataFormats.GetFormat(DataFormats.Bitmap)
                     If RtfBox.CanPaste(ImgFmn) Then
                         RtfBox.Paste(ImgFmn)
                     End If
                 Catch ex As Exception
                     MessageBox.Show("Unable to insert image format selected.", Me.Text, MessageBoxButtons.OK)
+                Finally
+                    If ImgObj IsNot Nothing Then ImgObj.Dispose()
                 End Try
             End If
         End If
