@@ -214,9 +214,9 @@ Partial Public Class ParLegWriter
         End If
 
         If lngHundreds > 0 Then
-            ' Below 99, with no higher group, there is no hundreds word for "and" to follow, so
+            ' Below 100, with no higher group, there is no hundreds word for "and" to follow, so
             ' the flag is dropped.
-            If CDbl(strNumber) < 99 And strHunBillions = "" Then booAND = False
+            If CDbl(strNumber) < 100 And strHunBillions = "" Then booAND = False
             strReturn = strReturn & HundredsTensUnits(CInt(lngHundreds), booAND)
         End If
 
@@ -287,7 +287,7 @@ NumberAsTextExit:
             TestValue = TestValue - (TensHuns * 100)
         End If
 
-        If UseAnd Then HundredsTensUnits = HundredsTensUnits & "and "
+        If UseAnd AndAlso TestValue > 0 Then HundredsTensUnits = HundredsTensUnits & "and "
 
         ' 1 to 20 have their own entries. Above that, the tens word sits at index tens + 18, so 47
         ' reads index 22, "Forty", then "Seven".
