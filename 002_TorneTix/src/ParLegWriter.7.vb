@@ -126,7 +126,7 @@ Partial Public Class ParLegWriter
         Next
         VarDic.Clear()
         For Each KvpElm In RegDic
-            Dim ObjTyp As String = GenStrings.SplitLast(RegDic(KvpElm.Key).GetType.ToString, ":")
+            Dim ObjTyp As String = GenStrings.SplitLast(RegDic(KvpElm.Key).GetType.ToString, ".")
             Dim RegVal As String = GenRegistry.RegGetValue("MapWorks", "LegWrtCfg", KvpElm.Key, RegDic(KvpElm.Key))
             ' Every value, numbers included, has [Azimuth] rewritten to [NorAzi] and [ChordAzi] to
             ' [ChordNor]. VariablesImport does the same, and the two must stay in step.
@@ -175,7 +175,7 @@ Partial Public Class ParLegWriter
                 If VarDic.ContainsKey(ElmKey) Then
                     ' The type follows the value already in VarDic, so a file cannot change a
                     ' setting's type.
-                    Dim ObjTyp As String = GenStrings.SplitLast(VarDic(ElmKey).GetType.ToString, ":")
+                    Dim ObjTyp As String = GenStrings.SplitLast(VarDic(ElmKey).GetType.ToString, ".")
                     Select Case ObjTyp
                         Case "Boolean"
                             VarDic(ElmKey) = GenStrings.ToBoolean(ElmVal.Trim)
