@@ -145,7 +145,7 @@ Public Class ParManager
             Dim PrpFlt As SelectionFilter
             Dim PrpFltLst As New List(Of TypedValue)
             '
-            PrpFltLst.Add(New TypedValue(0, "LINE,ARC,LWPOLYLINE,INSERT"))
+            PrpFltLst.Add(New TypedValue(0, "LINE,ARC,LWPOLYLINE,INSERT,MTEXT"))
             '
             CurNam = ParGrd.Item(0, ParGrd.CurrentCell.RowIndex).Value
             EchoString(ActEdt, "DS> Select Geometry to Add to [" & CurNam & "] ...", True)
