@@ -66,6 +66,10 @@ Public Class ParShapeRead
           Dim DbfFil As String = Path.ChangeExtension(ShpFil.Text, ".dbf")                        'Set Name For Attributes
           If File.Exists(DbfFil) Then                                                             'Check If File Exists
             Dim AttFld As List(Of DataField) = DbfFields(DbfFil)                                  'Get The Fields List
+            SitLst.Items.Clear()                                                                  'Clear Previous Items
+            NamLst.Items.Clear()                                                                  'Clear Previous Items
+            DesLst.Items.Clear()                                                                  'Clear Previous Items
+            FldGrd.Rows.Clear()                                                                   'Clear Previous Rows
             For Each DtaFld As DataField In AttFld                                                'Loop The Fields
               SitLst.Items.Add(DtaFld.FldNam)                                                     'Add The Item
               NamLst.Items.Add(DtaFld.FldNam)                                                     'Add The Item
