@@ -93,7 +93,7 @@ Public Class ParShapeWrite
                                         ' FldCrs ignores case, so the ToUpper here only matches
                                         ' how the keys were added.
                                         If FldCrs.ContainsKey(CurExt.Key.ToUpper) Then
-                                            RowDat.Add(CurExt.Key, CurExt.Value)
+                                            RowDat.Add(FldCrs.Item(CurExt.Key.ToUpper), CurExt.Value)
                                         End If
                                     Next
                                 End With

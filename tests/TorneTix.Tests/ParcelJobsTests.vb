@@ -81,9 +81,14 @@ Public Class ParcelJobsTests
         Assert.Contains("320", Txt)
     End Sub
 
-    ' The parcel written to a shapefile by the ParShpWrt dialog; the file.
-    Private Function ShapeOut() As String
+    ' The parcel written to a shapefile by the ParShpWrt dialog, with its extended field ticked
+    ' when it has one; the file.
+    Private Function ShapeOut(Optional extended As Dictionary(Of String, String) = Nothing) As String
         Parcel()
+        If extended IsNot Nothing Then CivTrans(Function()
+                                                    Parcels.SetExtended("LOT1", extended)
+                                                    Return 0
+                                                End Function)
         Dim Fil As String = Path.Combine(CivFolder(), "lots.shp")
         For Each Ext As String In {".shp", ".shx", ".dbf"}
             File.Delete(Path.ChangeExtension(Fil, Ext))
@@ -91,6 +96,8 @@ Public Class ParcelJobsTests
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New ParShapeWrite),
                    Sub(f)
                        If CivAnswerFile(f, Fil) Then Return
+                       Dim Grd As DataGridView = Find(Of DataGridView)(f, "FldGrd")
+                       If extended IsNot Nothing Then Grd("FldInc", Grd.RowCount - 1).Value = True
                        Find(Of Button)(f, "ShpSel").PerformClick()
                        Find(Of Button)(f, "Accept").PerformClick()
                    End Sub)
@@ -106,6 +113,18 @@ Public Class ParcelJobsTests
             Dim Row As Dictionary(Of String, String) = Shp.ReadData(0)
             Assert.Equal("LOT1", Row.First(Function(kv) kv.Key.ToUpper() = "PARCEL").Value.Trim())
             Assert.Equal(5, Shp.ReadPoints(0)(0).Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ParShpWrtWritesAnExtendedFieldUnderItsShortenedName()
+        ' A key longer than a dBase field name is cut to ten characters for its field.
+        Dim Fil As String = ShapeOut(New Dictionary(Of String, String) From {{"SURVEYORNAME", "SMITH"}})
+        Using Shp As New ShapeFile
+            Shp.Open(Fil)
+            Dim Row As Dictionary(Of String, String) = Shp.ReadData(0)
+            Assert.Equal("LOT1", Row.First(Function(kv) kv.Key.ToUpper() = "PARCEL").Value.Trim())
+            Assert.Equal("SMITH", Row.First(Function(kv) "SURVEYORNAME".EndsWith(kv.Key.ToUpper())).Value.Trim())
         End Using
     End Sub
 
