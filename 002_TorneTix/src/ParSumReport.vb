@@ -390,7 +390,7 @@ Public Class ParSumReport
                                                 Case "D" : CurDlt = GenMath.Deg2Rad(GenConvert.Dms2DD(FldVal))
                                                 Case "L" : CurLen = GenStrings.ToDouble(FldVal)
                                                 Case "R" : CurRad = GenStrings.ToDouble(FldVal)
-                                                Case Asc(63) : CurDlt = GenMath.Deg2Rad(GenConvert.Dms2DD(FldVal))
+                                                Case Chr(63) : CurDlt = GenMath.Deg2Rad(GenConvert.Dms2DD(FldVal))
                                             End Select
                                         End If
                                     Next
