@@ -331,16 +331,19 @@ Public Module Parcels 'Manage parcel groups
 
         ' The pop before the return must stay paired with this push.
         TransPush(ActEdt)
-        Dim SubGrp As DBDictionary
-        Dim ParGpn = ParPre & ParNam
+        Try
+            Dim SubGrp As DBDictionary
+            Dim ParGpn = ParPre & ParNam
 
-        SubGrp = CType(ActDbs.GroupDictionaryId.GetObject(OpenMode.ForWrite), DBDictionary)
+            SubGrp = CType(ActDbs.GroupDictionaryId.GetObject(OpenMode.ForWrite), DBDictionary)
 
-        If SubGrp.Contains(ParGpn) Then 'Exists
-            Dim ParGrf As Group = SubGrp.Item(ParGpn).GetObject(OpenMode.ForWrite)
-            DescGet = ParGrf.Description
-        End If
-        TransPop(ActEdt)
+            If SubGrp.Contains(ParGpn) Then 'Exists
+                Dim ParGrf As Group = SubGrp.Item(ParGpn).GetObject(OpenMode.ForWrite)
+                DescGet = ParGrf.Description
+            End If
+        Finally
+            TransPop(ActEdt)
+        End Try
         Return DescGet
 
     End Function
@@ -434,7 +437,7 @@ Public Module Parcels 'Manage parcel groups
             Dim SubGrp As DBDictionary = CType(ActDbs.GroupDictionaryId.GetObject(OpenMode.ForRead), DBDictionary)
             If SubGrp.Contains(ParGpn) Then 'Exists
                 RetGrf = SubGrp.Item(ParGpn).GetObject(OpenMode.ForRead)
-                If RetGrf.XData IsNot Nothing Then
+                If RetGrf.GetXDataForApplication(DatAid) IsNot Nothing Then
 
                     Dim DatStt As Array
                     Dim DatCnt As Integer
@@ -477,7 +480,7 @@ Public Module Parcels 'Manage parcel groups
                 RetBuf.Add(New TypedValue(1001, DatAid))
                 ' Group code 1070 holds a 16-bit integer, so the count has to stay at or below
                 ' 32767.
-                RetBuf.Add(New TypedValue(1070, ParDic.Count))
+                RetBuf.Add(New TypedValue(1070, CShort(ParDic.Count)))
                 For Each KeyPar As KeyValuePair(Of String, String) In ParDic
                     Dim DatStr = KeyPar.Key & "¦" & KeyPar.Value
                     RetBuf.Add(New TypedValue(1000, DatStr))
@@ -517,6 +520,7 @@ Public Module Parcels 'Manage parcel groups
 
         ' Returned as constructed when the group is missing or has no members.
         Dim RetExt As New Extents3d
+        Dim HasExt = False
         Dim ParGrp As DBDictionary
         Dim ParGpn = ParPre & ParNam
         Dim CurTrn = ActDbs.TransactionManager.TopTransaction
@@ -527,7 +531,12 @@ Public Module Parcels 'Manage parcel groups
             Dim ObjLst = New List(Of ObjectId)(ParGrf.GetAllEntityIds) 'Parcel object ids
             For Each ObjOid As ObjectId In ObjLst
                 Dim CurEnt = CType(ObjOid.GetObject(OpenMode.ForRead), Entity)
-                RetExt.AddExtents(CurEnt.GeometricExtents)
+                If HasExt Then
+                    RetExt.AddExtents(CurEnt.GeometricExtents)
+                Else
+                    RetExt = CurEnt.GeometricExtents
+                    HasExt = True
+                End If
             Next
         End If
 
