@@ -146,11 +146,17 @@ Public Module PlcCmdUtils
                         Using Transact As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                             If DotNetSupp.GenStrings.Contains(SupExtGroup.GroupList, gNam, True) Then
                                 Dim Extents3d As New Extents3d
+                                Dim HasExt As Boolean = False
                                 Dim LayGrpObj As Group = SupExtGroup.GroupByName(gNam)
                                 Dim ObjIds As List(Of ObjectId) = New List(Of ObjectId)(LayGrpObj.GetAllEntityIds)
                                 For Each ObjId As ObjectId In ObjIds
                                     Dim LwpLyn As Polyline = ObjId.GetObject(OpenMode.ForRead)
-                                    Extents3d.AddExtents(LwpLyn.GeometricExtents)
+                                    If HasExt Then
+                                        Extents3d.AddExtents(LwpLyn.GeometricExtents)
+                                    Else
+                                        Extents3d = LwpLyn.GeometricExtents
+                                        HasExt = True
+                                    End If
                                 Next
                                 ' This keeps a group with no members from zooming to unset
                                 ' extents.
