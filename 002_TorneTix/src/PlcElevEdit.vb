@@ -133,7 +133,7 @@ Public Class PlcElevEdit
             Dim ObjPro As Autodesk.AutoCAD.EditorInput.PromptStringOptions
             Dim ObjRst As Autodesk.AutoCAD.EditorInput.PromptResult
 
-            Pltyid = WrkGrd.Rows.Item(WrkGrd.CurrentCell.RowIndex).Tag
+            Pltyid = WrkGrd.Rows.Item(WrkGrd.SelectedCells(0).RowIndex).Tag
             PolyRc = Pltyid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
             PolyEx = PolyRc.GeometricExtents
 
