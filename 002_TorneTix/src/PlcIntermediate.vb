@@ -11,9 +11,14 @@ Public Class PlcIntermediate
 
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         Dim ele, rem2 As Double
-        ' CLng throws on text that is not a number and rounds fractions, so an entry of 2.5 gives
-        ' 2.
-        Dim range As Integer = CLng(MajInt.Text)
+        ' Text that is not a number, or that rounds to 0, leaves the form open. CLng rounds
+        ' fractions, so an entry of 2.5 gives 2.
+        Dim rangeVal As Double
+        If Not Double.TryParse(MajInt.Text, rangeVal) OrElse CLng(rangeVal) = 0 Then
+            MajInt.Focus()
+            Exit Sub
+        End If
+        Dim range As Integer = CLng(rangeVal)
         Dim docList As New Dictionary(Of String, String)
         Using mTrans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim drgPol As Polyline

@@ -600,6 +600,18 @@ Public Class PlacementJobsTests
     End Sub
 
     <Fact>
+    Public Sub PlcDelIntKeepsEveryContourWhenTheIntervalIsZero()
+        Contours()
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PlcIntermediate),
+                    Sub(f)
+                        Find(Of Button)(f, "SelPol").PerformClick()
+                        Find(Of TextBox)(f, "MajInt").Text = "0"
+                        Find(Of Button)(f, "Accept").PerformClick()
+                    End Sub, "all")
+        Assert.Equal({"96 0", "98 0", "100 0", "102 0", "104 0"}, Levels())
+    End Sub
+
+    <Fact>
     Public Sub PlcLayIndPutsIndexContoursOnTheMajorLayer()
         Contours()
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PlcIndexLayer),
