@@ -157,6 +157,14 @@ Public Class PlcShapeRead
 				Me.DbfFil = Path.ChangeExtension(Me.ShpFil.Text, ".dbf")
 				If File.Exists(Me.DbfFil) Then
 					Dim Flds As List(Of GenDataTable.DataField) = GenDataTable.DbfFields(DbfFil)
+					' Fields from a previously picked file are dropped; the layer names stay.
+					Me.ElvLst.Items.Clear()
+					For Idx As Integer = Me.MajLst.Items.Count - 1 To 0 Step -1
+						If Me.MajLst.Items(Idx).ToString.StartsWith("<") Then Me.MajLst.Items.RemoveAt(Idx)
+					Next
+					For Idx As Integer = Me.MinLst.Items.Count - 1 To 0 Step -1
+						If Me.MinLst.Items(Idx).ToString.StartsWith("<") Then Me.MinLst.Items.RemoveAt(Idx)
+					Next
 					For Each Fld As GenDataTable.DataField In Flds
 						Me.ElvLst.Items.Add("<" & Fld.FldNam & ">")
 						Me.MajLst.Items.Add("<" & Fld.FldNam & ">")
