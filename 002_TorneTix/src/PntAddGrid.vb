@@ -60,18 +60,18 @@ Public Class PntAddGrid
                 Dim LowNorVal As Double = ToDouble(LowNor.Text)
                 Dim HghNorVal As Double = ToDouble(HghNor.Text)
                 Dim IntVerVal As Double = ToDouble(IntVer.Text)
-                Dim Nor As Double
+                Dim Nor As Decimal
                 ' Rows start at the low northing and step up by the vertical interval; the high
                 ' value is reached only when the span is a whole multiple (100 to 125 step 10
                 ' gives 100, 110, 120). A low value above the high one gives no rows, and the "no
                 ' points" message is echoed.
-                For Nor = LowNorVal To HghNorVal Step IntVerVal
+                For Nor = CDec(LowNorVal) To CDec(HghNorVal) Step CDec(IntVerVal)
                     Dim LowEasVal As Double = ToDouble(LowEas.Text)
                     Dim HghEasVal As Double = ToDouble(HghEas.Text)
                     Dim IntHorVal As Double = ToDouble(IntHor.Text)
-                    Dim Eas As Double
+                    Dim Eas As Decimal
                     ' Eastings run inside each row, so points are listed row by row, west to east.
-                    For Eas = LowEasVal To HghEasVal Step IntHorVal
+                    For Eas = CDec(LowEasVal) To CDec(HghEasVal) Step CDec(IntHorVal)
                         Dim NewPnt As New SurveyPoint
                         NewPnt.Point = "<Auto>"
                         NewPnt.Northing = Nor

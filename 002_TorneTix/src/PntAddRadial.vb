@@ -19,7 +19,7 @@ Public Class PntAddRadial
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
 
         Dim BecDeg As Double
-        Dim CurDeg As Double
+        Dim CurDeg As Decimal
         Dim EndDeg As Double
         Dim IncDeg As Double
 
@@ -69,7 +69,7 @@ Public Class PntAddRadial
                     PntBeg = New List(Of SurveyPoint)
 
                     ' The end azimuth is included only when the steps reach it exactly.
-                    For CurDeg = BecDeg To EndDeg Step IncDeg
+                    For CurDeg = CDec(BecDeg) To CDec(EndDeg) Step CDec(IncDeg)
 
                         NewPnt = New SurveyPoint
 

@@ -304,7 +304,7 @@ Partial Public Module PntCmdUtils
                 ' The step is always positive, so when the begin elevation is above the truncated
                 ' end elevation no points are made. For example, begin 101, end Fix(105.7) = 105
                 ' and step 1 give 101, 102, 103, 104 and 105.
-                For dActElv As Double = dSrtElv To dEndElv Step dInrElv
+                For dActElv As Decimal = CDec(dSrtElv) To CDec(dEndElv) Step CDec(dInrElv)
 
                   Dim dEndDif As Double = dActElv - oPikPt1.PntLoc.Z
                   ' Horizontal offset from the begin point for this elevation. For example, begin

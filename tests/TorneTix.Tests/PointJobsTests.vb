@@ -529,6 +529,24 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddGrdReachesTheHighValueOnADecimalInterval()
+        NewWithPoints()
+        PtDialog(New PntAddGrid(),
+                    Sub(F)
+                        Find(Of Control)(F, "LowNor").Text = "0"
+                        Find(Of Control)(F, "LowEas").Text = "0"
+                        Find(Of Control)(F, "HghNor").Text = "0.3"
+                        Find(Of Control)(F, "HghEas").Text = "0"
+                        Find(Of Control)(F, "IntVer").Text = "0.1"
+                        Find(Of Control)(F, "IntHor").Text = "1"
+                        Find(Of Control)(F, "PntElv").Text = "5"
+                        Find(Of Control)(F, "PntDes").Text = "G"
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1 0,0,5 G", "2 0,0.1,5 G", "3 0,0.2,5 G", "4 0,0.3,5 G"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntEdtTrnTranslatesTheGroupFromReferenceToTargetPoint()
         NewWithPoints("9,100,50,3,TARGET")
         PtAddPoints("MOVE", "1,0,0,0,A", "2,10,0,1,B")
