@@ -97,11 +97,13 @@ Public Class PntAddObjects
               IntPrs.AddRange(PntArr.ToArray)
 
             ElseIf PrcEnd.Checked Then
-              ' The assignment converts to Curve, so this branch expects every selected object to
-              ' derive from Curve.
-              Dim Crv As Curve = Ent
-              IntPrs.Add(Crv.StartPoint)
-              IntPrs.Add(Crv.EndPoint)
+              ' Only objects that derive from Curve have end points; any other selected object is
+              ' skipped.
+              Dim Crv As Curve = TryCast(Ent, Curve)
+              If Crv IsNot Nothing Then
+                IntPrs.Add(Crv.StartPoint)
+                IntPrs.Add(Crv.EndPoint)
+              End If
             ElseIf PrcGeo.Checked Then
               IntPrs.Add(SupExtExtents3d.Center(Ent.GeometricExtents))
 
@@ -456,6 +458,7 @@ Public Class PntAddObjects
       ' value is True, the later assignment wins.
       PrcVtx.Checked = GenRegistry.RegGetValue("MapWorks", ObjKey, "PrcVtx", True)
       PrcGeo.Checked = GenRegistry.RegGetValue("MapWorks", ObjKey, "PrcGeo", False)
+      PrcInt.Checked = GenRegistry.RegGetValue("MapWorks", ObjKey, "PrcInt", False)
       PtsInt.Checked = GenRegistry.RegGetValue("MapWorks", ObjKey, "PtsInt", False)
       PntDes.Text = GenRegistry.RegGetValue("MapWorks", ObjKey, "PntDes", "")
       DesExc.Text = GenRegistry.RegGetValue("MapWorks", ObjKey, "DesExc", "")
