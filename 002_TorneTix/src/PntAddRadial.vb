@@ -51,6 +51,10 @@ Public Class PntAddRadial
                     ' 20 degree sweep.
                     If EndDeg < BecDeg Then EndDeg += 360.0
                     IncDeg = GenStrings.ToDouble(Me.IncAng.Text)
+                    If IncDeg = 0.0 Then
+                        MsgBox("No Angle Increment Specified", MsgBoxStyle.Exclamation, Me.Text)
+                        Exit Sub
+                    End If
 
                     If Me.OptTrn.Checked Then
 
@@ -221,6 +225,11 @@ Public Class PntAddRadial
 
         Dim PikDis As PromptDoubleResult
         Dim OptDis As PromptDistanceOptions
+
+        If Not HubPnt.ValPik Then
+            MsgBox("Hub Point Not Defined", MsgBoxStyle.Exclamation, Me.Text)
+            Exit Sub
+        End If
 
         ActEdt.FormHide(Me)
 
