@@ -170,6 +170,9 @@ Partial Public Class PntAddTraverse
 
                                     End If
 
+                                Case Else
+                                    GoodPnt = False
+
                             End Select
 
                             ' Only one turn is removed. Sin and Cos below are periodic, so the
