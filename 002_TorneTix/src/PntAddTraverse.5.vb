@@ -108,7 +108,7 @@ Partial Public Class PntAddTraverse
                         ' before the shots they belong to.
                         Select Case lsAns(0)
                             Case "AD", "F1", "FC1"  'AD_Angle and Distance, F1_Basic angle and distance, FC1_Basic angle, distance, leveling and coordinates from
-                                cTo = IIf(cTo = "AD", "TR", "SS")
+                                cTo = IIf(lsAns(0) = "AD", "TR", "SS")
                                 cImpSta = Trim(lsAns(3))
                                 cElev = Trim(lsAns(5))
                                 cNorth = Trim(lsAns(4))
@@ -229,10 +229,10 @@ Partial Public Class PntAddTraverse
                                     ' "0.0000", since stripping leaves no digits to cut.
                                     nHA = If(validDat, dataVal.Substring(0, dataVal.Length - 5) & "." & dataVal.Substring(dataVal.Length - 5, 4), "0.0000")
                                 Case "22"
-                                    nVA = dataVal.Substring(0, dataVal.Length - 5) & "." & dataVal.Substring(dataVal.Length - 5, 4)
+                                    nVA = If(validDat, dataVal.Substring(0, dataVal.Length - 5) & "." & dataVal.Substring(dataVal.Length - 5, 4), "0.0000")
                                 Case "31"
                                     ' Three implied decimals: "12345" gives "12.345".
-                                    cLen = dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3)
+                                    cLen = If(validDat, dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3), "0.000")
                                 ' String range: two-character types "71" through "79". Non-zero
                                 ' remark values are joined with single spaces.
                                 Case "71" To "79"
@@ -240,9 +240,9 @@ Partial Public Class PntAddTraverse
                                         cHR &= IIf(cHR.Length > 0, " ", "") & dataVal
                                     End If
                                 Case "81", "84"
-                                    nEast = dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3)
+                                    nEast = If(validDat, dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3), "0.000")
                                 Case "82", "85"
-                                    nNorth = dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3)
+                                    nNorth = If(validDat, dataVal.Substring(0, dataVal.Length - 3) & "." & dataVal.Substring(dataVal.Length - 3, 3), "0.000")
                                 Case "83", "86"
                                     ' Two implied decimals: "12345" gives "123.45". A value of two
                                     ' digits or fewer goes after "0.", so "5" gives "0.5".
@@ -299,6 +299,7 @@ Partial Public Class PntAddTraverse
 
                 ' Open and input the file file
                 FileOpen(1, FilNam, OpenMode.Input)
+                Try
                 Do
                     ' Legacy file number 1 is used, so nothing else may hold file number 1 open
                     ' while this runs.
@@ -392,7 +393,9 @@ Partial Public Class PntAddTraverse
                     End Select
                     LastCmd = CmdLine
                 Loop Until EOF(1)
-                FileClose(1)
+                Finally
+                    FileClose(1)
+                End Try
 
             Case "LUP"
                 WrkGrd.Rows.Clear()
@@ -575,12 +578,13 @@ Partial Public Class PntAddTraverse
 
                 FileOpen(1, FilNam, OpenMode.Input)
 
+                Try
                 Do
                     sLine = LineInput(1).Trim
                     sCode = UCase(Mid(sLine, 1, 2))
-                    ' Each line is a two-letter code, one separator character, then the data, so a
-                    ' line must be at least three characters long.
-                    sData = Strings.Right(sLine, Len(sLine) - 3)
+                    ' Each line is a two-letter code, one separator character, then the data. A
+                    ' line shorter than that gives empty data.
+                    sData = Strings.Right(sLine, Math.Max(0, Len(sLine) - 3))
 
                     Select Case sCode
                         Case "AC"
@@ -661,7 +665,18 @@ Partial Public Class PntAddTraverse
                     End Select
                 Loop Until EOF(1)
 
-                FileClose(1)
+                ' The last shot has no later "AC" line, so it is written here.
+                Select Case CurInst
+                    Case "OS", "SS", "BS"
+                        If rmt = "SP" Then
+                            AddRecord("T", "", rmt, "", "", "", "", "", "", "", N, Nrth, E, Z, CodeFld)
+                        Else
+                            AddRecord("T", inst, rmt, AZ, PrvInst, HA, VA, Dist, InstH, RmtH, N, Nrth, E, Z, CodeFld)
+                        End If
+                End Select
+                Finally
+                    FileClose(1)
+                End Try
 
             Case "RW5"  'ADTG
                 Dim row As Integer = 0
@@ -853,7 +868,7 @@ Partial Public Class PntAddTraverse
                                             ' lines. Each point gets at most one row, and the
                                             ' first line naming it wins.
                                             If Not RcdMst.Contains(ptNo) Then
-                                                WrkGrd.Rows.Add(True, "", "SP", "", "", "", "", "", "", "", ptNo, svEa, svNo, svEl, "", "", "", Cmnt)
+                                                WrkGrd.Rows.Add(True, "", "SP", "", "", "", "", "", "", "", ptNo, svNo, svEa, svEl, "", "", "", Cmnt)
                                                 RcdMst.Add(ptNo)
                                             End If
                                         Case "09"
@@ -862,7 +877,7 @@ Partial Public Class PntAddTraverse
                                             ' Dec2Dms before they go into the grid.
                                             OBJNO = GenConvert.Dec2Dms(GenStrings.ToDouble(Lin2.Substring(32, 10).Trim), 0)
                                             sVA = GenConvert.Dec2Dms(GenStrings.ToDouble(Lin2.Substring(22, 10).Trim), 0)
-                                            dDist = GenStrings.ToDouble(Lin2.Substring(12, 16).Trim)
+                                            dDist = GenStrings.ToDouble(Lin2.Substring(12, 10).Trim)
                                             Cmnt = Lin2.Substring(42).Trim
                                             ptNo = Lin2.Substring(8, 4).Trim
                                             If Not RcdMst.Contains(ptNo) Then
@@ -906,7 +921,7 @@ Partial Public Class PntAddTraverse
                                             svEl = GenStrings.ToDouble(Lin2.Substring(52, 16).Trim)
                                             Cmnt = Lin2.Substring(68).Trim
                                             If Not RcdMst.Contains(ptNo) Then
-                                                WrkGrd.Rows.Add(True, "", "SP", "", "", "", "", "", "", "", ptNo, svEa, svNo, svEl, "", "", "", Cmnt)
+                                                WrkGrd.Rows.Add(True, "", "SP", "", "", "", "", "", "", "", ptNo, svNo, svEa, svEl, "", "", "", Cmnt)
                                                 RcdMst.Add(ptNo)
                                             End If
                                         Case "09"

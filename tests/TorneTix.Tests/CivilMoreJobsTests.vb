@@ -45,6 +45,30 @@ Public Class CivilMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddTrvReadsNorthingBeforeEastingAndKeepsTheLastShotOfAFile()
+        NewWithPoints()
+        Dim Rows As New List(Of String)
+        Dim Load = Sub(fil As String)
+                       CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PntAddTraverse),
+                                  Sub(f)
+                                      If Not TypeOf f Is PntAddTraverse Then
+                                          CivAnswerFile(f, fil)
+                                          Return
+                                      End If
+                                      CivItem(f, "TbrOpn").PerformClick()
+                                      For Each R As DataGridViewRow In Find(Of DataGridView)(f, "WrkGrd").Rows
+                                          If Not R.IsNewRow Then Rows.Add(R.Cells("ShtCod").Value & " " & R.Cells("StoPnt").Value & " " & R.Cells("RawNor").Value & " " & R.Cells("RawEas").Value)
+                                      Next
+                                  End Sub)
+                   End Sub
+        ' A Sokkia SDR33 coordinate record: point, northing, easting, elevation, code.
+        Load(PtFile("trv.sdr", "00NMSDR33   V04-04.02", "08KI" & "101".PadRight(16) & "5000.000".PadRight(16) & "1000.000".PadRight(16) & "100.000".PadRight(16) & "CP"))
+        ' An SDMS project whose last shot (point 2) has no command line after it.
+        Load(PtFile("trv.prj", "AC OS", "PN 1", "XC 1000", "YC 5000", "ZC 100", "AC SS", "PN 2", "HZ 90.0000", "VT 90.0000", "DS 50.000"))
+        Assert.Equal({"SP 101 5000 1000", "SP 1 5000 1000", "SS 2  "}, Rows)
+    End Sub
+
+    <Fact>
     Public Sub PntAddDifAddsAPointAtTheSurfaceMinusPointDifference()
         NewWithPoints()
         Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints(), "Ground"))
