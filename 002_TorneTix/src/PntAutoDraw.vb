@@ -173,9 +173,9 @@ Public Class PntAutoDraw
                           ' When the previous point already closed an arc, it cannot also carry
                           ' "{". It is repeated as a fresh "{prev" item so the two arcs share it.
                           If EntDic.Item(UsrOpt).EndsWith("}," & PntChn) Then
-                            EntDic.Item(UsrOpt) = EntDic.Item(UsrOpt).Replace(PntChn, ("{" & Prvopt & "," & PntChn))
+                            EntDic.Item(UsrOpt) = PrefixLastItem(EntDic.Item(UsrOpt), PntChn, ("{" & Prvopt & ","))
                           Else
-                            EntDic.Item(UsrOpt) = EntDic.Item(UsrOpt).Replace(Prvopt, ("{" & Prvopt))
+                            EntDic.Item(UsrOpt) = PrefixLastItem(EntDic.Item(UsrOpt), Prvopt, "{")
                           End If
                           PntChk = True
                         End If
@@ -241,7 +241,7 @@ Public Class PntAutoDraw
               End If
               For PtnNdx As Integer = 0 To WrkGrd.Rows.Count - 2
                 If WrkGrd("ColTog", PtnNdx).Value = True Then
-                  EntLvl = WrkGrd("ColCls", PtnNdx).Value
+                  EntLvl = WrkGrd("ColCls", PtnNdx).Value.ToString.Substring(0, 1)
                   LnwVal = WrkGrd("ColCod", PtnNdx).Value.ToString.ToUpper
                   If GenStrings.IsValid(WrkGrd("ColDrw", PtnNdx).Value.ToString.ToUpper) Then
                     For Each LcsCod In ChnOpt
@@ -283,7 +283,7 @@ Public Class PntAutoDraw
                 If GenStrings.IsValid(LcsIdx) Then
                   PrtTyp = EntDic.Item(LcsIdx)
                   EntDic.Remove(LcsIdx)
-                  CrdStr = PrtTyp.Replace("¦" & EntLvl & "¦", "¦C¦")
+                  CrdStr = PrtTyp.Replace("¦" & PrtTyp.Split("¦")(1) & "¦", "¦C¦")
                   EntDic.Add(LcsIdx, CrdStr)
                 End If
               End If
@@ -738,6 +738,7 @@ Public Class PntAutoDraw
                     PlySpl.ColorIndex = SupExtColor.String2Index(LcsPrt)
                     AcBlk.AppendEntity(PlySpl)
                     AcTrn.AddNewlyCreatedDBObject(PlySpl, True)
+                    EntLst.Add(PlySpl.ObjectId)
                   End Using
               End Select
             End If
@@ -1091,6 +1092,19 @@ Public Class PntAutoDraw
         Return 0
       End If
     End If
+  End Function
+
+  ''' <summary>
+  ''' Puts a prefix before the last point item of a "row¦closure¦points" value that equals the given
+  ''' point number exactly.
+  ''' </summary>
+  Private Function PrefixLastItem(ByVal ChnVal As String, ByVal ItmVal As String, ByVal PfxVal As String) As String
+    Dim BarPos As Integer = ChnVal.LastIndexOf("¦") + 1
+    Dim ItmLst As New List(Of String)(ChnVal.Substring(BarPos).Split(","))
+    Dim ItmIdx As Integer = ItmLst.LastIndexOf(ItmVal)
+    If ItmIdx < 0 Then Return ChnVal
+    ItmLst(ItmIdx) = PfxVal & ItmVal
+    Return ChnVal.Substring(0, BarPos) & String.Join(",", ItmLst.ToArray)
   End Function
 
   Private Sub LoadControl()
