@@ -87,18 +87,24 @@ Partial Public Module PntCmdUtils
                     ' Loose texts are grouped into clusters, and each cluster is stood for by the
                     ' centre of its combined extents, which is what leader tips are measured
                     ' against.
-                    Dim allTxtClr As List(Of List(Of ObjectId)) = SupExtText.MultipleClusters(txtId, 0.75)
+                    Dim allTxtClr As List(Of List(Of ObjectId)) = SupExtText.MultipleClusters(txtId, dblRes.Value)
 
                     Dim allTxtCen As New List(Of Point3d)
 
                     Dim grpTxtId As List(Of ObjectId)
                     For Each grpTxtId In allTxtClr
                         Dim exts As New Extents3d
+                        Dim extSet As Boolean = False
                         Dim txtOid As ObjectId
                         Dim txtEnt As Entity
                         For Each txtOid In grpTxtId
                             txtEnt = txtOid.GetObject(OpenMode.ForRead)
-                            exts.AddExtents(txtEnt.GeometricExtents)
+                            If extSet Then
+                                exts.AddExtents(txtEnt.GeometricExtents)
+                            Else
+                                exts = txtEnt.GeometricExtents
+                                extSet = True
+                            End If
                         Next
                         allTxtCen.Add(SupExtExtents3d.Center(exts))
                     Next
