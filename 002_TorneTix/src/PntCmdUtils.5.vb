@@ -445,7 +445,7 @@ Partial Public Module PntCmdUtils
                             ' CurAzi points back toward the Begin Point. With azimuths running
                             ' clockwise, +90 therefore lies left of the Begin-to-End direction and
                             ' +270 lies right, which is what the Left and Right prompts rely on.
-                            CurAzi = Azimuth(CurLoc, PikVtx1.PntLoc)
+                            CurAzi = BasAzi + 180.0
                             GrMarker(CurLoc, -1)
                             GrArrow(CurLoc, CurAzi + 90.0, -1)
                             Dim OptLft As New PromptDistanceOptions(vbCrLf & "DS> Left Offset:")

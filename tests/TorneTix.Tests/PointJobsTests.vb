@@ -179,6 +179,14 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddOfsOffsetsSquareToTheBaselineAtStationZero()
+        NewWithPoints("1,0,0,5,A", "2,0,100,5,B")
+        Behind(Sub() PntCmdUtils.Offset(), "1", "2", "0", "10", "12", "")
+        Assert.StartsWith("-10,0,5 ", PtAt("3"))
+        Assert.StartsWith("12,0,5 ", PtAt("4"))
+    End Sub
+
+    <Fact>
     Public Sub PntAddSlpAddsPointAtGradeFromTheBeginPoint()
         NewWithPoints("1,0,0,100,A", "2,50,0,0,B")
         Behind(Sub() PntCmdUtils.OnSlope(), "1", "2", "10")
