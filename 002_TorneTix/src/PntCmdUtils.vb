@@ -151,17 +151,22 @@ Partial Public Module PntCmdUtils
         ' With no valid pick, every selected point is left as it was.
         If RetPntRes.PntOid.IsValid Then
           Dim EraPntLis As New List(Of ObjectId)
+          Dim RetPntFnd As Boolean = False
           For Each SurPnt As SurveyPoint In AveColSur
             If SurPnt.ObjectId.Equals(RetPntRes.PntOid) Then
               ' The retained point keeps its own data and only moves to the mean. Every other
               ' selected point is erased.
               SurPnt.Location = AveCenPnt
               Points.Relocate(SurPnt)
+              RetPntFnd = True
             Else
               EraPntLis.Add(SurPnt.ObjectId)
             End If
           Next
-          SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, EraPntLis)
+          ' If the pick was not one of the selected points, nothing is erased.
+          If RetPntFnd Then
+            SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, EraPntLis)
+          End If
         End If
         '
         SupExtEditor.DrawClear(SupExtEditor.ActEdt)

@@ -242,6 +242,13 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntEdtAvgErasesNothingWhenTheRetainedPointIsNotSelected()
+        NewWithPoints("1,0,0,0,A", "2,10,0,2,B", "3,50,50,4,C")
+        Behind(Sub() PntCmdUtils.Average(), "Numbers", "1", "2", "3")
+        Assert.Equal({"1 0,0,0 A", "2 10,0,2 B", "3 50,50,4 C"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntEdtPrpMovesSelectedPointsToANewLayer()
         NewWithPoints("1,0,0,0,A", "2,10,0,2,B")
         Behind(Sub() PntCmdUtils.Properties(), "All", "Layer", "SURVEY")
