@@ -64,10 +64,11 @@ Public Class PntConvBlock
                                 Leader = BlkEnt
                                 ' A leader tip at Z 0 keeps the current Z, which is the insertion
                                 ' elevation or one already set from text. A nonzero Z replaces it.
+                                Dim LdrPnt As Point3d = Leader.StartPoint.TransformBy(BlkRef.BlockTransform)
                                 If Leader.StartPoint.Z.Equals(0.0) Then
-                                    PntPnt = New Point3d(Leader.StartPoint.X, Leader.StartPoint.Y, PntPnt.Z)
+                                    PntPnt = New Point3d(LdrPnt.X, LdrPnt.Y, PntPnt.Z)
                                 Else
-                                    PntPnt = Leader.StartPoint
+                                    PntPnt = LdrPnt
                                 End If
                             End If
                         ElseIf SupExtEntity.HasText(BlkEnt) Then
@@ -84,7 +85,7 @@ Public Class PntConvBlock
                                         PntStr = EntStr
                                     End If
                                 Else
-                                    PntDes = EntStr
+                                    PntDes = SupExtEntity.GetText(BlkEnt, True)
                                 End If
                             End If
                         End If

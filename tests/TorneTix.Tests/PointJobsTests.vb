@@ -628,6 +628,34 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntCnvBlkPlacesAPointAtTheLeaderTipOfABlockWithoutAttributes()
+        NewWithPoints()
+        PtTrans(Sub()
+                    Dim Dbs As Database = SupExtDatabase.ActDbs
+                    Dim Trn As Transaction = Dbs.TransactionManager.TopTransaction
+                    Dim Tbl As BlockTable = CType(Trn.GetObject(Dbs.BlockTableId, OpenMode.ForWrite), BlockTable)
+                    Dim Def As New BlockTableRecord With {.Name = "TAGPT"}
+                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+                    Dim Ldr As New Leader()
+                    Ldr.AppendVertex(New Point3d(1, 2, 0)) : Ldr.AppendVertex(New Point3d(4, 6, 0))
+                    Dim Parts As New List(Of Entity) From {Ldr, New DBText With {.Position = New Point3d(4, 6, 0), .TextString = "105", .Height = 1},
+                                                           New DBText With {.Position = New Point3d(4, 7, 0), .TextString = "IP", .Height = 1}}
+                    For Each Part As Entity In Parts
+                        Def.AppendEntity(Part) : Trn.AddNewlyCreatedDBObject(Part, True)
+                    Next
+                    Dim Ref As New BlockReference(New Point3d(100, 200, 5), Def.ObjectId)
+                    SupExtDatabase.ModelSpace(Dbs, OpenMode.ForWrite).AppendEntity(Ref) : Trn.AddNewlyCreatedDBObject(Ref, True)
+                End Sub)
+        PtDialog(New PntConvBlock(),
+                    Sub(F)
+                        Find(Of ComboBox)(F, "BlkPos").Text = "Leader Tip"
+                        Find(Of Button)(F, "BlkSel").PerformClick()
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub, {"all"})
+        Assert.Equal({"105 101,202,5 IP"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntCnvTxtMakesAPointAtEachElevationText()
         NewWithPoints()
         PtEntity(New DBText With {.Position = New Point3d(10, 20, 0), .TextString = "123.45", .Height = 1})
