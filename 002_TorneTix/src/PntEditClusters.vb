@@ -98,8 +98,8 @@ Public Class PntEditClusters
         Using GenTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             TotLst = Points.GetGroup(GrpLst.Text)
             Dim TmpLst As New List(Of SurveyPoint)(TotLst.ToArray)
+            WrkGrd.Rows.Clear()
             If TmpLst.Count > 0 Then
-                WrkGrd.Rows.Clear()
                 WrkGrd.SuspendLayout()
                 ' New numbers start at the next free number and increase by one per cluster, so
                 ' they are consecutive across the whole pass.

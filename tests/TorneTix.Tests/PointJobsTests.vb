@@ -845,6 +845,23 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntEdtCluChangesNothingAfterSwitchingToAnEmptyGroup()
+        NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
+        PtTrans(Sub() Points.GroupAdd("EMPTY"))
+        PtDialog(New PntEditClusters(),
+               Sub(F)
+                   Find(Of Control)(F, "FndRad").Text = "1"
+                   Find(Of RadioButton)(F, "PntLow").Checked = True
+                   Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
+                   Find(Of CheckBox)(F, "DesMat").Checked = Not Find(Of CheckBox)(F, "DesMat").Checked
+                   Find(Of CheckBox)(F, "DesMat").Checked = False
+                   Find(Of ComboBox)(F, "GrpLst").Text = "EMPTY"
+                   Find(Of Button)(F, "Accept").PerformClick()
+               End Sub)
+        Assert.Equal({"1 0,0,10 A", "2 0.2,0,12 B", "3 50,50,5 C"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntFilTxtParsesTheColumnsOfADelimitedFile()
         NewWithPoints()
         Dim Fil As String = PtFile("cols.txt", "ID,EAST,NORTH,Z,CODE", "11,300.5,400.25,5,MH", "12,310,420,6,TC")
