@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Text.RegularExpressions
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.ApplicationServices
@@ -176,7 +177,7 @@ Public Class PntEditSpread
                     For I As Integer = 0 To WrkGrd.RowCount - 1
                         If WrkGrd.Rows(I).Selected Then                                        'check to see that the row is selected
                             If WrkGrd(DesCol, I).Value.ToString.ToUpper.Contains(ValOne.Text.ToUpper) Then
-                                WrkGrd(DesCol, I).Value = WrkGrd(DesCol, I).Value.ToString.Replace(ValOne.Text, ValTwo.Text)
+                                WrkGrd(DesCol, I).Value = Regex.Replace(WrkGrd(DesCol, I).Value.ToString, Regex.Escape(ValOne.Text), Function(m As Match) ValTwo.Text, RegexOptions.IgnoreCase)
                             End If
                         End If
                     Next
@@ -297,14 +298,17 @@ Public Class PntEditSpread
     Private Sub WrkGrd_CellFormatting(sender As Object, e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles WrkGrd.CellFormatting
         ' While the current cell is in edit mode the value's plain ToString is shown in place of
         ' the column's formatted text.
-        If WrkGrd.IsCurrentCellInEditMode Then e.Value = WrkGrd(e.ColumnIndex, e.RowIndex).Value.ToString
+        If WrkGrd.IsCurrentCellInEditMode AndAlso WrkGrd.CurrentCell IsNot Nothing AndAlso _
+           e.ColumnIndex = WrkGrd.CurrentCell.ColumnIndex AndAlso e.RowIndex = WrkGrd.CurrentCell.RowIndex AndAlso _
+           WrkGrd(e.ColumnIndex, e.RowIndex).Value IsNot Nothing Then e.Value = WrkGrd(e.ColumnIndex, e.RowIndex).Value.ToString
     End Sub
     Private Sub WrkGrd_CellValidating(ByVal sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles WrkGrd.CellValidating
         ' Only a typed change to the point column is checked. The compare ignores case across all
-        ' rows, and e.Cancel keeps the user in the cell until the name is unique.
+        ' other rows, and e.Cancel keeps the user in the cell until the name is unique.
         If WrkGrd.IsCurrentCellDirty AndAlso e.ColumnIndex = PntCol Then
             Dim ErrMsg As String = "" : Dim TstStr As String = e.FormattedValue.ToString.ToUpper
             For I As Integer = 0 To WrkGrd.RowCount - 1
+                If I = e.RowIndex Then Continue For
                 Dim TmpStr As String = CType(WrkGrd(PntCol, I).Value, String)
                 If TmpStr.ToUpper.Equals(TstStr) Then
                     ErrMsg = "Point Name Exists" : Exit For
