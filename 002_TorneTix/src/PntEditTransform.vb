@@ -82,6 +82,7 @@ Public Class PntEditTransform
             Me.Cursor = Cursors.WaitCursor
             GenSystem.DoEvents()
             GrpPts = Points.GetGroup(GrpLst.Text)
+            ResGrd.Rows.Clear()
             Me.Cursor = Cursors.Default
             GenSystem.DoEvents()
         End Using
