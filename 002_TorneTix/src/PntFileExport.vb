@@ -139,6 +139,7 @@ Public Class PntFileExport
                 OutFil.Text = .FileName
             End If
         End With
+        tmpFil.Dispose()
 
     End Sub
 

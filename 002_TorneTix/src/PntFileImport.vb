@@ -226,6 +226,7 @@ Public Class PntFileImport
             Next
             Me.Accept.Enabled = True
         End If
+        DatDlg.Dispose()
     End Sub
 
     Private Sub TbrNew_Click(ByVal sender As System.Object, _

@@ -133,6 +133,7 @@ Public Partial Class PntFileText
         If SelFil.ShowDialog = Windows.Forms.DialogResult.OK Then
             PriFil.Text = SelFil.FileName
         End If
+        SelFil.Dispose()
     End Sub
 
     Private Sub Process_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Process.Click
@@ -242,6 +243,7 @@ Public Partial Class PntFileText
                     MsgBox("Error Creating File:" & vbCrLf & SavFil.FileName, MsgBoxStyle.Exclamation, Me.Text)
                 End If
             End If
+            SavFil.Dispose()
         Else
             MsgBox("Nothing in Grid to Save", MsgBoxStyle.Exclamation, Me.Text)
         End If
