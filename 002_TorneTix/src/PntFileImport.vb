@@ -39,6 +39,7 @@ Public Class PntFileImport
             If (Me.EasMax.Text.Length > 0) Then MatExt.SetMaxX(GenStrings.ToDouble(Me.EasMax.Text))
             If (Me.ElvMin.Text.Length > 0) Then MatExt.SetMinZ(GenStrings.ToDouble(Me.ElvMin.Text))
             If (Me.ElvMax.Text.Length > 0) Then MatExt.SetMaxZ(GenStrings.ToDouble(Me.ElvMax.Text))
+            Dim MatWin As Boolean = (Me.NorMin.Text & Me.NorMax.Text & Me.EasMin.Text & Me.EasMax.Text).Length > 0
 
             EchoString(ActEdt, "DS> Posting Points to Drawing ... ", False)
             Call GenSystem.DoEvents()
@@ -69,7 +70,8 @@ Public Class PntFileImport
                             ' When unchecked, every point from the file is taken and the match
                             ' boxes are ignored.
                             If (Me.MatApp.Checked = True) Then
-                                FilOkay = MatExt.Encloses(Pnt.Location, False)
+                                ' With every plan box empty there is no window to test.
+                                If (MatWin = True) Then FilOkay = MatExt.Encloses(Pnt.Location, False)
                                 If (Me.NumRng.Text.Length > 0) Then
                                     Dim VetLst As List(Of String)
                                     Dim MatFnd As Boolean
@@ -86,12 +88,12 @@ Public Class PntFileImport
                                             Exit For
                                         End If
                                     Next
-                                    FilOkay = MatFnd
+                                    FilOkay = (FilOkay AndAlso MatFnd)
                                 End If
                                 ' The description box is a VB Like pattern. Points with an empty
                                 ' description are not tested against it.
                                 If (Me.DesLik.Text.Length > 0 AndAlso Pnt.RawDescription.ToString.Length > 0) Then _
-                                    FilOkay = (Pnt.RawDescription Like Me.DesLik.Text)
+                                    FilOkay = (FilOkay AndAlso (Pnt.RawDescription Like Me.DesLik.Text))
                             End If
                             ' Renumbering and flattening happen after matching, so the tests see
                             ' the numbers and elevations from the file.

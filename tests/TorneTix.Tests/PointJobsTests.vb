@@ -373,6 +373,30 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntFilImpTakesOnlyPointsThatPassEveryFilledMatchBox()
+        NewWithPoints()
+        Dim Fil As String = PtFile("match.txt", "1,200,100,10,IP", "2,240,130,14,CP", "3,245,135,15,CP")
+        Dim Import As Action(Of String(), String) = Sub(Win, Rng)
+                                                        PtDialog(New PntFileImport(),
+                                                                 Sub(F)
+                                                                     Find(Of CheckBox)(F, "MatApp").Checked = True
+                                                                     Find(Of Control)(F, "EasMin").Text = Win(0) : Find(Of Control)(F, "EasMax").Text = Win(1)
+                                                                     Find(Of Control)(F, "NorMin").Text = Win(2) : Find(Of Control)(F, "NorMax").Text = Win(3)
+                                                                     Find(Of Control)(F, "NumRng").Text = Rng
+                                                                     Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                                                                     Find(Of Button)(F, "Accept").PerformClick()
+                                                                 End Sub)
+                                                    End Sub
+        ' A window around points 2 and 3 with a number range of 1 and 2 leaves point 2 alone.
+        Import({"120", "140", "230", "250"}, "1,2")
+        Assert.Equal({"2 130,240,14 CP"}, PtAll())
+        ' A number range with no window takes the numbers in it.
+        NewWithPoints()
+        Import({"", "", "", ""}, "1")
+        Assert.Equal({"1 100,200,10 IP"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntFilCnvWritesEachFileInTheChosenFormat()
         NewWithPoints()
         Dim Fil As String = PtFile("cnv.auf", "1,200,100,10,IP", "2,240,130,14,CP")
