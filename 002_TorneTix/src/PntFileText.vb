@@ -147,7 +147,7 @@ Public Partial Class PntFileText
             Dim StrEas As String
             Dim StrElv As String
             Dim StrDes As String
-            Dim TxtLin As Short
+            Dim TxtLin As Integer
             Dim SplCha2 As String = ""
             If TypCom.Checked Then
                 SplCha2 = ","
@@ -171,18 +171,18 @@ Public Partial Class PntFileText
                             ' columns 1-8, northing from 9-18, easting from 20-29, elevation from
                             ' 30-39 and description from 40-69, so column 19 is skipped. A start
                             ' past the end of a line yields "".
-                            StrPnt = IIf(IsValid(PntBeg.Text), Trim(Mid(LinStr, CInt(PntBeg.Text), CInt(PntWid.Text))), Format(TxtLin, "0"))
+                            StrPnt = If(IsValid(PntBeg.Text), Trim(Mid(LinStr, CInt(PntBeg.Text), CInt(PntWid.Text))), Format(TxtLin, "0"))
                             StrNor = Trim(Mid(LinStr, CInt(NorBeg.Text), CInt(NorWid.Text)))
                             StrEas = Trim(Mid(LinStr, CInt(EasBeg.Text), CInt(EasWid.Text)))
-                            StrElv = IIf(IsValid(ElvBeg.Text), Trim(Mid(LinStr, CInt(ElvBeg.Text), CInt(ElvWid.Text))), Trim(Mid(LinStr, CInt(ElvBeg.Text), CInt(ElvWid.Text))))
-                            StrDes = IIf(IsValid(DesBeg.Text), Trim(Mid(LinStr, CInt(DesBeg.Text), CInt(DesWid.Text))), "")
+                            StrElv = If(IsValid(ElvBeg.Text), Trim(Mid(LinStr, CInt(ElvBeg.Text), CInt(ElvWid.Text))), "0.00")
+                            StrDes = If(IsValid(DesBeg.Text), Trim(Mid(LinStr, CInt(DesBeg.Text), CInt(DesWid.Text))), "")
                         Else
                             ' Only the first character of the delimiter text is used. Empty fields
                             ' are kept, so two delimiters in a row shift every later field number
                             ' by one.
                             Dim TxtArr() As String = LinStr.Split(CChar(SplCha2))
                             ' Field numbers are 1-based, so field 1 is element 0.
-                            StrPnt = IIf(IsValid(PntFld.Text), Trim(TxtArr(CDbl(PntFld.Text) - 1)), Format(TxtLin, "0"))
+                            StrPnt = If(IsValid(PntFld.Text), Trim(TxtArr(CDbl(PntFld.Text) - 1)), Format(TxtLin, "0"))
                             StrNor = Trim(TxtArr(CInt(NorFld.Text) - 1))
                             StrEas = Trim(TxtArr(CInt(EasFld.Text) - 1))
                             If IsValid(ElvFld.Text) Then
@@ -193,9 +193,9 @@ Public Partial Class PntFileText
                             End If
                             StrDes = ""
                             If IsValid(DesFld.Text) Then
-                                ' The description is read only from lines with at least five
-                                ' fields, whatever DesFld names.
-                                If TxtArr.Length >= 5 Then
+                                ' The description is read only from lines that hold the field
+                                ' DesFld names.
+                                If TxtArr.Length >= CDbl(DesFld.Text) Then
                                     StrDes = Trim(TxtArr(CDbl(DesFld.Text) - 1))
                                 End If
                             End If

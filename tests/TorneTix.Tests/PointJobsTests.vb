@@ -908,6 +908,29 @@ Public Class PointJobsTests
         Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, Rows)
     End Sub
 
+    <Fact>
+    Public Sub PntFilTxtNumbersByLineAndReadsTheNamedDescriptionFieldWhenBoxesAreBlank()
+        NewWithPoints()
+        Dim Fil As String = PtFile("short.txt", "300.5,400.25,MH", "310,420,TC")
+        Dim Rows As New List(Of String)
+        PtDialog(New PntFileText(),
+               Sub(F)
+                   Find(Of Control)(F, "PriFil").Text = Fil
+                   Find(Of Button)(F, "Open").PerformClick()
+                   Find(Of Control)(F, "HdrIgn").Text = "0"
+                   Find(Of Control)(F, "PntFld").Text = ""
+                   Find(Of Control)(F, "EasFld").Text = "1"
+                   Find(Of Control)(F, "NorFld").Text = "2"
+                   Find(Of Control)(F, "ElvFld").Text = ""
+                   Find(Of Control)(F, "DesFld").Text = "3"
+                   Find(Of Button)(F, "Process").PerformClick()
+                   For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
+                       Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
+                   Next
+               End Sub)
+        Assert.Equal({"1|400.25|300.5|0.00|MH", "2|420|310|0.00|TC"}, Rows)
+    End Sub
+
 
     <Fact>
     Public Sub PntSetNxtKeepsTheSetNumberUntilThePointsPassIt()
