@@ -149,7 +149,10 @@ Public Class PntFileView
                             ' The "." placeholder gives the node an expand arrow only when the
                             ' folder has subfolders. An empty array has an upper bound of -1. The
                             ' placeholder is swapped for real children on first expand.
-                            If SubNfo.GetDirectories().GetUpperBound(0) >= 0 Then ChdNod.Nodes.Add(".")
+                            Try
+                                If SubNfo.GetDirectories().GetUpperBound(0) >= 0 Then ChdNod.Nodes.Add(".")
+                            Catch ex As UnauthorizedAccessException
+                            End Try
                         End If
                     End If
                 Next
@@ -254,8 +257,8 @@ Public Class PntFileView
                 If FilExt.Contains("*" + FilNfo.Extension.ToLower) Then
                     FilNam = FilNfo.Name                        'File Name
                     ' Size is shown in kilobytes, e.g. 2,560 bytes gives "3 kb". Files under 512
-                    ' bytes round to zero, which this format prints as " kb" with no digits.
-                    FilSiz = Format(FileLen(FilNfo.FullName) / 1024, "###,###,###") + " kb"
+                    ' bytes round to zero, which this format prints as "0 kb".
+                    FilSiz = Format(FileLen(FilNfo.FullName) / 1024, "###,###,##0") + " kb"
                     FilMod = CStr(FilNfo.LastWriteTime)         'Modified Date
                     FilTyp = PntExtDesc(FilNfo.Extension)       'File Type
                     FilLst.Rows.Add(FilNam, FilSiz, FilMod, FilTyp)
