@@ -255,9 +255,7 @@ Public Class PntGroupMgr
                ' At least three vertices are needed to enclose an area.
                If SpeCol.Count > 2 Then
                   For SelRow As Integer = 0 To WrkGrd.RowCount - 1
-                     Dim WrkAlt As PlanarEntity = CType(WrkGrd.Item(2, SelRow).Value, PlanarEntity)
-                     Dim WrkLoc As Point2d = CType(WrkGrd.Item(1, SelRow).Value, Point2d)
-                     Dim WrkPos As New Point3d(WrkAlt, WrkLoc)
+                     Dim WrkPos As New Point3d(CDbl(WrkGrd.Item(2, SelRow).Value), CDbl(WrkGrd.Item(1, SelRow).Value), 0.0)
                      If WrkPos.PntInPoly(SpeCol.Extents, SpeCol, False) Then WrkGrd.Rows(SelRow).Selected = DoAdd
                   Next
                Else

@@ -733,6 +733,28 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntGrpMgrAddsThePointsInsideAnObjectToTheGroup()
+        NewWithPoints("1,0,0,5,A", "2,5,5,15,B", "3,20,20,25,C")
+        PtTrans(Sub() Points.GroupAdd("IN"))
+        Dim Pl As New Polyline()
+        For Each V As Point2d In {New Point2d(2, 2), New Point2d(10, 2), New Point2d(10, 10), New Point2d(2, 10)}
+            Pl.AddVertexAt(Pl.NumberOfVertices, V, 0, 0, 0)
+        Next
+        Pl.Closed = True
+        Dim Hnd As String = PtEntity(Pl)
+        PtDialog(New PntGroupMgr(),
+                    Sub(F)
+                        Find(Of ListBox)(F, "GrpLst").Text = "IN"
+                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = "Add Inside Object"
+                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
+                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
+                    End Sub, {Hnd})
+        Dim Rng As String = ""
+        PtTrans(Sub() Rng = Points.GroupRange("IN"))
+        Assert.Equal("2", Rng)
+    End Sub
+
+    <Fact>
     Public Sub PntEdtSprWritesEditedCellsBackToThePoints()
         NewWithPoints("1,0,0,5,A", "2,1,0,15,B")
         PtDialog(New PntEditSpread(),
