@@ -268,6 +268,8 @@ Public Class PntInqCompare
             WrkGrd.ResumeLayout()
             EchoString(ActEdt, "DS> Generating Report, Please Wait ... " + (Now.Subtract(TmeDbs).TotalSeconds).ToString("0.0000 Seconds"), True)
             DoEvents()
+        Else
+            WrkGrd.Rows.Clear()
         End If
 
     End Sub
