@@ -81,7 +81,7 @@ Public Class PntInqStakeout
     End Sub
 
     Private Sub GenRep_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GenRep.Click
-        If GenStrings.IsValid(OccNam.Text) Or GenStrings.IsValid(BakNam.Text) Then
+        If GenStrings.IsValid(OccNam.Text) And GenStrings.IsValid(BakNam.Text) Then
             Using TrnAct As Transaction = ActDbs.TransactionManager.StartTransaction
                 '======================================================
                 Dim PntOcc As SurveyPoint = Points.GetPoint(OccNam.Text)
