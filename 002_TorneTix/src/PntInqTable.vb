@@ -187,6 +187,7 @@ Public Class PntInqTable
     Private Sub TplLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TplLst.SelectedIndexChanged
         Dim FilNam As String = GenDatFol & "\" & TplLst.Text & ".dwg"
         Dim PreBmp As System.Drawing.Bitmap = DwgBitmap(FilNam, 1.0F)
+        Dim OldImg As System.Drawing.Image = PreImg.Image
         If PreBmp IsNot Nothing Then
             PreImg.SizeMode = PictureBoxSizeMode.CenterImage
             ' The preview is drawn into a new bitmap so the loaded one can be disposed straight
@@ -194,11 +195,13 @@ Public Class PntInqTable
             Dim ImgBmp As System.Drawing.Bitmap = New System.Drawing.Bitmap(PreBmp.Width, PreBmp.Height)
             Dim ImgGrf As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(ImgBmp)
             ImgGrf.DrawImage(PreBmp, 0, 0)
+            ImgGrf.Dispose()
             PreBmp.Dispose()
             PreImg.Image = ImgBmp
         Else
             PreImg.Image = Nothing
         End If
+        If OldImg IsNot Nothing Then OldImg.Dispose()
     End Sub
 
 #End Region
