@@ -108,12 +108,12 @@ Public Class PntShapeWrite
                         '
                         Dim ShpFil, ShxFil, DbfFil As String
                         '
-                        ShpFil = OutFil.Text.Replace(".SHP", ".shp")
-                        ' The .shx and .dbf names come from replacing the lowercase ".shp", which
-                        ' is why ShpFil was lowercased first. For example, D:\TEMP\BOO.SHP gives
+                        ShpFil = IO.Path.ChangeExtension(OutFil.Text, ".shp")
+                        ' The .shx and .dbf names come from changing only the extension of ShpFil,
+                        ' which was set to lowercase ".shp" first. For example, D:\TEMP\BOO.SHP gives
                         ' BOO.shp, BOO.shx and BOO.dbf.
-                        ShxFil = ShpFil.Replace(".shp", ".shx")
-                        DbfFil = ShpFil.Replace(".shp", ".dbf")
+                        ShxFil = IO.Path.ChangeExtension(ShpFil, ".shx")
+                        DbfFil = IO.Path.ChangeExtension(ShpFil, ".dbf")
                         '
                         If IO.File.Exists(ShpFil) Then IO.File.Delete(ShpFil)
                         If IO.File.Exists(ShxFil) Then IO.File.Delete(ShxFil)
@@ -129,7 +129,9 @@ Public Class PntShapeWrite
                         '
                         Dim ObjTyp As Integer
                         Dim ObjLen As Integer
+                        Dim FilLen As Integer
                         '
+                        Try
                         ShpBin.Write(GenConvert.EndianInteger(9994)) ' File Code
                         ShpBin.Write(GenConvert.EndianInteger(0))    ' Unused
                         ShpBin.Write(GenConvert.EndianInteger(0))    ' Unused
@@ -184,12 +186,12 @@ Public Class PntShapeWrite
                                 ' Every column was added together with a SelCol entry, so this
                                 ' lookup always finds its key.
                                 ColHdr = SelCol.Item(DatNam)
-                                DatVal = Nothing
+                                DatVal = DBNull.Value
                                 '
                                 If ColHdr.Contains("¦") OrElse ColHdr.Contains("|") Then
                                     ' Field names containing "¦" or "|" are read from the point's
-                                    ' Extended dictionary. Item throws if a point lacks that key.
-                                    DatVal = ExtLst.Item(ColHdr)
+                                    ' Extended dictionary. A point that lacks that key leaves the cell empty.
+                                    If ExtLst.ContainsKey(ColHdr) Then DatVal = ExtLst.Item(ColHdr)
                                 Else
                                     ' Any other field is read as a late-bound property of
                                     ' SurveyPoint. The name must match a public property or the
@@ -209,7 +211,6 @@ Public Class PntShapeWrite
                         '
                         ' Fix Length
                         ' 
-                        Dim FilLen As Integer
                         '
                         ShpBin.BaseStream.Seek(24, SeekOrigin.Begin)
                         ' The file length is counted in 16-bit words. For example, 3 points give
@@ -217,7 +218,9 @@ Public Class PntShapeWrite
                         FilLen = ShpBin.BaseStream.Length / 2
                         ShpBin.Write(GenConvert.EndianInteger(FilLen))
                         '
+                        Finally
                         ShpBin.Close()
+                        End Try
                         ' Closing flushes the length patch and releases the file before the index
                         ' is written.
                         ActEdt.EchoString("DS> Writing Shape Geometry ... Done.", True)

@@ -715,6 +715,30 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntShpWrtLeavesTheFieldEmptyForAPointThatLacksItsData()
+        NewWithPoints("1,100,200,10,IP")
+        ' Only point 2 carries the PIPE|SIZE field, so point 1 has no value for that column.
+        PtTrans(Sub() Points.Add(New List(Of SurveyPoint) From {New SurveyPoint(New Point3d(130, 240, 14)) With {
+                    .Point = "2", .RawDescription = "CP", .Layer = "0",
+                    .Extended = New Dictionary(Of String, String) From {{"PIPE|SIZE", "300"}}}}, False))
+        Dim Shp As String = PtFile("size.shp")
+        PtDialog(New PntShapeWrite(),
+                    Sub(F)
+                        Find(Of Control)(F, "OutFil").Text = Shp
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Dim Got As New List(Of String)
+        Using Esri As New ShapeFile
+            Esri.Open(Shp)
+            For I As Integer = 0 To CInt(Esri.Count) - 1
+                Dim Dat As Dictionary(Of String, String) = Esri.ReadData(I)
+                Got.Add(Dat("POINT").Trim() & " " & Dat("PIPESIZE").Trim())
+            Next
+        End Using
+        Assert.Equal({"1 ", "2 300"}, Got)
+    End Sub
+
+    <Fact>
     Public Sub PntGrpMgrAddsThePointsInAnElevationRangeToTheGroup()
         NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,2,0,25,C", "4,3,0,12,D")
         PtTrans(Sub() Points.GroupAdd("MID"))
