@@ -365,6 +365,9 @@ Public Module PointList
             If GenStrings.ToInteger(PntOne.Point) < GenStrings.ToInteger(PntTwo.Point) Then
                 Return -1
             End If
+            If GenStrings.ToInteger(PntOne.Point) = GenStrings.ToInteger(PntTwo.Point) Then
+                Return 0
+            End If
             Return 1
 
         Else
@@ -372,6 +375,9 @@ Public Module PointList
             ' Return Value
             If PntOne.Point < PntTwo.Point Then
                 Return -1
+            End If
+            If PntOne.Point = PntTwo.Point Then
+                Return 0
             End If
             Return 1
 
