@@ -951,8 +951,8 @@ End Function
             PntEnt.Dispose()
         End If
 
-        ' IF WE GOT THIS FAR, MUST HAVE BEEN OK...
-        Relocate = True
+        ' GIVE BACK WHETHER THE POINT WAS MOVED...
+        Return Relocate
     End Function
 
     Public Function Relocate(ByRef PntLst As List(Of SurveyPoint)) As Boolean
@@ -2081,7 +2081,7 @@ End Function
                                 Dim AttCol As AttributeCollection = BlkTet.AttributeCollection
                                 ' LOOP THROUGH ATTRIBUTES SAVING MATCHED VALUES...
                                 For Each AttOid As ObjectId In AttCol
-                                    Dim AttRef As AttributeReference = CType(AttOid.GetObject(OpenMode.ForWrite), AttributeReference)
+                                    Dim AttRef As AttributeReference = CType(AttOid.GetObject(OpenMode.ForRead), AttributeReference)
                                     ' Every point-number attribute on a member is collected, and
                                     ' non-numeric numbers are kept for RangeString.
                                     If AttNam.Contains(AttRef.Tag) Then PntLst.Add(AttRef.TextString)
@@ -2241,6 +2241,7 @@ End Function
                     End If
                 Else
                     ' NON NUMBER FORCED RANGE...
+                    If InSeqc Then RangeString = RangeString & "-" & OldNum
                     RangeString = RangeString & "," & NewNum
                     InSeqc = False
                 End If
@@ -2455,11 +2456,13 @@ End Function
         ' Two numeric point numbers are compared as integers. Otherwise the two texts are compared
         ' as strings, so "A10" comes before "A9".
         If IsNumeric(PntOne.Point) AndAlso IsNumeric(PntTwo.Point) Then
-            ' The result is -1 only when the first point is strictly lower, and 1 in every other
-            ' case.
+            ' The result is -1 when the first point is strictly lower, 0 when both are equal, and
+            ' 1 otherwise.
             If DotNetSupp.GenStrings.ToInteger(PntOne.Point) < DotNetSupp.GenStrings.ToInteger(PntTwo.Point) Then Return -1
+            If DotNetSupp.GenStrings.ToInteger(PntOne.Point) = DotNetSupp.GenStrings.ToInteger(PntTwo.Point) Then Return 0
         Else
             If PntOne.Point < PntTwo.Point Then Return -1
+            If PntOne.Point = PntTwo.Point Then Return 0
         End If
         Return 1
     End Function

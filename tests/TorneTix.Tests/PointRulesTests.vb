@@ -72,6 +72,18 @@ Public Class PointRulesTests
     End Sub
 
     <Fact>
+    Public Sub AGroupRangeEndsTheRunOfNumbersBeforeAPointThatIsNoNumber()
+        NewWithPoints("1,0,0,0,A", "2,1,0,0,B", "3,2,0,0,C", "A5,3,0,0,E")
+        Dim Rng As String = ""
+        PtTrans(Sub()
+                    Points.GroupAdd("G1")
+                    Points.GroupPointsAdd("G1", New List(Of String) From {"1", "2", "3", "A5"})
+                    Rng = Points.GroupRange("G1")
+                End Sub)
+        Assert.Equal("1-3,A5", Rng)
+    End Sub
+
+    <Fact>
     Public Sub GroupsHoldTheirPointsThroughCopyRenameAndDelete()
         NewWithPoints("1,0,0,0,A", "2,1,0,0,B", "3,2,0,0,C")
         Dim Res As New List(Of String)
