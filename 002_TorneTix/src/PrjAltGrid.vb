@@ -133,7 +133,7 @@ Public Class PrjAltGrid
                 IntVal.Tag = GenStrings.ToDouble(IntVal.Text)
             Else
                 'Coordinate System is Geographic...
-                IntVal.Tag = CDbl(IntVal.Text.Replace("s", "")) / 3600.0
+                IntVal.Tag = GenStrings.ToDouble(IntVal.Text.Replace("s", "")) / 3600.0
             End If
         End If
 
@@ -317,8 +317,6 @@ Public Class PrjAltGrid
                 ' code.
                 SysNam.Text = Dat.AutCod
                 SysDes.Text = Dat.DesStr
-                If GenStrings.IsValid(SysUni.Text) Then SysDes.Text &= " " & GenStrings.ToCase(SysUni.Text, GenStrings.CaseMethod.Proper)
-                If GenStrings.IsValid(Dat.SysRef) Then SysDes.Text &= " / " & Dat.SysRef
                 IntVal.Items.Clear()
 
                 'Decimal Places are Dependent Upon the System...
@@ -343,6 +341,8 @@ Public Class PrjAltGrid
                     SysUni.Text = "Seconds"
                     LatLon = True
                 End If
+                If GenStrings.IsValid(SysUni.Text) Then SysDes.Text &= " " & GenStrings.ToCase(SysUni.Text, GenStrings.CaseMethod.Proper)
+                If GenStrings.IsValid(Dat.SysRef) Then SysDes.Text &= " / " & Dat.SysRef
 
                 'Enable Coordinate Window...
                 CrdFrm.Enabled = True
@@ -418,6 +418,7 @@ Public Class PrjAltGrid
                     If Ary.Length > 0 Then
                         'Retrieve Saved Block Data...
                         SysNam.Text = CType(Ary(2), TypedValue).Value
+                        SysNam_Validated(Nothing, Nothing)
                         LowNor.Text = CType(Ary(3), TypedValue).Value
                         LowEas.Text = CType(Ary(4), TypedValue).Value
                         HghNor.Text = CType(Ary(5), TypedValue).Value
@@ -473,6 +474,7 @@ Public Class PrjAltGrid
         If GenStrings.IsValid(SysNam.Text) Then
             'Yes...Is Window Selected?...
             If WinPik Then
+                If IntVal.Tag <= 0.0 Then MsgBox("Interval Not Set", MsgBoxStyle.Exclamation, Me.Text) : Exit Sub
                 'Yes...Create Lower Left and Upper Right Points...
                 Dim Pnt3 As New Point3d(GenStrings.ToDouble(LowEas.Text), GenStrings.ToDouble(LowNor.Text), 0.0)
                 Dim Pnt4 As New Point3d(GenStrings.ToDouble(HghEas.Text), GenStrings.ToDouble(HghNor.Text), 0.0)
@@ -552,11 +554,12 @@ Public Class PrjAltGrid
                     BlkRef.XData = RsB
 
                     'Commit All Changes...
+                    Dim BlkNam As String = BlkRef.Name
                     TrX.Commit()
 
                     'Report Attachment...
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, _
-                                             vbLf & "DS> Block (" & BlkRef.Name & ") Saved." _
+                                             vbLf & "DS> Block (" & BlkNam & ") Saved." _
                                              , True)
 
                 End Using
@@ -606,7 +609,7 @@ Public Class PrjAltGrid
             Rgt = CInt(Rgt / Dms) * Dms
             ' The interval is snapped too. The offered intervals of 5 to 60 seconds are multiples
             ' of five and pass unchanged.
-            GrdInt = CInt(GrdInt / Dms) * Dms
+            GrdInt = Math.Max(1, CInt(GrdInt / Dms)) * Dms
         End If
 
         'Load Northing Values into Local Array...
