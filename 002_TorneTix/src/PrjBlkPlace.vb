@@ -285,8 +285,8 @@ Public Class PrjBlkPlace
                 If (ColNam.ToUpper.Contains("LAYER")) Then BlkLay.Text = "[" & ColNam & "]"
             Next
             '
-            BlkNam.SelectedIndex = IIf(BlkNam.Items.Count > 0, 0, -1)
-            BlkLay.SelectedIndex = 0
+            If (Not (BlkNam.Text.StartsWith("[") AndAlso BlkNam.Items.Contains(BlkNam.Text))) Then BlkNam.SelectedIndex = IIf(BlkNam.Items.Count > 0, 0, -1)
+            If (Not (BlkLay.Text.StartsWith("[") AndAlso BlkLay.Items.Contains(BlkLay.Text))) Then BlkLay.SelectedIndex = 0
             BlkBld.Enabled = True
         End If
     End Sub

@@ -505,6 +505,29 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjBlkPlcKeepsTheBlockAndLayerColumnsItFoundInTheFile()
+        PrjKit.Drawing("UTM84-15N")
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dim Tbl As BlockTable = CType(Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite), BlockTable)
+            Dim Def As New BlockTableRecord With {.Name = "TREE"}
+            Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+            Trn.Commit()
+        End Using
+        ' The Area column sorts ahead of BlockName and Layer in the lists.
+        Dim CsvFil As String = PrjKit.TempPath("trees_area.csv")
+        File.WriteAllLines(CsvFil, {"Area,BlockName,Layer,Lat,Long,Elev", "7,TREE,TREES,45.0,-93.0,250"})
+        Using Frm As New PrjBlkPlace
+            Frm.Show()
+            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, CsvFil))
+            Find(Of ComboBox)(Frm, "BlkScl").Text = "1"
+            Find(Of ComboBox)(Frm, "BlkRot").Text = "0"
+            Find(Of Button)(Frm, "Accept").PerformClick()
+        End Using
+        Dim Ins As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Assert.Equal({"TREE", "TREES"}, {Ins.Name, Ins.Layer})
+    End Sub
+
+    <Fact>
     Public Sub PrjAltGrdDrawsTheAlternateSystemsGridAsABlock()
         PrjKit.Drawing("UTM84-15N")
         ShownDialog(Sub() Application.ShowModalDialog(New PrjAltGrid),
