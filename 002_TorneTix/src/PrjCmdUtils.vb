@@ -1441,6 +1441,9 @@ NoGo:
                                     ExtDrw.SaveAs(DwgNam, MapSav)
                                 End Using
                             Catch Ex As Exception
+                                HostApplicationServices.WorkingDatabase = PrvDbs
+                                EchoString(ActEdt, "DS> Processing File [" & Path.GetFileName(DwgNam) & "] ... Failed: " & Ex.Message, True)
+                                Continue For
                             End Try
                             '
                             ' Complete
@@ -1496,7 +1499,10 @@ NoGo:
                                     End Using
                                 Catch Ex As Exception
                                     '
-                                    ' Ignore any that fail
+                                    ' Report any that fail
+                                    HostApplicationServices.WorkingDatabase = PrvDbs
+                                    EchoString(ActEdt, "DS> Processing File [" & Path.GetFileName(DwgNam) & "] ... Failed: " & Ex.Message, True)
+                                    Continue For
                                 End Try
                                 '
                                 ' Print results
