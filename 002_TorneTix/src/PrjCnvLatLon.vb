@@ -163,7 +163,7 @@ Public Class PrjCnvLatLon
 
     Private Sub PntSel_Click(sender As System.Object, e As System.EventArgs) Handles PntSel.Click
         Dim Dlg As New SaveFileDialog
-        Dlg.Filter = ExtFilters(PntImportFilters)
+        Dlg.Filter = ExtFilters(PntExportFilters)
         Dlg.Title = "Select Output File"
         ' An existing file is chosen without an overwrite warning.
         Dlg.OverwritePrompt = False
@@ -201,6 +201,7 @@ Public Class PrjCnvLatLon
                 Dim LatLon As String = ""
                 Dim BufLng, BufLat, BufEle As Double
                 Dim LinFld As New List(Of String)(Lin.Split(","c))
+                If LinFld.Count < 3 Then Continue For
                 If UseDMS.Checked Then
                     BufLng = Dms2DD(LinFld(2))
                     BufLat = Dms2DD(LinFld(1))
@@ -259,6 +260,9 @@ Public Class PrjCnvLatLon
 
                 Ndx += 1
             Next
+            Do While Ndx < ResGrd.Rows.Count AndAlso Not ResGrd.Rows(Ndx).IsNewRow
+                ResGrd.Rows.RemoveAt(Ndx)
+            Loop
 
             If RunPrj Then
                 ' The results are matched to grid rows by index, so TransformPoints must return

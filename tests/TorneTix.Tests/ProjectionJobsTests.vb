@@ -250,6 +250,27 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjCnvLlcSkipsABlankLineAmongTheTypedLatLons()
+        PrjKit.Drawing("UTM84-15N")
+        Dim OutFil As String = PrjKit.TempPath("cnvllc_gap.csv")
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjCnvLatLon),
+            Sub(f)
+                Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
+                Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
+                Find(Of RadioButton)(f, "UseDPD").Checked = True
+                Find(Of RadioButton)(f, "OutFil").Checked = True
+                Find(Of TextBox)(f, "PntFil").Text = OutFil
+                Find(Of TextBox)(f, "RawTxt").Text = "1,45.0,-93.0,250.0,Corner" & vbCrLf & vbCrLf & "2,45.1,-93.0,251.0,Pin"
+                PrjKit.ClickTool(f, "PrcDat")
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Lines As String() = File.ReadAllLines(OutFil)
+        Assert.Equal(2, Lines.Length)
+        Assert.StartsWith("1,", Lines(0))
+        Assert.True(Lines(1).StartsWith("2,") AndAlso Lines(1).Contains("4994"), Lines(1))
+    End Sub
+
+    <Fact>
     Public Sub PrjDwgSysStoresTheChosenSystemInTheDrawing()
         PrjKit.Drawing("")
         ShownDialog(Sub() Application.ShowModalDialog(New PrjDwgSysSet),
