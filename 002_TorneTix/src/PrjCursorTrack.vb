@@ -186,19 +186,19 @@ Public Class PrjCursorTrack
     End Sub
 
     Private Sub DocCreated(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
-        ' Hooks whatever document is active, so it relies on the new document being current when
-        ' DocumentCreated fires.
-        AddHandler Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf DocCommandEnded
-        AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf HoverCallBack
+        ' Hooks the created document, or the active one when called directly from Load.
+        Dim Doc As Document = If(e IsNot Nothing, e.Document, Application.DocumentManager.MdiActiveDocument)
+        AddHandler Doc.CommandEnded, AddressOf DocCommandEnded
+        AddHandler Doc.Editor.PointMonitor, AddressOf HoverCallBack
         ' Undoes the disable done when the last document closed.
         Me.Enabled = True
     End Sub
 
 
     Private Sub DocCommandEnded(ByVal sender As Object, ByVal e As CommandEventArgs)
-        ' Both the enable button and the echo option must be on, even for the system-refresh
-        ' commands.
-        If SysEna.Checked AndAlso CrdEch.Checked Then
+        ' Both the enable button and the echo option must be on for the echo; the system-refresh
+        ' commands always run.
+        If (SysEna.Checked AndAlso CrdEch.Checked) OrElse e.GlobalCommandName.ToUpper = "ADESETCRDSYS" OrElse e.GlobalCommandName.ToUpper = "PRJDWGSYS" Then
             ' These commands can change the drawing's system, so row 0 and DwgSys are read again.
             If e.GlobalCommandName.ToUpper = "ADESETCRDSYS" Then
                 DocActivated(Nothing, Nothing)
@@ -227,6 +227,10 @@ Public Class PrjCursorTrack
                             NorStr = Format(SysPnt.Y, FmtStr)
                         End If
                         ElvStr = Format(SysPnt.Z, FmtStr)
+                    ElseIf LpdRot = 0 Then
+                        EasStr = Format(LastPoint.X, FmtStr)
+                        NorStr = Format(LastPoint.Y, FmtStr)
+                        ElvStr = Format(LastPoint.Z, FmtStr)
                     End If
 
                     SupExtEditor.EchoString(SupExtEditor.ActEdt(), String.Format("{0}  N:{1}  E:{2}", Sys, NorStr, EasStr), True)
@@ -286,10 +290,12 @@ Public Class PrjCursorTrack
                         CrdGrd(3, LpdRot).Value = HgtStr
                     End If
                 Next
-                CrdGrd.ResumeLayout()
                 ' Clears the selection highlight that the updates would otherwise leave.
                 CrdGrd.CurrentCell = Nothing
             Catch ex As System.Exception
+                SupExtEditor.EchoString(SupExtEditor.ActEdt(), ex.Message, True)
+            Finally
+                CrdGrd.ResumeLayout()
             End Try
         End If
     End Sub
