@@ -150,7 +150,7 @@ Partial Public Class PrjDwgHarvest
                         SrcFil = ""
                         If Not File.Exists(DwgPat) Then
                             SrcFil = "Skipped, Drawing File Missing!"
-                        ElseIf File.Exists(DwgPat.ToLower.Replace("dwg", "dwl")) Then
+                        ElseIf File.Exists(Path.ChangeExtension(DwgPat, ".dwl")) Then
                             SrcFil = "Skipped, Drawing Lock Found!"
                         ElseIf (File.GetAttributes(DwgPat) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                             SrcFil = "Skipped, Drawing is Read Only!"
@@ -171,8 +171,9 @@ Partial Public Class PrjDwgHarvest
                                 Using Trans As Transaction = ExtDbs.TransactionManager.StartTransaction
                                     ' The host points at the side database while its values are
                                     ' read. USrDbs was captured first so the active drawing's
-                                    ' database can be put back once the file is closed.
+                                    ' database can be put back before the file is closed.
                                     HostApplicationServices.WorkingDatabase = ExtDbs
+                                    Try
 
                                     SrcRec.DwgNam = ExtDbs.Filename
                                     ' FingerprintGuid comes wrapped in braces. The braces are
@@ -220,11 +221,13 @@ Partial Public Class PrjDwgHarvest
                                         Next
                                     End If
 
+                                    Finally
+                                        HostApplicationServices.WorkingDatabase = USrDbs
+                                    End Try
                                 End Using
                             End Using
-                            ' This runs after both Using blocks have ended, so the side database
-                            ' is already disposed when the working database returns to the active
-                            ' drawing.
+                            ' The Finally above has already returned the working database to the
+                            ' active drawing before the side database was disposed.
                             HostApplicationServices.WorkingDatabase = USrDbs
                             DbsRec.Add(SrcRec)
 
@@ -263,13 +266,15 @@ Partial Public Class PrjDwgHarvest
                                     DatRow &= DatRec.MaxPnt.X & ","
                                     DatRow &= DatRec.MaxPnt.Z & ","
 
+                                    DatRow &= """"
                                     If Not (DatRec.PrpDat Is Nothing) Then
                                         For Each KvpVal As KeyValuePair(Of String, String) In DatRec.PrpDat
                                             ' All properties share the final column, each pair
                                             ' followed by a space.
-                                            DatRow &= KvpVal.Key & ":" & KvpVal.Value & " "
+                                            DatRow &= Replace(KvpVal.Key & " " & KvpVal.Value, """", """""") & " "
                                         Next
                                     End If
+                                    DatRow &= """"
 
                                     Dcf.WriteLine(DatRow)
 
@@ -292,9 +297,9 @@ Partial Public Class PrjDwgHarvest
                                         Dim ExtBnd As New Extents3d(DatRec.MinPnt, DatRec.MaxPnt)
                                         ' The source and active coordinate system codes are
                                         ' compared case-insensitively. The outline is reprojected
-                                        ' only when they differ; otherwise the extents are used as
-                                        ' read.
-                                        If Not DatRec.CrdSys.ToUpper.Equals(DwgSys.ToUpper) Then
+                                        ' only when the source has a code and they differ;
+                                        ' otherwise the extents are used as read.
+                                        If IsValid(DatRec.CrdSys) AndAlso Not DatRec.CrdSys.ToUpper.Equals(DwgSys.ToUpper) Then
                                             ExtBnd = Project.TransformExtents(DatRec.CrdSys, DwgSys, ExtBnd)
                                         End If
                                         Dim LstPnt As List(Of Point3d) = ExtBnd.Points2D
@@ -412,7 +417,7 @@ Partial Public Class PrjDwgHarvest
 
                                     '============================================================================================ Point
                                     Kml.AppendLine(StrDup(3, vbTab) & "<Placemark>")
-                                    Kml.AppendLine(StrDup(4, vbTab) & "<name>" & Path.GetFileNameWithoutExtension(DatRec.DwgNam) & "</name>")
+                                    Kml.AppendLine(StrDup(4, vbTab) & "<name>" & System.Security.SecurityElement.Escape(Path.GetFileNameWithoutExtension(DatRec.DwgNam)) & "</name>")
                                     Kml.Append(StrDup(4, vbTab) & "<description><![CDATA[<table>")
                                     If (Not DatRec.PrvBmp Is Nothing) Then
                                         ' The preview is embedded as a base64 PNG data URI, so the
@@ -439,7 +444,7 @@ Partial Public Class PrjDwgHarvest
                                     End If
                                     Kml.Append("</table>]]></description>" & vbNewLine)
                                     Kml.AppendLine(StrDup(4, vbTab) & "<styleUrl>")
-                                    Kml.AppendLine(StrDup(5, vbTab) & "#m_ylw-pushpin")
+                                    Kml.AppendLine(StrDup(5, vbTab) & "#s_ylw-pushpin")
                                     Kml.AppendLine(StrDup(4, vbTab) & "</styleUrl>")
                                     Kml.AppendLine(StrDup(4, vbTab) & "<Point>")
                                     Kml.AppendLine(StrDup(5, vbTab) & "<coordinates>")
@@ -456,7 +461,7 @@ Partial Public Class PrjDwgHarvest
 
                             Kml.AppendLine(StrDup(1, vbTab) & "</Document>")
                             Kml.AppendLine("</kml>")
-                            Using Kmf As New StreamWriter(TarFil.Text, False, System.Text.Encoding.Default)
+                            Using Kmf As New StreamWriter(TarFil.Text, False, New System.Text.UTF8Encoding(False))
                                 Kmf.Write(Kml.ToString)
                                 Kmf.Close()
                             End Using
@@ -522,8 +527,8 @@ Partial Public Class PrjDwgHarvest
 
                         End If
 
-                        ' The target is opened only if a file now exists at TarFil.
-                        If TarRun.Checked AndAlso IO.File.Exists(TarFil.Text) Then
+                        ' A file target is opened only if a file now exists at TarFil.
+                        If TarRun.Checked AndAlso Not TarDwg.Checked AndAlso IO.File.Exists(TarFil.Text) Then
                             System.Diagnostics.Process.Start(TarFil.Text)
                         End If
 
