@@ -207,9 +207,9 @@ Public Class PrjDwgSysSet
                 Using FilDwgDbs As New Database(False, True)
 
                     'Read file 
-                    FilDwgDbs.ReadDwgFile(DwgFile, FileOpenMode.OpenForReadAndWriteNoShare, True, "")
+                    FilDwgDbs.ReadDwgFile(DwgFile, FileOpenMode.OpenForReadAndAllShare, True, "")
                     ' CloseInput(True) reads every object into memory and releases the file. This
-                    ' ends the exclusive lock taken by OpenForReadAndWriteNoShare before the
+                    ' ends the shared read access taken by OpenForReadAndAllShare before the
                     ' record is read.
                     FilDwgDbs.CloseInput(True)
 
@@ -389,12 +389,6 @@ Public Class PrjDwgSysSet
 
                 'Implant information 
                 SysNam.Text = PrjDat.AutCod : SysNum.Text = PrjDat.EpsCod : SysDes.Text = PrjDat.DesStr
-                ' SysUni is only refreshed further down, so this appends the units held before
-                ' this call. On the first load SysUni is empty and nothing is appended.
-                If IsValid(SysUni.Text) Then SysDes.Text = SysDes.Text & " " & ToCase(SysUni.Text, CaseMethod.Proper)
-
-                'Add the system reference 
-                If IsValid(PrjDat.SysRef) Then SysDes.Text = SysDes.Text & " / " & PrjDat.SysRef
 
                 'Set the drawing units 
                 If PrjDat.SysTyp = "P" Then
@@ -414,10 +408,17 @@ Public Class PrjDwgSysSet
                     SysUni.Tag = PrjDat.UniVal
 
                 Else
-                    ' Non-projected systems get tag 0, which Accept then sends to INSUNITS. Only
-                    ' the tag is reset here, not the text.
-                    SysUni.Tag = 0
+                    ' Non-projected systems get tag 0, which Accept then sends to INSUNITS. The
+                    ' unit text is cleared as well.
+                    SysUni.Tag = 0 : SysUni.Text = ""
                 End If
+
+                ' SysUni now holds the units of this system, so they are appended here. When it
+                ' is empty nothing is appended.
+                If IsValid(SysUni.Text) Then SysDes.Text = SysDes.Text & " " & ToCase(SysUni.Text, CaseMethod.Proper)
+
+                'Add the system reference 
+                If IsValid(PrjDat.SysRef) Then SysDes.Text = SysDes.Text & " / " & PrjDat.SysRef
 
             End If
 
