@@ -29,6 +29,7 @@ Partial Public Class PrjExcelParse
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
         If GenStrings.IsValid(RowBeg.Text) AndAlso GenStrings.IsValid(RowEnd.Text) Then
             Dim newxls As Object
+            Dim prgrun As Boolean = False
             Try
                 Dim bRow As Integer
                 Dim eRow As Integer
@@ -58,6 +59,7 @@ Partial Public Class PrjExcelParse
                 ' start row, the loop below does not run.
                 dRow = eRow - bRow + 1
                 Call ProgressInit(ActEdt, "Processing: ", dRow)
+                prgrun = True
                 For iRow = bRow To eRow
                     'Read in the source coordinate
                     vals = ValueCheck(newxls.Cells(iRow, SrcNor.Tag).Value)
@@ -73,6 +75,7 @@ Partial Public Class PrjExcelParse
                 Next
                 Call ProgressStop(ActEdt)
             Catch ex As Exception
+                If prgrun Then Call ProgressStop(ActEdt)
                 MsgBox("Excel Does Not Appear Ready", MsgBoxStyle.Exclamation, Text)
             Finally
                 ' Drops the COM reference on every path.
