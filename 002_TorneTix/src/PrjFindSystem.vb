@@ -21,8 +21,8 @@ Public Class PrjFindSystem
 
         If ResGrd.SelectedRows.Count = 1 Then
             ' Column 0 is NamCol, the system code. With FullRowSelect and MultiSelect off, the
-            ' current row is the single selected row.
-            Dim StrCod As String = CType(ResGrd.Item(0, ResGrd.CurrentCell.RowIndex).Value, String)
+            ' single selected row is the one read.
+            Dim StrCod As String = CType(ResGrd.Item(0, ResGrd.SelectedRows(0).Index).Value, String)
             Using DbsDbs As Transaction = ActDbs.TransactionManager.StartTransaction()
                 DwgCodeSet(StrCod)
                 DbsDbs.Commit()
