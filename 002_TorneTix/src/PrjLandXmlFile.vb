@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 
 Imports System.Math
 Imports System.Text
@@ -48,6 +49,11 @@ Public Partial Class PrjLandXmlFile
                 EchoString(ActEdt, "DS> Processing LandXML File ... ", False)
                 GenSystem.DoEvents()
 
+                ' LandXML numbers use a dot for decimals whatever the machine's culture, so they
+                ' are read and written in the invariant culture.
+                Dim cul As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+                Try
                 Using trans As AcDb.Transaction = ActDbs().TransactionManager.StartTransaction()
 
                     Using pX As New ProjectX(SrcCod.Text, TarCod.Text)
@@ -129,8 +135,8 @@ Public Partial Class PrjLandXmlFile
                             Dim allS As XmlNodeList = aln.SelectNodes(".//lx:Alignment", nsm)
                             For Each all As XmlNode In allS
                                 'Units
-                                all.Attributes("length").InnerText = CDbl(all.Attributes("length").InnerText) * ups
-                                all.Attributes("staStart").InnerText = CDbl(all.Attributes("staStart").InnerText) * ups
+                                all.Attributes("length").InnerText = (Double.Parse(all.Attributes("length").InnerText, CultureInfo.InvariantCulture) * ups).ToString(CultureInfo.InvariantCulture)
+                                all.Attributes("staStart").InnerText = (Double.Parse(all.Attributes("staStart").InnerText, CultureInfo.InvariantCulture) * ups).ToString(CultureInfo.InvariantCulture)
 
                                 ' Every alignment must have a CoordGeom. Only its direct children
                                 ' are walked.
@@ -573,6 +579,9 @@ Public Partial Class PrjLandXmlFile
                     End Using
                     trans.Commit()
                 End Using
+                Finally
+                    Threading.Thread.CurrentThread.CurrentCulture = cul
+                End Try
 
                 EchoString(ActEdt, "DS> Processing LandXML File ... " & Now.Subtract(ts).TotalSeconds.ToString("0.0000 Seconds"), True)
                 GenSystem.DoEvents()
@@ -670,16 +679,9 @@ Public Partial Class PrjLandXmlFile
                     SrcNum.Text = CStr(.EpsCod)
                     SrcDes.Text = CStr(.DesStr)
 
-                    If GenStrings.IsValid(SrcUni.Text) Then
-                        SrcDes.Text &= " " & GenStrings.ToCase(SrcUni.Text, 4)
-                    End If
-
-                    If GenStrings.IsValid(.SysRef) Then
-                        SrcDes.Text &= " / " & .SysRef
-                    End If
-
                     ' Only systems of type "P" get a unit value in the Tag. Unit values other than
-                    ' 2 and 6 leave the previous units text in place.
+                    ' 2 and 6 leave the units text empty.
+                    SrcUni.Text = ""
                     If (.SysTyp = "P") Then
                         Select Case .UniVal
                             Case 2
@@ -690,6 +692,14 @@ Public Partial Class PrjLandXmlFile
                         SrcUni.Tag = .UniVal
                     Else
                         SrcUni.Tag = 0
+                    End If
+
+                    If GenStrings.IsValid(SrcUni.Text) Then
+                        SrcDes.Text &= " " & GenStrings.ToCase(SrcUni.Text, 4)
+                    End If
+
+                    If GenStrings.IsValid(.SysRef) Then
+                        SrcDes.Text &= " / " & .SysRef
                     End If
 
 
@@ -756,14 +766,7 @@ Public Partial Class PrjLandXmlFile
                     TarNum.Text = CStr(.EpsCod)
                     TarDes.Text = CStr(.DesStr)
 
-                    If GenStrings.IsValid(TarUni.Text) Then
-                        TarDes.Text &= " " & GenStrings.ToCase(TarUni.Text, 4)
-                    End If
-
-                    If GenStrings.IsValid(.SysRef) Then
-                        TarDes.Text &= " / " & .SysRef
-                    End If
-
+                    TarUni.Text = ""
                     If (.SysTyp = "P") Then
                         Select Case .UniVal
                             Case 2
@@ -774,6 +777,14 @@ Public Partial Class PrjLandXmlFile
                         TarUni.Tag = .UniVal
                     Else
                         TarUni.Tag = 0
+                    End If
+
+                    If GenStrings.IsValid(TarUni.Text) Then
+                        TarDes.Text &= " " & GenStrings.ToCase(TarUni.Text, 4)
+                    End If
+
+                    If GenStrings.IsValid(.SysRef) Then
+                        TarDes.Text &= " / " & .SysRef
                     End If
 
 

@@ -492,6 +492,42 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjXmlFilKeepsDotDecimalsUnderACommaCulture()
+        PrjKit.Drawing("")
+        Dim SrcFil As String = PrjKit.TempPath("road.xml")
+        Dim TarFil As String = PrjKit.TempPath("road_utm.xml")
+        File.WriteAllText(SrcFil, "<?xml version=""1.0""?>" & vbLf &
+            "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"" version=""1.2"">" &
+            "<Units><Metric linearUnit=""meter"" areaUnit=""squareMeter"" volumeUnit=""cubicMeter""/></Units>" &
+            "<Application name="""" desc="""" version="""" manufacturer="""" manufacturerURL="""" timeStamp=""""/>" &
+            "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.5</CgPoint></CgPoints>" &
+            "<Alignments><Alignment name=""A"" length=""100.5"" staStart=""0.0""><CoordGeom>" &
+            "<Curve radius=""50.25""><Start>45.0 -93.0</Start><Center>45.0 -92.999</Center><End>45.001 -92.999</End></Curve>" &
+            "</CoordGeom></Alignment></Alignments></LandXML>")
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            ShownDialog(Sub() Application.ShowModalDialog(New PrjLandXmlFile),
+                Sub(f)
+                    Find(Of TextBox)(f, "SrcFil").Text = SrcFil
+                    Find(Of TextBox)(f, "TarFil").Text = TarFil
+                    Find(Of TextBox)(f, "SrcCod").Text = "LL84"
+                    Find(Of TextBox)(f, "TarCod").Text = "UTM84-15N"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Dim Doc As New System.Xml.XmlDocument()
+        Doc.Load(TarFil)
+        Assert.Equal("100.5", Doc.GetElementsByTagName("Alignment")(0).Attributes("length").Value)
+        Assert.Equal("50.25", Doc.GetElementsByTagName("Curve")(0).Attributes("radius").Value)
+        Dim Nez As String() = Doc.GetElementsByTagName("CgPoint")(0).InnerText.Split(" "c)
+        Near(4982950.4, CDbl(Nez(0)), 0.5)
+        Assert.Equal("250.5", Nez(2))
+    End Sub
+
+    <Fact>
     Public Sub PrjBlkPlcInsertsBlocksAtTheLatLonsOfACsvFile()
         PrjKit.Drawing("UTM84-15N")
         Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
