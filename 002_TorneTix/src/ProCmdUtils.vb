@@ -81,7 +81,7 @@ Module ProCmdUtils
                             .Keywords.Add("Csv")
                             .Keywords.Add("dXf")
                             .Keywords.Add("dWg")
-                            .Keywords.Default = CStr(DotNetSupp.GenRegistry.RegGetValue("MapWorks", sRegSect, "OutOpt", "dXf"))
+                            .Keywords.Default = sFilTyp
                         End With
                         Dim oTypRes As PromptResult = SupExtEditor.ActEdt.GetKeywords(oTypOpt)
                         If oTypRes.Status = PromptStatus.OK Or oTypRes.Status = PromptStatus.Keyword Then
@@ -120,11 +120,13 @@ Module ProCmdUtils
                                     ' e.g. "dWg" gives "*.dwg".
                                     .Filter = "Output File (*." & sFilTyp.ToLower & ")|*." & sFilTyp.ToLower & ""
                                     .Title = "Designate Output File"
-                                    .InitialDirectory = SupExtEditor.DwgPath(SupExtEditor.ActEdt)
+                                    .InitialDirectory = sFilPth
                                     If oDlgFil.ShowDialog = DialogResult.OK Then
                                         Dim oLayNam As New List(Of String)
                                         Dim oClrNdx As New List(Of Integer)
                                         Dim oAllPly As New List(Of List(Of Point2d))
+                                        Dim oAllExt As New Extents3d
+                                        Dim bExtSet As Boolean = False
                                         Dim oTxnMgr As TransactionManager = SupExtDatabase.ActDbs.TransactionManager
                                         ' The source transaction stays open while every selected
                                         ' object is read, and is committed only after the last
@@ -140,6 +142,11 @@ Module ProCmdUtils
                                                 ' reported and left out of the output.
                                                 If oVerLst.Count > 2 Then
                                                     oAllPly.Add(oVerLst)
+                                                    If SupExtExtents3d.IsValid(oObjExt) Then
+                                                        If bExtSet Then oAllExt.AddExtents(oObjExt) Else oAllExt = oObjExt
+                                                        bExtSet = True
+                                                    End If
+                                                    If bExtSet Then oObjExt = oAllExt
                                                     Select Case sFilTyp
                                                         Case "Csv"
                                                             ' Append is False and the write runs once per
@@ -159,7 +166,7 @@ Module ProCmdUtils
                                                         Case "dXf", "dWg"
                                                             ' A standalone database with default tables, not
                                                             ' opened in any document window.
-                                                            Dim oNewDbs As New Database(True, False)
+                                                            Using oNewDbs As New Database(True, False)
                                                             Using oNewTxn As Transaction = oNewDbs.TransactionManager.StartTransaction
                                                                 Dim oModSpc As BlockTableRecord = SupExtDatabase.ModelSpace(oNewDbs, OpenMode.ForWrite)
                                                                 ' iIndexer pairs each polyline with the entry at the
@@ -185,8 +192,8 @@ Module ProCmdUtils
                                                                 ' (500,130)-(500,100), (500,100)-(0,100).
                                                                 If sAddExt = "Yes" Then
                                                                     ' The frame is drawn only when
-                                                                    ' SupExtExtents3d.IsValid accepts oObjExt, which is
-                                                                    ' filled for the current object.
+                                                                    ' SupExtExtents3d.IsValid accepts oObjExt, which holds
+                                                                    ' the combined extents of the objects exported so far.
                                                                     If SupExtExtents3d.IsValid(oObjExt) Then
                                                                         Dim oLinLft As New Line(New Point3d(oObjExt.MinPoint.X, oObjExt.MinPoint.Y, 0.0), New Point3d(oObjExt.MinPoint.X, oObjExt.MaxPoint.Y, 0.0))
                                                                         oModSpc.AppendEntity(oLinLft)
@@ -218,6 +225,7 @@ Module ProCmdUtils
                                                                 SupExtDatabase.ZoomExtents(oNewDbs)
                                                                 oNewDbs.SaveAs(oDlgFil.FileName, SupExtEditor.DwgVersEnum(sDwgVer))
                                                             End If
+                                                            End Using
                                                         Case Else
                                                     End Select
                                                 Else
