@@ -106,6 +106,8 @@ Public Class ProObjects
     Private Sub IntersectObjs(ByVal PntLst As List(Of Point3d), ByVal IgnOid As ObjectId)
 
         PlnPts.Clear()
+        ProPts.Clear()
+        Accept.Enabled = False
 
         Dim LyrLst As String = ""
         Dim CkdLst = ProLay.CheckedItems
@@ -158,7 +160,7 @@ Public Class ProObjects
                         End If
                         If IgnZer.Checked And Not PntPic.Z = 0 Then
                             PlnPts.Add(PntPic)
-                        Else
+                        ElseIf Not IgnZer.Checked Then
                             PlnPts.Add(PntPic)
                         End If
                     Next
@@ -175,6 +177,8 @@ Public Class ProObjects
             Dim PlnDst As Double
 
             ProPts.Clear()
+
+            If PlnPts.Count = 0 Then Exit Sub
 
             ' Station is cumulative plan distance, and Z becomes the profile height. For example,
             ' (0,0,100), (3,4,102), (3,10,101) gives (0,100), (5,102), (11,101).
@@ -274,6 +278,7 @@ Public Class ProObjects
         Dim PicOpt As PromptEntityOptions = New PromptEntityOptions(vbLf & "DS> Select Profile Path:")
 
         PicOpt.SetRejectMessage(vbLf & "DS> Selection Error !")
+        PicOpt.AddAllowedClass(GetType(Curve), False)
 
         Dim PicRes As PromptEntityResult = ActEdt.GetEntity(PicOpt)
 
