@@ -150,13 +150,13 @@ Public Class ProPolyline
     Private Sub HorInt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles HorInt.Validated
 
         ' Without a pick there is no station range. The first and last points are taken as the
-        ' ends, so this relies on stations increasing in vertex order.
+        ' ends, whichever way the stations run along the vertices.
         If ProPts.Count = 0 Then Exit Sub
 
         ' A negative interval is passed for the low edge and a positive one for the high edge.
-        GrdLft.Text = RoundBy(ProPts(0).X, -ToInteger(HorInt.Text)).ToString("0.00")
+        GrdLft.Text = RoundBy(Math.Min(ProPts(0).X, ProPts(ProPts.Count - 1).X), -ToInteger(HorInt.Text)).ToString("0.00")
 
-        GrdRgt.Text = RoundBy(ProPts(ProPts.Count - 1).X, +ToInteger(HorInt.Text)).ToString("0.00")
+        GrdRgt.Text = RoundBy(Math.Max(ProPts(0).X, ProPts(ProPts.Count - 1).X), +ToInteger(HorInt.Text)).ToString("0.00")
 
     End Sub
 
