@@ -97,7 +97,7 @@ Public Class ProObjects
         If ProPts.Count > 0 Then
 
             HorPnt = ProPts(ProPts.Count - 1).X
-            GrdRgt.Text = GenDouble.RoundBy(HorPnt, 0.0 + GenStrings.ToInteger(HorInt.Text)).ToString("0.00")
+            GrdRgt.Text = GenDouble.RoundBy(HorPnt, 0.0 + GenStrings.ToDouble(HorInt.Text)).ToString("0.00")
 
         End If
 
@@ -336,9 +336,9 @@ Public Class ProObjects
 
     Private Sub VerInt_Validated(sender As Object, e As EventArgs) Handles VerInt.Validated
 
-        ' The interval is read as an integer, and "0.0 +" makes it Double. The top passes it
-        ' positive and the bottom negative, so keep the signs paired.
-        Dim ElvInt As Double = GenStrings.ToInteger(VerInt.Text)
+        ' The interval is read as a Double, as the grid is drawn. The top passes it positive and
+        ' the bottom negative, so keep the signs paired.
+        Dim ElvInt As Double = GenStrings.ToDouble(VerInt.Text)
 
         GrdTop.Text = GenDouble.RoundBy(GenStrings.ToDouble(ElvMax.Text), 0.0 + ElvInt).ToString("0.00")
         GrdBot.Text = GenDouble.RoundBy(GenStrings.ToDouble(ElvMin.Text), 0.0 - ElvInt).ToString("0.00")

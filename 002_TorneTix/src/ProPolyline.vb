@@ -154,9 +154,9 @@ Public Class ProPolyline
         If ProPts.Count = 0 Then Exit Sub
 
         ' A negative interval is passed for the low edge and a positive one for the high edge.
-        GrdLft.Text = RoundBy(Math.Min(ProPts(0).X, ProPts(ProPts.Count - 1).X), -ToInteger(HorInt.Text)).ToString("0.00")
+        GrdLft.Text = RoundBy(Math.Min(ProPts(0).X, ProPts(ProPts.Count - 1).X), -ToDouble(HorInt.Text)).ToString("0.00")
 
-        GrdRgt.Text = RoundBy(Math.Max(ProPts(0).X, ProPts(ProPts.Count - 1).X), +ToInteger(HorInt.Text)).ToString("0.00")
+        GrdRgt.Text = RoundBy(Math.Max(ProPts(0).X, ProPts(ProPts.Count - 1).X), +ToDouble(HorInt.Text)).ToString("0.00")
 
     End Sub
 
@@ -335,9 +335,9 @@ Public Class ProPolyline
     Private Sub VerInt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerInt.Validated
 
         ' This works from the elevation labels, which read 0.00 before any pick.
-        GrdTop.Text = RoundBy(ToDouble(ElvMax.Text), +ToInteger(VerInt.Text)).ToString("0.00")
+        GrdTop.Text = RoundBy(ToDouble(ElvMax.Text), +ToDouble(VerInt.Text)).ToString("0.00")
 
-        GrdBot.Text = RoundBy(ToDouble(ElvMin.Text), -ToInteger(VerInt.Text)).ToString("0.00")
+        GrdBot.Text = RoundBy(ToDouble(ElvMin.Text), -ToDouble(VerInt.Text)).ToString("0.00")
 
     End Sub
 

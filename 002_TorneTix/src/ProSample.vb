@@ -99,9 +99,9 @@ Public Class ProSample
 
             '--- Draw View Points
             For Each CurLst As List(Of Point2d) In WrkCol
-                ComDrawing.DrawView(ProStr, CurLst, ColItm, ObjectId.Null, "Continuous")
+                ComDrawing.DrawView(ProStr, CurLst, ColIdx(ColItm), ObjectId.Null, "Continuous")
                 ' **** Increment Index
-                ColItm = IIf(ColItm < ColIdx.Count, ColItm + 1, 0)
+                ColItm = IIf(ColItm < ColIdx.Count - 1, ColItm + 1, 0)
             Next
 
             '--- Close to End Database Changes
@@ -158,7 +158,7 @@ Public Class ProSample
 
         GrdLft.Text = "0.00"
         ' Uses MaxSta only. Before any path is sampled, MaxSta holds its field default of 0.
-        GrdRgt.Text = RoundBy(MaxSta, 0 + ToInteger(HorInt.Text)).ToString("0.00")
+        GrdRgt.Text = RoundBy(MaxSta, 0 + ToDouble(HorInt.Text)).ToString("0.00")
 
     End Sub
 
@@ -339,15 +339,15 @@ Public Class ProSample
         Dim RefDis As PromptDoubleResult = ActEdt.GetDistance(RefOpt)
         If RefDis.Status = PromptStatus.OK Then
             '--- Update Text
-            SmpDis.Text = RefDis.Value.ToString("0")
+            SmpDis.Text = RefDis.Value.ToString()
         End If
     End Sub
 
     Private Sub VerInt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerInt.Validated
 
         ' The top edge passes +interval to RoundBy and the bottom edge passes -interval.
-        GrdTop.Text = RoundBy(ToDouble(ElvMax.Text), 0 + ToInteger(VerInt.Text)).ToString("0.00")
-        GrdBot.Text = RoundBy(ToDouble(ElvMin.Text), 0 - ToInteger(VerInt.Text)).ToString("0.00")
+        GrdTop.Text = RoundBy(ToDouble(ElvMax.Text), 0 + ToDouble(VerInt.Text)).ToString("0.00")
+        GrdBot.Text = RoundBy(ToDouble(ElvMin.Text), 0 - ToDouble(VerInt.Text)).ToString("0.00")
 
     End Sub
 
@@ -384,11 +384,11 @@ Public Class ProSample
                 SmpLst.Add(SmpPnt)
             Next
         End If
-        SmpLst.Add(TmpPly.Length)
+        If Not SmpLst.Contains(TmpPly.Length) Then SmpLst.Add(TmpPly.Length)
         '--- Loop through Existing Segments
         For Each CurPnt As Point3d In PntLst
             '--- Get Distance from Start
-            Dim CurDis As Double = TmpPly.GetDistAtPoint(CurPnt)
+            Dim CurDis As Double = TmpPly.GetDistAtPoint(New Point3d(CurPnt.X, CurPnt.Y, 0))
             If Not SmpLst.Contains(CurDis) Then
                 SmpLst.Add(CurDis)
             End If
@@ -455,7 +455,7 @@ Public Class ProSample
             Surfaces.Deactivate()
         Next
         '--- Update Profile Limits
-        If WrkCol.Count > 0 Then
+        If WrkCol.Count > 0 AndAlso MinSta <= MaxSta Then
             ' **** Adjust Values
             ElvMin.Tag = MinElv
             ' Tag keeps the unrounded value, while Text shows two decimals.
