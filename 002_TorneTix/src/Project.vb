@@ -219,7 +219,9 @@ Public Module Project
 
     End If
 
-    CatNam = CatDic(SysNam)
+    If Not CatDic.TryGetValue(SysNam, CatNam) Then
+      CatNam = ""
+    End If
 
     Return CatNam
 
@@ -656,8 +658,8 @@ Public Module Project
   Public Function Systems(ByVal CatNam As String) As List(Of PrjDatRec)
 
     Dim RetLst As New List(Of PrjDatRec)
-    ' CatNam must hold both parts, "Pri, Sec". A category with only a primary part has no
-    ' SepLst(1).
+    ' CatNam holds "Pri, Sec" or Pri alone. A category with only a primary part is matched
+    ' against an empty SecGrp.
     Dim KeyVal As String = CatNam.Replace(", ", "|")
     Dim SepLst As List(Of String) = KeyVal.Split("|").ToList
     Dim PriCol, SecCol As Integer
@@ -668,7 +670,7 @@ Public Module Project
     ' This does not call Initialize, so SysTbl and NamCol must already be set.
     For I = 0 To SysTbl.Rows.Count - 1
       Dim ChkRow As DataRow = SysTbl.Rows(I)
-      If ChkRow(PriCol).Equals(SepLst(0)) AndAlso ChkRow(SecCol).Equals(SepLst(1)) Then
+      If ChkRow(PriCol).Equals(SepLst(0)) AndAlso ChkRow(SecCol).Equals(If(SepLst.Count > 1, SepLst(1), "")) Then
         Dim EpsVal As String
         EpsVal = CType(ChkRow(NamCol), String)
         Dim SysRec As PrjDatRec = SystemDetails(EpsVal)
@@ -1141,8 +1143,9 @@ Public Module Project
     Dim EpsCod As Integer = 1
     Dim EpsLst As New List(Of Integer)
 
-    ' Any string mentioning WGS_1984 maps to GeoSys before the EPSG and keyword tests run.
-    If PrjStr.Contains("WGS_1984") Then
+    ' A string mentioning WGS_1984 without a PROJCS maps to GeoSys before the EPSG and keyword
+    ' tests run.
+    If PrjStr.Contains("WGS_1984") AndAlso Not PrjStr.ToUpper.Contains("PROJCS") Then
 
       ' this is the standard GCS for LatLon usage
       PrjNam = GeoSys

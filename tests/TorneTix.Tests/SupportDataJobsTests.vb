@@ -200,5 +200,7 @@ Public Class SupportDataJobsTests
         Assert.Equal("TX83-CF", Project.EvaluatePrjString("PROJCS[""NAD_1983_StatePlane_Texas_Central_FIPS_4203_Feet"",GEOGCS[""GCS_North_American_1983"",DATUM[""D_North_American_1983""]],UNIT[""Foot_US"",0.3048006096012192]]"))
         Assert.Equal("LL27", Project.EvaluatePrjString("GEOGCS[""GCS_North_American_1927"",DATUM[""D_North_American_1927"",SPHEROID[""Clarke_1866"",6378206.4,294.9786982]]]"))
         Assert.Equal("", Project.EvaluatePrjString("PROJCS[""Mars_Equidistant"",GEOGCS[""GCS_Mars_2000""]]"))
+        ' A projected system on the WGS 1984 datum is not the lat/long system of that datum.
+        Assert.Equal("", Project.EvaluatePrjString("PROJCS[""WGS_1984_UTM_Zone_15N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984""]],UNIT[""Meter"",1.0]]"))
     End Sub
 End Class
