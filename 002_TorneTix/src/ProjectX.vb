@@ -171,8 +171,8 @@ Public Class ProjectX : Implements IDisposable
     LcPnts(0) = CDbl(IIf(Me.SrcCRS.IsLatLong, LcPnts(0) * Proj4CSharp.Proj4CSharp.DEG_TO_RAD, LcPnts(0)))
     LtPnts(0) = CDbl(IIf(Me.SrcCRS.IsLatLong, LtPnts(0) * Proj4CSharp.Proj4CSharp.DEG_TO_RAD, LtPnts(0)))
     Me.SrcCRS.Transform(Me.TarCRS, 1, 1, LcPnts, LtPnts, ElvVals)
-    HorVal = LcPnts(0)
-    VerVal = LtPnts(0)
+    HorVal = CDbl(IIf(Me.TarCRS.IsLatLong, LcPnts(0) * Proj4CSharp.Proj4CSharp.RAD_TO_DEG, LcPnts(0)))
+    VerVal = CDbl(IIf(Me.TarCRS.IsLatLong, LtPnts(0) * Proj4CSharp.Proj4CSharp.RAD_TO_DEG, LtPnts(0)))
     ElvVal *= Me.ElvScl
     Exit Sub
   End Sub
