@@ -115,12 +115,12 @@ Public Class SecConnect
                   ElseIf GenDouble.FuzzEqual(SvpAng, 90.0, GenStrings.ToDouble(DefTol.Text)) Then
                     ' Points near 90 degrees get negative offsets, capped by Maximum Left. Points
                     ' near 270 get positive offsets, capped by Maximum Right.
-                    If SvpLen <= GenStrings.ToDouble(MaxLft.Text) Then
+                    If SvpLen <= GenStrings.ToDouble(MaxLft.Text) AndAlso Not OffLen.ContainsKey(-SvpLen) Then
                       OffLen.Add(-SvpLen, LinPnt)
                       SvpSet.Add(Svp)
                     End If
                   ElseIf GenDouble.FuzzEqual(SvpAng, 270.0, GenStrings.ToDouble(DefTol.Text)) Then
-                    If SvpLen <= GenStrings.ToDouble(MaxRgt.Text) Then
+                    If SvpLen <= GenStrings.ToDouble(MaxRgt.Text) AndAlso Not OffLen.ContainsKey(+SvpLen) Then
                       OffLen.Add(+SvpLen, LinPnt)
                       SvpSet.Add(Svp)
                     End If
@@ -251,7 +251,7 @@ Public Class SecConnect
       Dim GrpNms As List(Of String) = GroupNames()
       GrpLst.Items.AddRange(GrpNms.ToArray)
       ' Setting the index raises SelectedIndexChanged, which loads SvyPts for the first group.
-      GrpLst.SelectedIndex = 0
+      If GrpLst.Items.Count > 0 Then GrpLst.SelectedIndex = 0
       Dim AliNms As List(Of String) = Alignments.GetList()
       If AliNms.Count > 0 Then
         AliLst.Items.AddRange(AliNms.ToArray)

@@ -419,6 +419,20 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecConPtsTakesOnePointWhereTwoLieAtTheSameOffset()
+        NewWithPoints()
+        CivAlign("CL", 1000, 0, 20, 200, 20)
+        PtAddPoints("XS", "1,50,20,99,CL", "2,50,40,101,EP", "3,50,40,101,EP", "4,50,-10,102,EP")
+        PtDialog(New SecConnect,
+                 Sub(f)
+                     Find(Of ComboBox)(f, "GrpLst").SelectedItem = "XS"
+                     Fill(f, "CenTol=0.5", "DefTol=1", "MaxLft=50", "MaxRgt=50", "SerNam=CL-Points")
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        Assert.Equal({"CL-Points: 50,40,101 50,20,99 50,-10,102"}, Sections())
+    End Sub
+
+    <Fact>
     Public Sub SecSmpLidMakesASectionOfTheCloudAlongEachSample()
         NewDrawing()
         Dim Las As String = SdLas(Path.Combine(SdScratch(), "plane.las"))
