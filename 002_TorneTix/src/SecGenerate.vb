@@ -122,6 +122,7 @@ Partial Public Class SecGenerate
     Private Sub AliLst_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AliLst.SelectedIndexChanged
         ' Rows are cleared first so a failed or empty alignment leaves an empty grid.
         SecGrd.Rows.Clear()
+        StaLst.Clear()
         Using AcTrans As Transaction = ActDbs().TransactionManager.StartTransaction                     'start a transaction 
             AliInf = Alignments.GetInfo(AliLst.Text)                                                        'get this alignment
             If AliInf.HorOid.IsValid Then                                                                       'if we are good
