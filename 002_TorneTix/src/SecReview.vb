@@ -113,8 +113,10 @@ Public Class SecReview
           Dim Rec As BlockTableRecord = Blt(SecLst.Text).GetObject(OpenMode.ForRead)
           Using Bmp As Bitmap = SupExtBlockRec.ImageCapture(Rec, PicBox.Width, PicBox.Height, GenStrings.ToDouble(ZomFac.Text))
             ' Bmp is disposed at End Using, so the clone is what stays on display.
+            Dim OldBmp As Bitmap = DisBmp
             DisBmp = Bmp.Clone
             PicBox.Image = DisBmp
+            If OldBmp IsNot Nothing Then OldBmp.Dispose()
           End Using
         End Using
       End If
@@ -130,7 +132,7 @@ Public Class SecReview
     ' "<folder>\<name>.dwg". With nothing selected, the folder prompt still appears and no file is
     ' written.
     If SecLst.SelectedItems.Count = 1 Then
-      Dim SFD As New SaveFileDialog
+      Using SFD As New SaveFileDialog
       SFD.Filter = "AutoCAD Drawing File (*.dwg)|*.dwg"
       SFD.Title = "Create Drawing File"
       SFD.FileName = SecLst.Text
@@ -142,8 +144,9 @@ Public Class SecReview
           SupExtBlockRec.WriteToFile(btr, SFD.FileName, False)
         End Using
       End If
+      End Using
     Else
-      Dim FBD As New FolderBrowserDialog
+      Using FBD As New FolderBrowserDialog
       FBD.Description = "Select Folder"
       FBD.ShowNewFolderButton = False
       FBD.SelectedPath = ActEdt.DwgPath
@@ -162,6 +165,7 @@ Public Class SecReview
         Next
         ActEdt.ProgressStop()
       End If
+      End Using
     End If
   End Sub
 
@@ -206,6 +210,7 @@ Public Class SecReview
           Dim PrmInd As Integer = 0
           Dim BmpOut As Bitmap = Nothing
           ActEdt.ProgressInit("Processing: ", SecLst.SelectedItems.Count)
+          Try
           Using tr As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim Blt As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
             For Each SecNam As String In SecLst.SelectedItems
@@ -218,8 +223,9 @@ Public Class SecReview
                   BmpOut.Save(FilNam, ImgCodInf, myEncoderParameters)
                 Else
                   myEncoderParameters.Param(0) = New EncoderParameter(myEncoder, EncoderValue.FrameDimensionPage)
-                  Dim BmpTmp As Bitmap = Bmp.Clone()
-                  BmpOut.SaveAdd(BmpTmp, myEncoderParameters)
+                  Using BmpTmp As Bitmap = Bmp.Clone()
+                    BmpOut.SaveAdd(BmpTmp, myEncoderParameters)
+                  End Using
                 End If
 
                 ' Flush runs only after the frame whose index equals the selection count minus
@@ -235,6 +241,9 @@ Public Class SecReview
             ActEdt.ProgressStop()
             tr.Commit()
           End Using
+          Finally
+            If BmpOut IsNot Nothing Then BmpOut.Dispose()
+          End Try
         End If
       End Using
     End If
