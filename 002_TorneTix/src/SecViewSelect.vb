@@ -11,7 +11,13 @@ Public Class SecViewSelect
     Private ObjKey As String = "SelVueSel"
 
     Private Sub MainForm_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.HandleDestroyed
-
+        If Me.RecreatingHandle = True Then Exit Sub
+        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf Me.DocCreated
+        RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf Me.DocActivated
+        RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf Me.DocToBeDestroyed
+        For Each OpnDoc As Document In Application.DocumentManager
+            RemoveHandler OpnDoc.CommandEnded, AddressOf Me.DocCommandEnded
+        Next
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -51,7 +57,9 @@ Public Class SecViewSelect
     End Sub
 
     Private Sub BakFst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BakFst.Click
-        Me.SecLst.SelectedIndex = 0
+        If Me.SecLst.Items.Count > 0 Then
+            Me.SecLst.SelectedIndex = 0
+        End If
     End Sub
 
     Private Sub BakOne_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BakOne.Click
@@ -129,7 +137,10 @@ Public Class SecViewSelect
     Private Sub DocCreated(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
 
         'we add the handlers
-        AddHandler Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf Me.DocCommandEnded
+        Dim NewDoc As Document = If(e IsNot Nothing, e.Document, Application.DocumentManager.MdiActiveDocument)
+        If NewDoc IsNot Nothing Then
+            AddHandler NewDoc.CommandEnded, AddressOf Me.DocCommandEnded
+        End If
 
         'we enable the control
         Me.Enabled = True
