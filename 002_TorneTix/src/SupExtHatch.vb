@@ -49,9 +49,11 @@ Public Module SupExtHatch
 
                         ' Polyline loops already carry a vertex and bulge per corner, so they are
                         ' copied one to one.
-                        PolTem.AddVertexAt(PolVerNum, PolVerOne.Vertex, PolVerOne.Bulge, 1, 1)
+                        PolTem.AddVertexAt(PolVerNum, PolVerOne.Vertex, PolVerOne.Bulge, 0, 0)
 
                     Next
+
+                    PolTem.Closed = True
 
                     btr.AppendEntity(PolTem)
 
@@ -108,6 +110,8 @@ Public Module SupExtHatch
 
                         ' A loop that returns to its start would leave a duplicate vertex, so it
                         ' is removed and the polyline is marked closed instead.
+                        If PolTem.NumberOfVertices = 0 Then Continue For
+
                         If PolTem.GetPoint2dAt(PolTem.NumberOfVertices - 1) = PolTem.GetPoint2dAt(0) Then
 
                             PolTem.RemoveVertexAt(PolTem.NumberOfVertices - 1)
@@ -160,9 +164,11 @@ Public Module SupExtHatch
 
                     Dim PolVerOne As BulgeVertex = PolVer(PolVerNum)
 
-                    PolTem.AddVertexAt(PolVerNum, PolVerOne.Vertex, PolVerOne.Bulge, 1, 1)
+                    PolTem.AddVertexAt(PolVerNum, PolVerOne.Vertex, PolVerOne.Bulge, 0, 0)
 
                 Next
+
+                PolTem.Closed = True
 
                 ' Key "O" marks a loop whose type flags include External, and "I" marks any other
                 ' loop. StringPolyline sorts on this key.
@@ -208,6 +214,8 @@ Public Module SupExtHatch
                         End If
 
                     Next
+
+                    If PolTem.NumberOfVertices = 0 Then PolTem.Dispose() : Continue For
 
                     If PolTem.GetPoint2dAt(PolTem.NumberOfVertices - 1) = PolTem.GetPoint2dAt(0) Then
 
