@@ -47,9 +47,11 @@ Public Module SupExtLine
         Dim TemX As Double = PrjPnt.X - DerVar * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)
         Dim TemY As Double = PrjPnt.Y + DerVar * (LinObj.EndPoint.X - LinObj.StartPoint.X)
 
-        ' Elevation follows the line's grade by horizontal distance from the start; the foot may
+        ' Elevation follows the line's grade by signed horizontal distance from the start; the foot may
         ' fall outside the segment.
         DisTot = SupExtMath.Distance(LinObj.StartPoint, New Point3d(TemX, TemY, 0))
+        If (TemX - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) +
+            (TemY - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y) < 0 Then DisTot = -DisTot
         LinLen = SupExtMath.Distance(LinObj.StartPoint, LinObj.EndPoint)
 
         '   Calculate Elevation
