@@ -446,10 +446,11 @@ Partial Public Module SupExtMath
     <System.Runtime.CompilerServices.Extension()> _
     Public Function PntPerpendicular(ByVal BegPnt As Point3d, ByVal EndPnt As Point3d, ByVal PrjPnt As Point3d) As Point3d
 
-        Dim LinLen As Double = SupExtMath.Distance(BegPnt, PrjPnt)
         Dim LinVal As Double = SupExtMath.Distance(BegPnt, EndPnt)
-        ' Elevation is interpolated by the distance from BegPnt to PrjPnt over the line's
-        ' horizontal length.
+        Dim LinLen As Double = ((PrjPnt.X - BegPnt.X) * (EndPnt.X - BegPnt.X) +
+                        (PrjPnt.Y - BegPnt.Y) * (EndPnt.Y - BegPnt.Y)) / LinVal
+        ' Elevation is interpolated by the distance from BegPnt to the perpendicular foot of
+        ' PrjPnt over the line's horizontal length.
         Dim TemZ As Double = BegPnt.Z + ((LinLen / LinVal) * (EndPnt.Z - BegPnt.Z))
 
         Dim XNumber As Double = ((EndPnt.Y - BegPnt.Y) * (PrjPnt.X - BegPnt.X) -
