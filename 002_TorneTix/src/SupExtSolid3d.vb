@@ -52,7 +52,7 @@ Public Module SupExtSolid3d
                     'count or number of triangles
                     Dim TriCnt As Integer = BinRdr.ReadInt32
 
-                    For IntCnt1 = 0 To CUInt(TriCnt - 1)
+                    For IntCnt1 = 1 To CUInt(TriCnt)
                         ' Skip the 12-byte facet normal; the three vertices follow as 32-bit
                         ' floats.
                         BinRdr.BaseStream.Seek(12, System.IO.SeekOrigin.Current)
