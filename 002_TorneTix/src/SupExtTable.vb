@@ -138,9 +138,9 @@ Public Module SupExtTable
             End With
         End If
 
-        ' This equals HeaderRow clamped at 0. Title and header shown give 1, one of them gives 0,
+        ' This equals HeaderRow plus 1, clamped at 0. Title and header shown give 2, one of them gives 1,
         ' and neither or an invalid style gives 0.
-        RowVal = Math.Max(0, RowVal - 1)
+        RowVal = Math.Max(0, RowVal)
 
         Return RowVal
     End Function

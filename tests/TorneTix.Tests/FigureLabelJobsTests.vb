@@ -307,6 +307,34 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub SymbolLegendWritesItsRowsBelowTheTitleAndHeader()
+        NewDrawing()
+        For Each Nam As String In {"TREE", "POLE"}
+            Dim Rec As ObjectId = CivTrans(Function()
+                                               Dim Db As Database = SupExtDatabase.ActDbs
+                                               Dim Bt As BlockTable = Db.BlockTableId.GetObject(OpenMode.ForWrite)
+                                               Dim Blk As New BlockTableRecord With {.Name = Nam}
+                                               Dim BlkId As ObjectId = Bt.Add(Blk)
+                                               Db.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Blk, True)
+                                               Return BlkId
+                                           End Function)
+            Add(New BlockReference(New Point3d(5, 5, 0), Rec))
+        Next
+        For Each Opt As String In {"IncIns", "ColCnt", "ColDes"}
+            DotNetSupp.GenRegistry.RegPutValue("MapWorks", "GenSymLeg", Opt, "Yes")
+        Next
+        Behind(Sub() GenLegends.SymbolLegend(), "Add", "0,100")
+        Dim Tbl As Table = OfType(Of Table)().Single()
+        Dim All As List(Of String) = Cells(Tbl)
+        Dim Cols As Integer = Tbl.Columns.Count
+        ' Title and header come first; every row below them is a symbol with its count.
+        Assert.Equal("Symbol Table", All(0))
+        Assert.False(IsNumeric(All(Cols + 2)))
+        Assert.All(Enumerable.Range(2, Tbl.Rows.Count - 2), Sub(r) Assert.True(IsNumeric(All(r * Cols + 2))))
+        Assert.Equal({"POLE", "TREE"}, {All((Tbl.Rows.Count - 2) * Cols + 1), All((Tbl.Rows.Count - 1) * Cols + 1)})
+    End Sub
+
+    <Fact>
     Public Sub FigureJobsRefuseWhatTheyCannotWorkOn()
         SdPlaneTin("Ground")
         Dim Closed As String = Pline3d(True, 10, 10, 104, 20, 10, 105, 20, 20, 105)
