@@ -207,7 +207,7 @@ Public Module SupExtTransform
     End Function
 
     ''' <summary>
-    ''' The result is True only where a case sets it. Ellipse, hatch, multileader, polygon mesh,
+    ''' The result is True only where a case sets it. Ellipse, a polygon mesh that is not simple,
     ''' sub-D mesh and unlisted classes return False. AvgScl defaults to 1, which leaves scaled
     ''' objects at their current size.
     ''' </summary>
@@ -220,6 +220,7 @@ Public Module SupExtTransform
                     ChkObj.XLine1Point = PntLst(1)
                     ChkObj.XLine2Point = PntLst(2)
                 End Using
+                SetPoints = True
             Case "AcDbArc"
                 Using ChkObj As Arc = ChkOid.GetObject(OpenMode.ForWrite)
                     ChkObj.Center = PntLst(0)
@@ -267,13 +268,15 @@ Public Module SupExtTransform
                     For Loopindex As Integer = 0 To ChkObj.NumberOfLoops - 1
                         Dim loop2D As HatchLoop = ChkObj.GetLoopAt(Loopindex)
                         Dim loopTyp As HatchLoopTypes = ChkObj.LoopTypeAt(Loopindex)
-                        If ChkObj.LoopTypeAt(Loopindex) And HatchLoopTypes.Polyline = HatchLoopTypes.Polyline Then
+                        If (ChkObj.LoopTypeAt(Loopindex) And HatchLoopTypes.Polyline) = HatchLoopTypes.Polyline Then
                             For vertIndex As Integer = 0 To loop2D.Polyline.Count - 1
                                 ' Z is dropped; hatch boundary vertices are 2D.
                                 Dim loopVertex As Point2d = New Point2d(PntLst(pLstrecter).X, PntLst(pLstrecter).Y)
                                 loop2D.Polyline.Item(vertIndex).Vertex = loopVertex
                                 pLstrecter += 1
                             Next
+                            ChkObj.RemoveLoopAt(Loopindex)
+                            ChkObj.InsertLoopAt(Loopindex, loop2D)
                         Else
                             For Each curve As Curve2d In loop2D.Curves
                                 If TypeOf curve Is LineSegment2d Then
@@ -293,6 +296,7 @@ Public Module SupExtTransform
                     ChkObj.Visible = False
                     ChkObj.Visible = True
                 End Using
+                SetPoints = True
 
             Case "AcDbLine"
                 Using ChkObj As Line = ChkOid.GetObject(OpenMode.ForWrite)
@@ -304,6 +308,7 @@ Public Module SupExtTransform
                 Using ChkObj As MLeader = ChkOid.GetObject(OpenMode.ForWrite)
                     ChkObj.SetFirstVertex(0, PntLst(0))
                 End Using
+                SetPoints = True
             Case "AcDbMline"
                 Using ChkObj As Mline = ChkOid.GetObject(OpenMode.ForWrite)
                     For i As Integer = 0 To ChkObj.NumberOfVertices - 1
@@ -361,6 +366,7 @@ Public Module SupExtTransform
                                 Vtx += 1
                             End If
                         Next
+                        SetPoints = True
                     End If
                 End Using
             Case "AcDbPolyline"
@@ -383,8 +389,8 @@ Public Module SupExtTransform
                             Using acVtx2d As Vertex2d = acObjId.GetObject(OpenMode.ForWrite)
                                 acVtx2d.Position = PntLst(Vtx)
                             End Using
+                            Vtx += 1
                         End If
-                        Vtx += 1
                     Next
                     acPoly2.ConstantWidth *= AvgScl
                 End Using
@@ -397,8 +403,8 @@ Public Module SupExtTransform
                             Using acVtx3d As PolylineVertex3d = acObjId.GetObject(OpenMode.ForWrite)
                                 acVtx3d.Position = PntLst(Vtx)
                             End Using
+                            Vtx += 1
                         End If
-                        Vtx += 1
                     Next
                 End Using
                 SetPoints = True
@@ -441,11 +447,17 @@ Public Module SupExtTransform
                 SetPoints = True
             Case "AcDbSpline"
                 Using acSpline As Spline = ChkOid.GetObject(OpenMode.ForWrite)
-                    ' Only fit points are written, over NumFitPoints. A spline with no fit points
-                    ' keeps its shape.
-                    For i As Integer = 0 To acSpline.NumFitPoints - 1
-                        acSpline.SetFitPointAt(i, PntLst(i))
-                    Next
+                    ' Control points are written when the spline has them, otherwise fit points,
+                    ' matching the order GetPoints uses.
+                    If acSpline.NumControlPoints > 0 Then
+                        For i As Integer = 0 To acSpline.NumControlPoints - 1
+                            acSpline.SetControlPointAt(i, PntLst(i))
+                        Next
+                    Else
+                        For i As Integer = 0 To acSpline.NumFitPoints - 1
+                            acSpline.SetFitPointAt(i, PntLst(i))
+                        Next
+                    End If
                 End Using
                 SetPoints = True
             Case "AcDbSubDMesh"

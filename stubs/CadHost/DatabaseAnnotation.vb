@@ -200,6 +200,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetLoopAt(loopIndex As Integer) As HatchLoop
             Return DirectCast(_loops(loopIndex).CopyPart(), HatchLoop)
         End Function
+        Public Sub RemoveLoopAt(loopIndex As Integer)
+            Touch()
+            _loops.RemoveAt(loopIndex)
+        End Sub
+        Public Sub InsertLoopAt(loopIndex As Integer, hatchLoop As HatchLoop)
+            Touch()
+            _loops.Insert(loopIndex, DirectCast(hatchLoop.CopyPart(), HatchLoop))
+        End Sub
         Public Function LoopTypeAt(loopIndex As Integer) As HatchLoopTypes
             Return _loops(loopIndex).LoopType
         End Function

@@ -1187,6 +1187,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim Pts As List(Of Point3d) = FitPolygon()
             Return Pts(Math.Min(index, Pts.Count - 1))
         End Function
+        ''' <summary>Moving a control point drops the fit data, as the curve no longer passes through it.</summary>
+        Public Sub SetControlPointAt(index As Integer, point As Point3d)
+            Touch()
+            If _ctl.Count = 0 Then
+                _ctl.AddRange(FitPolygon())
+                _fit.Clear()
+            End If
+            _ctl(index) = point
+        End Sub
         Private Function FitPolygon() As List(Of Point3d)
             Dim L As New List(Of Point3d) From {_fit(0)}
             L.AddRange(_fit)

@@ -251,6 +251,25 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub TransformMovesHatchBoundariesAndSplines()
+        NewDrawing()
+        Dim Hat As New Hatch()
+        Hat.SetHatchPattern(HatchPatternType.PreDefined, "SOLID")
+        Hat.AppendLoop(HatchLoopTypes.External, New Point2dCollection({New Point2d(0, 0), New Point2d(10, 0), New Point2d(10, 10)}), New DoubleCollection({0, 0, 0}))
+        Dim HatH As String = Add(Hat)
+        Dim SplH As String = Add(New Spline(New Point3dCollection({New Point3d(0, 0, 0), New Point3d(5, 5, 0), New Point3d(10, 0, 0)}), 4, 0))
+        ' Old to new: turned 90 degrees anticlockwise and moved by 100,100.
+        Behind(Job("GenCmdUtils.Transform"), "Helmert", "Points", "0,0", "10,0", "0,10", "100,100", "100,110", "90,100", "all", "", "No")
+        Dim Lp As HatchLoop = CType(ByHandle(HatH), Hatch).GetLoopAt(0)
+        Assert.Equal({New Point2d(100, 100), New Point2d(100, 110), New Point2d(90, 110)},
+                     Lp.Polyline.Cast(Of BulgeVertex)().Select(Function(v) New Point2d(Math.Round(v.Vertex.X, 6) + 0, Math.Round(v.Vertex.Y, 6) + 0)))
+        ' The spline keeps its shape: its ends are the turned ends.
+        Dim Spl As Spline = ByHandle(SplH)
+        Assert.Equal(New Point3d(100, 100, 0), Rounded3(Spl.StartPoint))
+        Assert.Equal(New Point3d(100, 110, 0), Rounded3(Spl.EndPoint))
+    End Sub
+
+    <Fact>
     Public Sub LinetypeLegendTabulatesTheLinetypesInUse()
         NewDrawing()
         Dim Db As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
