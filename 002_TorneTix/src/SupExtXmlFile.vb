@@ -7,7 +7,7 @@ Public Module SupExtXmlFile
         ' Spaces become commas so space- and comma-separated lists split the same way, e.g. "1
         ' 2,3" gives "1", "2", "3".
         Dim CrdStr As String = ChkNod.InnerText.Replace(" ", ",")
-        Dim CrdSet As List(Of String) = CrdStr.Split(CChar(",")).ToList()
+        Dim CrdSet As List(Of String) = CrdStr.Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries).ToList()
         ' A missing srsDimension attribute means 2. Any value other than 2 or 3 returns an empty
         ' list.
         Dimensions = ToInteger(TryFetch(ChkNod.Attributes, "srsDimension", "2"))
@@ -20,7 +20,7 @@ Public Module SupExtXmlFile
                 RetValue.Add(New Autodesk.AutoCAD.Geometry.Point3d(CrdXAxs, CrdYAxs, 0.0))
             Next
         ElseIf Dimensions = 3 Then
-            For ScnLng As Integer = 0 To CrdSet.Count - 2 Step 3
+            For ScnLng As Integer = 0 To CrdSet.Count - 3 Step 3
                 Dim CrdXAxs As Double = ToDouble(CrdSet(ScnLng + 0))
                 Dim CrdYAxs As Double = ToDouble(CrdSet(ScnLng + 1))
                 Dim CrdZAxs As Double = ToDouble(CrdSet(ScnLng + 2))
