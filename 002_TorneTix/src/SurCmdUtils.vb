@@ -728,8 +728,8 @@ Public Module SurCmdUtils
                         Next
                         ActBlr.AppendEntity(FacRec)
                         ActTrn.AddNewlyCreatedDBObject(FacRec, True)
+                        NewCnt += 1
                       End If
-                      NewCnt += 1
                     End If
                   End Using
                 End If
@@ -810,7 +810,7 @@ Public Module SurCmdUtils
         If PltGet.Status = PromptStatus.OK Then
           Dim DisPmt As New PromptDistanceOptions(vbCrLf & "DS> Distance Along Interval:") With {.DefaultValue = DotNetSupp.GenRegistry.RegGetValue("MapWorks", CmdKey, "IntVal", 10.0), .AllowNone = True}
           Dim DisInt As PromptDoubleResult = ActEdt.GetDistance(DisPmt)
-          If DisInt.Status = PromptStatus.OK Then
+          If DisInt.Status = PromptStatus.OK AndAlso DisInt.Value > 0 Then
             Dim PlnCrv As Curve = Nothing
             DotNetSupp.GenRegistry.RegPutValue("MapWorks", CmdKey, "IntVal", DisInt.Value)
             Select Case PltGet.ObjectId.ObjectClass.Name
@@ -1087,8 +1087,8 @@ Public Module SurCmdUtils
                 ' 53 for Add, 47 for Subtract, and 3 for None.
                 Case "Add" : ObjElv += NodCnt
                 Case "Subtract" : ObjElv -= NodCnt
-                Case "Multiply" : ObjElv -= NodCnt
-                Case "Divide" : ObjElv -= NodCnt
+                Case "Multiply" : ObjElv *= NodCnt
+                Case "Divide" : If NodCnt > 0 Then ObjElv /= NodCnt
                 Case "None" : ObjElv = NodCnt
               End Select
               NewLst.Add(New Point3d(ObjPnt.X, ObjPnt.Y, ObjElv))
@@ -1129,7 +1129,7 @@ Public Module SurCmdUtils
   ''' </summary>
   Public Sub SectToPlan()
     SetCommandHelp(ActEdt, "")
-    Dim IntVal As Double = 100
+    Dim IntVal As Double = DotNetSupp.GenRegistry.RegGetValue("MapWorks", "SurCnvSec", "IntVal", 100.0)
     EchoString(ActEdt, "DS> Current Interval (" & IntVal.ToString("0.00") & ")", True)
     Dim OpnOpt As New PromptKeywordOptions(vbCrLf & "DS> Option ")
     OpnOpt.Keywords.Add("Breaks")
@@ -1187,6 +1187,7 @@ Public Module SurCmdUtils
         Dim UsrGet As PromptDoubleResult = ActEdt.GetDouble(UsrPmt)
         If UsrGet.Status <> PromptStatus.OK Then Return
         IntVal = UsrGet.Value
+        DotNetSupp.GenRegistry.RegPutValue("MapWorks", "SurCnvSec", "IntVal", IntVal)
       Case "PROCESS"
         Dim AlnInf As AlignInfo = Alignments.SelectAlignment()
         If AlnInf.HorOid.IsValid = False Then Return
@@ -1196,7 +1197,7 @@ Public Module SurCmdUtils
         Dim Filter As New SelectionFilter(TypFac.ToArray)
         Dim SSet As PromptSelectionResult = ActEdt.GetSelection(Filter)
         If SSet.Status <> PromptStatus.OK Then Return
-        Dim UsrPmt As New PromptDoubleOptions(vbCrLf & "DS> Exaggeration:") With {.DefaultValue = 1}
+        Dim UsrPmt As New PromptDoubleOptions(vbCrLf & "DS> Exaggeration:") With {.DefaultValue = 1, .AllowZero = False}
         Dim UsrGet As PromptDoubleResult = ActEdt.GetDouble(UsrPmt)
         If UsrGet.Status <> PromptStatus.OK Then Return
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
@@ -1225,12 +1226,14 @@ Public Module SurCmdUtils
             ElseIf TypeOf (CurEnt) Is MText Then
               Dim TxtVar As MText = CType(CurEnt, MText)
               Dim TxtLst As List(Of String) = New List(Of String)(TxtVar.Text.Split(Chr(13)))
-              Dim TxtLoc As Double = DotNetSupp.GenStrings.ToDouble(TxtLst(0))
-              Dim TxtElv As Double = DotNetSupp.GenStrings.ToDouble(TxtLst(1))
-              Dim TxtPnt As New Point3d(TxtVar.Location.X, TxtVar.Location.Y, TxtElv)
-              ' Keyed by the MText location, which is the section's origin. Two tags at the same
-              ' location make Add throw.
-              RefPnt.Add(TxtVar.Location, New Point2d(TxtLoc, TxtElv))
+              If TxtLst.Count > 1 Then
+                Dim TxtLoc As Double = DotNetSupp.GenStrings.ToDouble(TxtLst(0))
+                Dim TxtElv As Double = DotNetSupp.GenStrings.ToDouble(TxtLst(1))
+                Dim TxtPnt As New Point3d(TxtVar.Location.X, TxtVar.Location.Y, TxtElv)
+                ' Keyed by the MText location, which is the section's origin. Two tags at the same
+                ' location make Add throw.
+                RefPnt.Add(TxtVar.Location, New Point2d(TxtLoc, TxtElv))
+              End If
             Else
               ErsOid.Add(ObjId)
             End If
@@ -1260,11 +1263,11 @@ Public Module SurCmdUtils
               For Idx1 As Integer = 0 To SecPln.NumberOfVertices - 1
                 Dim SecPnt As Point2d = SecPln.GetPoint2dAt(Idx1)
                 ' Offset is measured from the tag's insertion point. Elevation is the reference
-                ' elevation plus the vertical drawing distance times the exaggeration. Example:
+                ' elevation plus the vertical drawing distance divided by the exaggeration. Example:
                 ' tag at (500,200), station 1200, elevation 150, exaggeration 1. A vertex at
                 ' (520,203) gives offset 20 and elevation 153.
                 Dim SecSta As Double = SecPnt.X - RefPt3.X
-                Dim SecElv As Double = (SecPnt.Y - RefPt3.Y) * UsrGet.Value
+                Dim SecElv As Double = (SecPnt.Y - RefPt3.Y) / UsrGet.Value
                 Dim RptElv As Double = RefElv + SecElv
                 Dim BasNor As Double
                 Dim BasEas As Double
@@ -1387,7 +1390,7 @@ Public Module SurCmdUtils
               DenSty = DblGet.Value
               DotNetSupp.GenRegistry.RegPutValue("MapWorks", CmdKey, "DenVal", DenSty)
             Case "Interval"
-              Dim DblPnt As New PromptDoubleOptions(vbCrLf & "DS> Standard Contour Interval:") With {.AllowZero = True, .AllowNone = True, .DefaultValue = StdInt}
+              Dim DblPnt As New PromptDoubleOptions(vbCrLf & "DS> Standard Contour Interval:") With {.AllowZero = False, .AllowNone = True, .DefaultValue = StdInt}
               Dim DblGet As PromptDoubleResult = ActEdt.GetDouble(DblPnt)
               If DblGet.Status <> PromptStatus.OK Then Continue Do
               StdInt = DblGet.Value

@@ -277,6 +277,19 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurQuiMak_DensityMultipliesElevationsByNeighbourCount()
+        NewDrawing()
+        SdDrawPlanePoints()
+        ' Within 10 a corner point has 2 neighbours, a middle one 4.
+        Behind(Sub() SurCmdUtils.QuickMake(), "all", "Density", "10", "Multiply")
+        Dim Names As Dictionary(Of String, String) = Nothing
+        Behind(Sub() Names = Surfaces.GetNameDict())
+        Dim Pts As List(Of Point3d) = SdStoredTin(Names.Keys.Single()).Points
+        Assert.Equal(SdPlane(0, 0) * 2, Pts.Single(Function(p) p.X = 0 AndAlso p.Y = 0).Z, 6)
+        Assert.Equal(SdPlane(20, 20) * 4, Pts.Single(Function(p) p.X = 20 AndAlso p.Y = 20).Z, 6)
+    End Sub
+
+    <Fact>
     Public Sub SurDrwBnd_OutlinesTheSurface()
         SdPlaneTin("Ground")
         Dim Before As Integer = SdOfType(Of Polyline)().Count
