@@ -210,6 +210,9 @@ Public Class SurConvert
                             '   Define Target File
                             '
                             Dim TarFul As String = System.IO.Path.ChangeExtension(SrcFul, ExpTyp)
+                            If Me.OutFol.Text.Length > 0 Then
+                                TarFul = System.IO.Path.Combine(Me.OutFol.Text, System.IO.Path.GetFileName(TarFul))
+                            End If
                             '
                             '   Define Source Import Format
                             '
@@ -226,7 +229,7 @@ Public Class SurConvert
                                     '
                                     '   Write Target
                                     '
-                                    Select Case Me.TarFmt
+                                    Select Case ExpOpt
 
                                         Case Is = "GRD"
                                             OldGrd.SaveFile(TarFul, Me.GrdOpt)
@@ -236,6 +239,11 @@ Public Class SurConvert
                                             NewTin.ConvertGrid(OldGrd)
                                             NewTin.SaveFile(TarFul, Me.TinOpt)
                                             NewTin = Nothing
+
+                                        Case Is = "PNT"
+                                            Dim OldPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = OldGrd.GetPoints
+                                            SupExtPoint3d.Save(OldPts, TarFul)
+                                            OldPts.Clear()
 
                                         Case Else
 
@@ -250,14 +258,14 @@ Public Class SurConvert
                                     '
                                     '   Write Target
                                     '
-                                    Select Case Me.TarFmt
+                                    Select Case ExpOpt
 
                                         Case Is = "GRD"
                                             Dim NewGrd As New GridSurface(GenDateTime.DateTimeKey, OldTin.Extents, TarSiz)
                                             NewGrd.ApplyTriangulation(OldTin)
                                             NewGrd.SaveFile(TarFul, Me.GrdOpt)
 
-                                        Case Is = "TIN"
+                                        Case Is = "TIN", "PNT"
                                             OldTin.SaveFile(TarFul, Me.TinOpt)
 
                                         Case Else

@@ -674,6 +674,34 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurFilCvt_MultipleWritesChosenFormatIntoOutputFolder()
+        NewDrawing()
+        Dim Dir As String = SdScratch(), OutDir As String = SdScratch()
+        Dim Src As String = Path.Combine(Dir, "plane.asc")
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Dim Grd As New GridSurface("plane", Tin.Extents, 10)
+                   Grd.ApplyTriangulation(Tin)
+                   Grd.IsValid = True
+                   Grd.SaveFile(Src)
+               End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("CnvMul")
+                    Find(Of DataGridView)(f, "MulGrd").Rows.Add("plane.asc", Dir & Path.DirectorySeparatorChar)
+                    Find(Of ComboBox)(f, "ExpFmt").Text = "LandXML Surface (*.xml)"
+                    Find(Of TextBox)(f, "OutFol").Text = OutDir
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Dim Back As New TinSurface
+        Behind(Sub() Back.LoadFile(Path.Combine(OutDir, "plane.xml")))
+        Assert.Equal(SdPlane(26, 14), Back.ElevationAt(New Point3d(26, 14, 0)), 4)
+    End Sub
+
+    <Fact>
     Public Sub SurColRng_ColoursFacesByAverageElevation()
         NewDrawing()
         SdDrawPlaneFaces()
