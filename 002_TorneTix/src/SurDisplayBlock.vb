@@ -118,7 +118,7 @@ Public Class SurDisplayBlock
   End Sub
 
   Private Sub SurLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SurLst.SelectedIndexChanged
-    If SurLst.SelectedItems.Count <> 1 Then SurSta.Text = "(" & SurLst.SelectedItems.Count & ") Surfaces Selected"
+    SurSta.Text = "(" & SurLst.SelectedItems.Count & ") Surfaces Selected"
     Accept.Enabled = SurLst.SelectedItems.Count > 0
   End Sub
 
