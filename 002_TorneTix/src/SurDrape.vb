@@ -122,7 +122,7 @@ Public Class SurDrape
             OidLst = New List(Of ObjectId)(actRes.Value.GetObjectIds())
             ResStr.Text = "(" & OidLst.Count.ToString() & ") Objects"
             ' OK starts disabled and is enabled only after a successful selection.
-            Accept.Enabled = True
+            Accept.Enabled = SurNam.Items.Count > 0
         End If
         FormShow(ActEdt, Me, False)
     End Sub
