@@ -277,7 +277,7 @@ Public Class SurGradePath
                                         dblAzu = SupExtMath.Azimuth(pt3dStt, pt3dVec)
                                         dblAxm = DotNetSupp.GenDouble.Closest(dlbAzmLst, dblAzu, False)
                                         bolNew = False
-                                    ElseIf pPtRes.Status = AcEd.PromptStatus.None Then
+                                    Else
                                         bolStp = True
                                     End If
 
@@ -349,7 +349,7 @@ Public Class SurGradePath
                                 Next
 
                                 'check if grade was found
-                                If dblCur > -1 Then
+                                If dblMin < Double.MaxValue Then
 
                                     dblAxm = dblCur
 
@@ -412,14 +412,14 @@ Public Class SurGradePath
 
                         Loop Until bolStp = True
 
-                        'close surface
-                        Surfaces.Deactivate()
-
                     Else
 
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Obtaining Starting Elevation !!!", True)
 
                     End If
+
+                    'close surface
+                    Surfaces.Deactivate()
 
                 End If
 
@@ -480,7 +480,7 @@ Public Class SurGradePath
         dblOpt.AllowZero = False : dblOpt.AllowNegative = False
         dblDis = SupExtEditor.ActEdt.GetDistance(dblOpt)
 
-        If dblDis.Status = AcEd.PromptStatus.OK Then
+        If dblDis.Status = AcEd.PromptStatus.OK AndAlso dblDis.Value >= HorVal.Minimum AndAlso dblDis.Value <= HorVal.Maximum Then
             HorVal.Value = dblDis.Value
         End If
 
