@@ -106,9 +106,13 @@ Public Class SurGradeVecs
                             Dim curblk As BlockReference = objIdAct.GetObject(OpenMode.ForRead)
                             Dim dicAtt As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(curblk)
                             Dim curaze = DotNetSupp.GenMath.Math2Azimuth(curblk.Rotation)
-                            ' Every selected block must carry the chosen slope tag, or Item
-                            ' throws. The filter accepts any block reference, not only the
+                            ' Blocks without the chosen slope tag are skipped. The filter
+                            ' accepts any block reference, not only the
                             ' block named in BlkLst.
+                            If dicAtt.ContainsKey(SlpLst.Text) = False Then
+                                Call SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
+                                Continue For
+                            End If
                             Dim slo = DotNetSupp.GenStrings.ToSlope(dicAtt.Item(SlpLst.Text))
                             Dim mnz = surPri.ElevationAt(curblk.Position)
 
@@ -279,6 +283,7 @@ Public Class SurGradeVecs
         Call DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DrwLst", DrwLst.Text)
         Call DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "SetElv", SetElv.Checked)
         Call DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "DelOld", DelOld.Checked)
+        Call DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "BlkVal", BlkLst.Text)
 
     End Sub
 
