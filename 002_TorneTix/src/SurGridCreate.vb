@@ -119,7 +119,7 @@ Public Class SurGridCreate
 
                 End If
 
-                AcGrd.LinkFile = GrdDes.Text
+                AcGrd.Description = GrdDes.Text
                 Dim StoTyp As Boolean = False
 
                 If SngExt.Checked = True Then
@@ -170,6 +170,10 @@ Public Class SurGridCreate
                         Next
                     End If
 
+                    SupExtPoint3d.PurgeDups(PntLst, False)
+
+                    If IgnZer.Checked = True Then PurgeZero(PntLst)
+
                     ' A layer needs at least three points to get a grid. A layer with fewer is
                     ' skipped and flagged as an error, and the other layers still run.
                     If PntLst.Count > 2 Then
@@ -218,7 +222,7 @@ Public Class SurGridCreate
                             DoEvents()
                         End If
 
-                        GrdHed.DesStr = "[" & LayBeg & "] " & GrdDes.Text
+                        AcGrd.Description = "[" & LayBeg & "] " & GrdDes.Text
 
                         Dim StoTyp As Boolean = False
 
@@ -268,10 +272,10 @@ Public Class SurGridCreate
                 ' Worked example: extents of 1000 x 500 with cell size 10 give 50 rows and 100
                 ' columns, so 5000 cells. At 8 bytes per Double cell that is 5000 * 8 / 1024,
                 ' shown as 39KB.
-                Dim RowCnt As Integer = CInt((MaxPnt.Y - MinPnt.Y) / DblSiz)
-                Dim ColCnt As Integer = CInt((MaxPnt.X - MinPnt.X) / DblSiz)
+                Dim RowCnt As Double = Math.Round((MaxPnt.Y - MinPnt.Y) / DblSiz)
+                Dim ColCnt As Double = Math.Round((MaxPnt.X - MinPnt.X) / DblSiz)
 
-                CelDat.Text = Format(CInt(RowCnt * ColCnt), "") & " Cells," & Format((RowCnt * ColCnt * 8) / 1024, "0") & "KB"
+                CelDat.Text = Format(RowCnt * ColCnt, "0") & " Cells," & Format((RowCnt * ColCnt * 8) / 1024, "0") & "KB"
             End If
         End If
     End Sub
@@ -320,6 +324,8 @@ Public Class SurGridCreate
         RegPutValue("MapWorks", ObjKey, "CelSiz", CelSiz.Text)
         RegPutValue("MapWorks", ObjKey, "AppBnd", AppBnd.Checked)
         RegPutValue("MapWorks", ObjKey, "AppBrk", AppBrk.Checked)
+        RegPutValue("MapWorks", ObjKey, "SngDwg", SngDwg.Checked)
+        RegPutValue("MapWorks", ObjKey, "SngExt", SngExt.Checked)
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -443,22 +449,23 @@ Public Class SurGridCreate
                 MaxPnt = Box.MaxPoint
 
                 SrcInf.Text = "(" & Me.PntLst.Count & ") Points Extracted"
-
-                FormShow(ActEdt, Me, False)
             End If
+
+            FormShow(ActEdt, Me, False)
 
         ElseIf SngTin.Checked = True Then
-            Dim FolDlg As New Windows.Forms.OpenFileDialog
-            Dim DlgSts As DialogResult
+            Using FolDlg As New Windows.Forms.OpenFileDialog
+                Dim DlgSts As DialogResult
 
-            FolDlg.Filter = ExtFilters(TinImportFilters)
-            FolDlg.Title = "Select Source TIN"
+                FolDlg.Filter = ExtFilters(TinImportFilters)
+                FolDlg.Title = "Select Source TIN"
 
-            DlgSts = FolDlg.ShowDialog()
+                DlgSts = FolDlg.ShowDialog()
 
-            If DlgSts = Windows.Forms.DialogResult.OK Then
-                SrcInf.Text = FolDlg.FileName
-            End If
+                If DlgSts = Windows.Forms.DialogResult.OK Then
+                    SrcInf.Text = FolDlg.FileName
+                End If
+            End Using
         End If
 
         ' Refreshes the cell estimate for the new extents.
@@ -472,26 +479,27 @@ Public Class SurGridCreate
     End Sub
 
     Private Sub ExtSel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExtSel.Click
-        Dim AcFlt As New SaveFileDialog
-        Dim DlgSts As DialogResult
+        Using AcFlt As New SaveFileDialog
+            Dim DlgSts As DialogResult
 
-        AcFlt.Filter = ExtFilters(GrdExportFilters)
-        AcFlt.Title = "Specify Target File"
+            AcFlt.Filter = ExtFilters(GrdExportFilters)
+            AcFlt.Title = "Specify Target File"
 
-        ' An existing file can be chosen without a confirmation prompt.
-        AcFlt.OverwritePrompt = False
+            ' An existing file can be chosen without a confirmation prompt.
+            AcFlt.OverwritePrompt = False
 
-        AcFlt.DefaultExt = "msg"
+            AcFlt.DefaultExt = "msg"
 
-        DlgSts = AcFlt.ShowDialog()
+            DlgSts = AcFlt.ShowDialog()
 
-        If DlgSts = DialogResult.OK Then
-            ExtFil.Text = AcFlt.FileName
+            If DlgSts = DialogResult.OK Then
+                ExtFil.Text = AcFlt.FileName
 
-            ' The file format option follows the filter picked in the dialog, not the typed
-            ' extension.
-            GrdOpt = GrdOutputOption(FilterString(AcFlt))
-        End If
+                ' The file format option follows the filter picked in the dialog, not the typed
+                ' extension.
+                GrdOpt = GrdOutputOption(FilterString(AcFlt))
+            End If
+        End Using
     End Sub
 
     Private Sub TarPik_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TarPik.Click
@@ -504,8 +512,9 @@ Public Class SurGridCreate
         Dim DstRes As PromptDoubleResult = ActEdt.GetDistance(DstOpt)
 
         If DstRes.Status = PromptStatus.OK Then
-            ' The picked distance is rounded to a whole unit, for example 12.6 becomes "13".
-            CelSiz.Text = DstRes.Value.ToString("0")
+            ' The picked distance is rounded to a whole unit, for example 12.6 becomes "13". A
+            ' distance that would round to zero is kept as picked.
+            CelSiz.Text = If(DstRes.Value < 0.5, DstRes.Value.ToString(), DstRes.Value.ToString("0"))
         End If
 
         FormShow(ActEdt, Me, False)
