@@ -29,7 +29,7 @@ Public Class SurGridRecon
         Dim NxtRow As Long
         Dim MtcIdx As Integer
         Dim NxtCol As Long
-        If (GenStrings.IsValid(CelWid.Text) = True) AndAlso (GenStrings.IsValid(CelHgt.Text) = True) Then
+        If (GenStrings.IsValid(CelWid.Text) = True) AndAlso (GenStrings.IsValid(CelHgt.Text) = True) AndAlso (GenStrings.ToDouble(CelWid.Text) > 0) AndAlso (GenStrings.ToDouble(CelHgt.Text) > 0) Then
             If WrkPts.Count > 0 Then
                 GrdHed.HdrStr = ""
                 GrdHed.HdrVer = 0
@@ -62,12 +62,11 @@ Public Class SurGridRecon
                 ' Row 0 is at NorMin, and each later row is CelHgt further north.
                 CurNor = GrdHed.NorMin
                 For NxtRow = 0 To GrdHed.NumRow - 1
-                    ' Start one cell west of EasMin so the first step inside the loop lands
+                    ' Each column's easting is computed from EasMin, so column 0 lands
                     ' exactly on EasMin. With EasMin 100 and CelWid 2.5, columns fall at 100,
                     ' 102.5, 105 and so on.
-                    CurEas = GrdHed.EasMin - GrdHed.CelWid
                     For NxtCol = 0 To GrdHed.NumCol - 1
-                        CurEas = CurEas + GrdHed.CelWid
+                        CurEas = GrdHed.EasMin + NxtCol * GrdHed.CelWid
                         ' Preset every node to NulVal, so nodes with no matching point stay empty.
                         GrdDat(NxtRow, NxtCol) = GrdHed.NulVal
                         ' BasEas holds the same points in the same order as WrkPts, so an index
@@ -79,7 +78,7 @@ Public Class SurGridRecon
                             GrdDat(NxtRow, NxtCol) = WrkPts.Item(MtcIdx).Z
                         End If
                     Next
-                    CurNor = CurNor + GrdHed.CelHgt
+                    CurNor = GrdHed.NorMin + (NxtRow + 1) * GrdHed.CelHgt
                 Next
                 EchoString(ActEdt, "DS> Finding Grid Points ... Done.", True)
                 GenSystem.DoEvents()
