@@ -72,7 +72,7 @@ Public Class SurLidarEdit
               Dim PtpPix As System.Drawing.Point = SupExtRasterRef.PixelCoord(RimEnt, RefOne.Value)
               Dim ColCur As Color = ImgBmp.GetPixel(PtpPix.X, PtpPix.Y)
               CbcRgb.Text = CStr(ColCur.R) & "," & CStr(ColCur.G) & "," & CStr(ColCur.B)
-              ImgBmp = Nothing
+              ImgBmp.Dispose()
             End If
           End If
         Else
@@ -167,7 +167,9 @@ Public Class SurLidarEdit
   End Sub
   Private Sub MainForm_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
     ' These value names must match the ones read back in MainForm_Load.
+    DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ClsCol", ClsCol.Checked)
     DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "CbcTol", CbcTol.Text)
+    DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "ClsElv", ClsElv.Checked)
     DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "PntMax", PntMax.Text)
   End Sub
   Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -325,9 +327,9 @@ Public Class SurLidarEdit
         ' 16-bit colour is scaled down to bytes when any channel is over 255. For example,
         ' 51200/256 gives 200. 8-bit files pass through unchanged.
         If TmpCol(0) > 255 OrElse TmpCol(1) > 255 OrElse TmpCol(2) > 255 Then
-          TmpCol(0) = TmpCol(0) / 256
-          TmpCol(1) = TmpCol(1) / 256
-          TmpCol(2) = TmpCol(2) / 256
+          TmpCol(0) = TmpCol(0) \ 256
+          TmpCol(1) = TmpCol(1) \ 256
+          TmpCol(2) = TmpCol(2) \ 256
         End If
         TmpPnr.R = CByte(TmpCol(0))
         TmpPnr.G = CByte(TmpCol(1))
@@ -419,7 +421,7 @@ Public Class SurLidarEdit
             Dim TmpPnr As LidarPoint = KvpPnt.Value
             ' The field order x,y,z,i,c,R,G,B must match the "-iparse xyzicRGB" argument passed to
             ' the packer. Change both together.
-            CstWrt.WriteLine(String.Format("{0},{1},{2},{3},{4},{5},{6},{7}", TmpPnr.X, TmpPnr.Y, TmpPnr.Z, TmpPnr.I, TmpPnr.C, TmpPnr.R, TmpPnr.G, TmpPnr.B))
+            CstWrt.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4},{5},{6},{7}", TmpPnr.X, TmpPnr.Y, TmpPnr.Z, TmpPnr.I, TmpPnr.C, TmpPnr.R, TmpPnr.G, TmpPnr.B))
           Next
           CstWrt.Close()
         End Using
@@ -492,12 +494,11 @@ Public Class SurLidarEdit
   ''' Adds one DBPoint for a loaded record. It must run inside an open transaction. The point goes
   ''' on a layer named after its class in two digits (class 2 becomes "02"). It carries the record
   ''' key in xdata under AppNam, which is how PointsUpdate finds the record again. It returns
-  ''' ObjectId.Null once PltCnt passes the PntMax limit.
+  ''' ObjectId.Null once PltCnt reaches the PntMax limit.
   ''' </summary>
   Private Function PlotPoint(ByVal PntKey As Integer, ByVal PntRec As LidarPoint) As ObjectId
-    PltCnt += 1
     ' The limit is read from PntMax on every call. It defaults to 128000.
-    If PltCnt <= DotNetSupp.GenStrings.ToInteger(PntMax.Text) Then
+    If PltCnt < DotNetSupp.GenStrings.ToInteger(PntMax.Text) Then
       Dim XdatVal(1) As Object, XdatCod(1) As Short
       Dim LasLoc As New Point3d(PntRec.X, PntRec.Y, PntRec.Z)
       Dim LasPnt As New DBPoint(LasLoc)
@@ -514,6 +515,7 @@ Public Class SurLidarEdit
       SupExtEntity.XdataSet(LasPnt, XdatCod, XdatVal)
       SupExtEditor.ActSpc.AppendEntity(LasPnt)
       SupExtEditor.ActTrn.AddNewlyCreatedDBObject(LasPnt, True)
+      PltCnt += 1
       Return LasPnt.ObjectId
     Else
       MsgBox("Designated Point Capacity Reached", MsgBoxStyle.Information, "Lidar Edit")
