@@ -545,9 +545,11 @@ Partial Public Class SurMassPoints
     End Sub
 
     ''' <summary>
-    ''' Writes only values that differ from the defaults. Check state is written for classes below
-    ''' 19, or when checked. Layer is written when it is neither DefPoints nor the class default,
-    ''' ignoring case. Colour is written when it is not "253".
+    ''' Writes values that differ from the defaults, or that differ from a stored value. Check state
+    ''' is written for classes below 19, when checked, or when a checked state is stored. Layer is
+    ''' written when it is neither DefPoints nor the class default, ignoring case, or when a
+    ''' different layer is stored. Colour is written when it is not "253", or when a different
+    ''' colour is stored.
     ''' </summary>
     Private Sub ClassGridSave()
         Dim Chk As Boolean
@@ -561,19 +563,21 @@ Partial Public Class SurMassPoints
             Idx = IntCtr.ToString("000")
             Chk = ClaGrd(0, IntCtr).Value
 
-            If IntCtr < 19 Or Chk Then DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "Chk" & Idx, Chk)
+            If IntCtr < 19 OrElse Chk OrElse CBool(DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "Chk" & Idx, False)) Then DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "Chk" & Idx, Chk)
             Lay = ClaGrd(2, IntCtr).Value
 
-            If Lay.ToUpper <> "DEFPOINTS" AndAlso Lay.ToUpper <> ClassGridLayer(IntCtr).ToUpper Then _
+            If (Lay.ToUpper <> "DEFPOINTS" AndAlso Lay.ToUpper <> ClassGridLayer(IntCtr).ToUpper) OrElse
+                CStr(DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "Lay" & Idx, Lay)) <> Lay Then _
                 DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "Lay" & Idx, Lay)
 
             Col = ClaGrd(3, IntCtr).Value
-            If Col <> "253" Then DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "Col" & Idx, Col)
+            If Col <> "253" OrElse CStr(DotNetSupp.GenRegistry.RegGetValue("MapWorks", ObjKey, "Col" & Idx, Col)) <> Col Then DotNetSupp.GenRegistry.RegPutValue("MapWorks", ObjKey, "Col" & Idx, Col)
         Next IntCtr
     End Sub
 
     ''' <summary>
-    ''' 253 is the colour for every class without its own value, and ClassGridSave skips storing it.
+    ''' 253 is the colour for every class without its own value, and ClassGridSave stores it only
+    ''' to replace a different stored colour.
     ''' </summary>
     Private Function ClassGridColor(ClaInd As Integer) As Integer
         Select Case ClaInd
@@ -597,7 +601,8 @@ Partial Public Class SurMassPoints
     End Function
 
     ''' <summary>
-    ''' Classes 0 and 19 to 255 fall back to DefPoints, which ClassGridSave never stores.
+    ''' Classes 0 and 19 to 255 fall back to DefPoints, which ClassGridSave stores only to replace a
+    ''' different stored layer.
     ''' </summary>
     Private Function ClassGridLayer(ClaInd As Integer) As String
         Select Case ClaInd
@@ -1076,11 +1081,11 @@ Partial Public Class SurMassPoints
                     DblNth = Rdr.ReadDouble
                     DblElv = Rdr.ReadDouble
 
-                    ' Int floors, so the remainder is measured upward from the multiple at or
-                    ' below the elevation. Example: interval 0.25, tolerance 0.015, elevation
+                    ' Rounding picks the nearest multiple, so the remainder is measured from it
+                    ' above or below. Example: interval 0.25, tolerance 0.015, elevation
                     ' 100.26 gives 401 * 0.25 = 100.25, a remainder of 0.01, and the point is
                     ' kept.
-                    DblMod = DblElv - (Int(DblElv / CDbl(IntVal.Value)) * CDbl(IntVal.Value))
+                    DblMod = DblElv - (Math.Round(DblElv / CDbl(IntVal.Value)) * CDbl(IntVal.Value))
 
                     If Math.Abs(DblMod) < CDbl(IntTol.Value) Then
                         DotNetSupp.GenBinary.WriteByte(Wrt, Cls, 1)

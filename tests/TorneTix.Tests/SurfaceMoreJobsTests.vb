@@ -29,6 +29,36 @@ Public Class SurfaceMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurMasPts_IntervalKeepsPointsJustBelowAContour()
+        NewDrawing()
+        ' The plane lowered by 0.05: the 15 points on whole units now sit 0.05 below one.
+        Dim Las As String = Path.Combine(SdScratch(), "low.las")
+        Behind(Sub()
+                   Using Cf As New CloudFile
+                       Cf.AddList(SdPlanePoints().Select(Function(p) New Point3d(p.X, p.Y, p.Z - 0.05)).ToList())
+                       Cf.SetClassValue(2)
+                       Cf.Export(Las)
+                   End Using
+               End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurMassPoints),
+                Sub(f)
+                    SdNested(Sub() SdItem(f, "TbrOpn").PerformClick(), Las)
+                    SdItem(f, "ClaAll").PerformClick()
+                    For Each Opt As String In {"BndApp", "DisApp", "ElvApp", "FacApp"}
+                        Find(Of CheckBox)(f, Opt).Checked = False
+                    Next
+                    Find(Of CheckBox)(f, "IntApp").Checked = True
+                    Find(Of NumericUpDown)(f, "IntVal").Value = 1
+                    Find(Of NumericUpDown)(f, "IntTol").Value = 0.1D
+                    Find(Of RadioButton)(f, "OutTin").Checked = True
+                    Find(Of TextBox)(f, "TinNam").Text = "Mass"
+                    SdNested(Sub() Find(Of Button)(f, "PrcTog").PerformClick())
+                    f.Close()
+                End Sub)
+        Assert.Equal(15, SdStoredTin("Mass").Points.Count)
+    End Sub
+
+    <Fact>
     Public Sub SurGrdPth_TracesDesignGradeBySampling()
         SdPlaneTin("Ground")
         SdShown(Sub() AcApp.ShowModalDialog(New SurGradePath),
