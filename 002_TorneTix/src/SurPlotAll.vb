@@ -660,7 +660,8 @@ Partial Public Class SurPlotAll
                         CheckAdd(SdmPnt, Pnt3)
 
                         '---Check All Points
-                        If CheckPoint(Pnt1) AndAlso CheckPoint(Pnt2) AndAlso CheckPoint(Pnt3) Then
+                        ' The parentheses pass copies, so the lookup below uses the vertices as they were added.
+                        If CheckPoint((Pnt1)) AndAlso CheckPoint((Pnt2)) AndAlso CheckPoint((Pnt3)) Then
 
                             '---Set the Indexes for the Triangle
                             Dim In0, In1, In2 As Integer
@@ -750,6 +751,9 @@ Partial Public Class SurPlotAll
                     ' ordered chain, and the closed polyline joins the last point back to the
                     ' first.
                     TinGetBorder(TinHed, TinEdg, TinLnk, TinPts, SrcPts)
+
+                    '---Check Projection
+                    If PrjAct Then SrcPts = Project.TransformPoints(SrcTxt.Text, DwgCod, New List(Of Point3d)(SrcPts)).ToArray
 
                     '---Dimension
                     Dim WrkObj As New Polyline(SrcPts.Length)
@@ -1141,13 +1145,13 @@ Partial Public Class SurPlotAll
             '---Check for Numeric Code
             If IsNumeric(SrcTxt.Text) Then CurCde = CLng(SrcTxt.Text)
 
-            '---Get the New Coordinate System
-            Dim NewCde As Integer = Project.SelectSystem(CurCde)
-
-            '---Check for New Coordinate System
-            If NewCde > -1 Then SrcTxt.Text = NewCde.ToString
-
         End If
+
+        '---Get the New Coordinate System
+        Dim NewCde As Integer = Project.SelectSystem(CurCde)
+
+        '---Check for New Coordinate System
+        If NewCde > -1 Then SrcTxt.Text = NewCde.ToString
 
     End Sub
 
@@ -1156,7 +1160,7 @@ Partial Public Class SurPlotAll
 #Region " Execute"
 
     ''' <summary>
-    ''' The rectangle uses MinPnt and MaxPnt as they are stored.
+    ''' The rectangle uses MinPnt and MaxPnt, projected to the drawing system when a source system is set.
     ''' </summary>
     Private Sub ExtProcess(ByVal ProCmd As String)
 
@@ -1173,8 +1177,8 @@ Partial Public Class SurPlotAll
         If IsValid(SrcTxt.Text) AndAlso IsValid(DwgCod) Then
 
             '---Translate Coordinates
-            DspPt1 = Project.TransformPoint(DwgCod, SrcTxt.Text, TmpPt1)
-            DspPt3 = Project.TransformPoint(DwgCod, SrcTxt.Text, TmpPt3)
+            TmpPt1 = Project.TransformPoint(SrcTxt.Text, DwgCod, TmpPt1)
+            TmpPt3 = Project.TransformPoint(SrcTxt.Text, DwgCod, TmpPt3)
 
         End If
 

@@ -261,6 +261,35 @@ Public Class SurfaceMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurPltAll_PlotsTinFileAsExaggeratedMeshOfEveryTriangle()
+        NewDrawing()
+        Dim Src As String = Path.Combine(SdScratch(), "plotmesh.mst")
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Tin.SaveFile(Src)
+               End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurPlotAll),
+                Sub(f)
+                    SdNested(Sub() Find(Of Button)(f, "FilSel").PerformClick(), Src)
+                    Find(Of RadioButton)(f, "DrwSdm").PerformClick()
+                    Find(Of TextBox)(f, "SrcTxt").Text = ""
+                    Find(Of ComboBox)(f, "VerExg").Text = "2"
+                    Find(Of TextBox)(f, "VerBas").Text = "100"
+                    For Each Opt As String In {"DrwExt", "ZomRes"}
+                        Find(Of CheckBox)(f, Opt).Checked = False
+                    Next
+                    Find(Of CheckBox)(f, "DrwInt").Checked = True
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        ' All 32 triangles as faces of the 25 points: each a count of 3 and three indexes.
+        Dim Msh As SubDMesh = SdOfType(Of SubDMesh)().Single()
+        Assert.Equal(25, Msh.NumberOfVertices)
+        Assert.Equal(32 * 4, Msh.FaceArray.Count)
+    End Sub
+
+    <Fact>
     Public Sub SurFilRev_ReviewsChosenFileAndDrawsItsExtents()
         NewDrawing()
         ' A folder of few neighbours (the temp folder holds thousands, slow to open in the tree).
