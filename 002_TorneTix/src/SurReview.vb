@@ -58,13 +58,20 @@ Public Class SurReview
                 Dim ChiNod As New TreeNode, ParDir As New IO.DirectoryInfo(ParNod.Name)
                 ' Attributes must equal one of these values exactly, so a folder with any other
                 ' bit set, such as hidden or system, is left out of the tree.
-                Dim SubDir As IO.DirectoryInfo, AttLst As New List(Of Integer) From {16, 17, 48, 8208, 8240}
-                For Each SubDir In ParDir.GetDirectories()
+                Dim SubDir As IO.DirectoryInfo, AttLst As New List(Of Integer) From {16, 17, 48, 8208, 8240}, SubAry As IO.DirectoryInfo() = {}
+                Try
+                    SubAry = ParDir.GetDirectories()
+                Catch ex As UnauthorizedAccessException
+                End Try
+                For Each SubDir In SubAry
                     If AttLst.Contains(SubDir.Attributes) Then
                         ChiNod = ParNod.Nodes.Add(SubDir.FullName, SubDir.Name, 5, 5)
                         ' A "." placeholder gives the node an expand glyph without reading deeper
                         ' levels; AfterExpand replaces it with the real children.
-                        If SubDir.GetDirectories().GetUpperBound(0) >= 0 Then ChiNod.Nodes.Add(".")
+                        Try
+                            If SubDir.GetDirectories().GetUpperBound(0) >= 0 Then ChiNod.Nodes.Add(".")
+                        Catch ex As UnauthorizedAccessException
+                        End Try
                     End If
                 Next SubDir
             End If
@@ -250,15 +257,18 @@ Public Class SurReview
         If Not IO.Directory.Exists(CurPth) Then Exit Sub
         FilLst.Rows.Clear()
         Dim RawNam As String, LngSiz As String, VerDat As String, TypDsc As String, ParDir As New IO.DirectoryInfo(CurPth), FilTyp As New List(Of String)
-        ' Filter entries take the form "*.ext"; Contains compares exactly, so an extension matches
-        ' only when its case agrees with the entry.
+        ' Filter entries take the form "*.ext"; extensions are compared without regard to case.
         FilTyp.AddRange(ExtString(GrdImportFilters()).Split(";"c))
         FilTyp.AddRange(ExtString(TinImportFilters()).Split(";"c))
         ' Set initialization flag so all redundant events don't fire
         IsInit = True
-        Dim LclFil As IO.FileInfo
-        For Each LclFil In ParDir.GetFiles("*.*")
-            If FilTyp.Contains("*" & LclFil.Extension) Then
+        Dim LclFil As IO.FileInfo, FilAry As IO.FileInfo() = {}
+        Try
+            FilAry = ParDir.GetFiles("*.*")
+        Catch ex As UnauthorizedAccessException
+        End Try
+        For Each LclFil In FilAry
+            If FilTyp.Exists(Function(T) String.Equals(T, "*" & LclFil.Extension, StringComparison.OrdinalIgnoreCase)) Then
                 RawNam = LclFil.Name
                 ' Size is rounded to whole kilobytes, so 2,560,000 bytes shows "2,500 kb" and a
                 ' 300-byte file shows "0 kb".
