@@ -111,6 +111,8 @@ Public Class SurShapeRead
         Dim Extnts As New Extents3d(MinPnt, MaxPnt)
         If GenStrings.IsValid(FilCod) AndAlso GenStrings.IsValid(DwgCod) AndAlso FilCod.ToUpper.Equals(DwgCod.ToUpper) = False Then
             Extnts = Project.TransformExtents(FilCod, DwgCod, Extnts)
+            MinPnt = Extnts.MinPoint
+            MaxPnt = Extnts.MaxPoint
         End If
         SupExtEditor.ZoomWindow(SupExtEditor.ActEdt, Extnts.MinPoint, Extnts.MaxPoint, 0.05)
         SupExtEditor.GrDraw(New Point3d(MinPnt.X, MinPnt.Y, 0), New Point3d(MinPnt.X, MaxPnt.Y, 0), 1, True)
