@@ -52,7 +52,8 @@ Public Class SurSpotAnno
                                 For Each ObjIdn As ObjectId In SltRes.Value.GetObjectIds
                                     Dim TypFnd As Boolean = False
                                     Dim SurFnd As Boolean = False
-                                    Dim BlkRef As BlockReference = ObjIdn.GetObject(OpenMode.ForRead)
+                                    Dim BlkRef As BlockReference = TryCast(ObjIdn.GetObject(OpenMode.ForRead), BlockReference)
+                                    If BlkRef Is Nothing Then Continue For
                                     Dim XBuf As ResultBuffer = BlkRef.GetXDataForApplication("DSMW_UPDATE")
                                     ' Code 1000 holds the generated type and code 1005 holds the
                                     ' surface handle. An insert is erased only when its type

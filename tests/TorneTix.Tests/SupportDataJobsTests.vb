@@ -39,6 +39,29 @@ Public Class SupportDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurSptAnnReplacingOldMarksPassesOverOtherTaggedObjects()
+        SdPlaneTin("Plane")
+        ' A line carrying the update tag that the label jobs write.
+        Dim Lin As New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0))
+        SdAdd(Lin)
+        PtTrans(Sub()
+                    SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs, "DSMW_UPDATE")
+                    Dim Ent As Entity = Lin.ObjectId.GetObject(OpenMode.ForWrite)
+                    Ent.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "LL1"))
+                End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurSpotAnno),
+                Sub(f)
+                    Find(Of RadioButton)(f, "GenSpt").Checked = True
+                    Find(Of CheckBox)(f, "DelOld").Checked = True
+                    Find(Of RadioButton)(f, "MthRnd").Checked = True
+                    Find(Of Button)(f, "PikRnd").PerformClick()
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"10,10", ""})
+        Assert.Single(Inserts("SurSptElv"))
+        Assert.Single(CivEntities().OfType(Of Line)())
+    End Sub
+
+    <Fact>
     Public Sub SurSptAnnCancelClearsTheMarkersOfThePickedSpots()
         SdPlaneTin("Plane")
         Dim Edt As Autodesk.AutoCAD.EditorInput.Editor = AcApp.DocumentManager.MdiActiveDocument.Editor
