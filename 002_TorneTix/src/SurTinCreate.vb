@@ -80,13 +80,13 @@ Public Class SurTinCreate
         If XtrFil.ShowDialog() = DialogResult.OK Then
 
             ExtFil.Text = XtrFil.FileName
-            ' TinOpt stays 0 unless the file ends in .STL; then it is 2 when the filter text
-            ' contains "BINARY", otherwise 1.
+            ' TinOpt stays 0 unless the file ends in .STL; then it is 2 when the chosen filter
+            ' entry contains "BINARY", otherwise 1.
             TinOpt = 0
 
             If (Path.GetExtension(ExtFil.Text).ToUpper = ".STL") Then
 
-                If (XtrFil.Filter.ToUpper.Contains("BINARY") = True) Then
+                If (XtrFil.Filter.Split("|"c)((XtrFil.FilterIndex - 1) * 2).ToUpper.Contains("BINARY") = True) Then
                     TinOpt = 2
                 Else
                     TinOpt = 1
