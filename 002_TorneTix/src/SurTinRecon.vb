@@ -98,8 +98,8 @@ Public Class SurTinRecon
                 Dim TriInd As Int32 = 0
                 Dim EntLst As New List(Of List(Of Point3d))
                 Using TMgr As Transaction = ActDbs.TransactionManager.StartTransaction
-                    Dim EntPnt As New List(Of Point3d)
                     For Each EntLoc As ObjectId In OidLst
+                        Dim EntPnt As New List(Of Point3d)
                         Dim TmpEnt As DatabaseServices.Entity = EntLoc.GetObject(OpenMode.ForRead)
                         If TypeOf TmpEnt Is DatabaseServices.Face Then
                             Dim TmpFac As DatabaseServices.Face = TmpEnt

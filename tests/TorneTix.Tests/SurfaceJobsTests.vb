@@ -584,6 +584,21 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurTinRec_PolylineAmongFacesAddsNoTriangle()
+        NewDrawing()
+        SdDrawPlaneFaces()
+        SdAdd(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(0, 0, 100), New Point3d(40, 40, 106)}), False))
+        SdShown(Sub() AcApp.ShowModalDialog(New SurTinRecon),
+                Sub(f)
+                    Find(Of Button)(f, "ObjSel").PerformClick()
+                    Find(Of RadioButton)(f, "OutSur").Checked = True
+                    Find(Of Control)(f, "SurNam").Text = "Rebuilt"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"all"})
+        Assert.Equal(32, SdStoredTin("Rebuilt").GetTriangleIds.Count)
+    End Sub
+
+    <Fact>
     Public Sub SurManDia_DeletesChosenSurfaceAndItsBlock()
         SdPlaneTin("Ground")
         SdShown(Sub() AcApp.ShowModalDialog(New SurManager),
