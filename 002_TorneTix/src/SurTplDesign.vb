@@ -65,7 +65,7 @@ Public Class SurTplDesign
                         'Build Block Point List
                         Dim BlkPts As New List(Of Point2d)
                         ' Each MText marks a template point, keyed by its text. A repeated text in
-                        ' one block throws on Add.
+                        ' one block gets a numbered key.
                         Dim AnoPts As New Dictionary(Of String, Point2d)
                         ' Each ray gives a side slope as a base point and a direction point, both
                         ' in block coordinates.
@@ -77,7 +77,13 @@ Public Class SurTplDesign
                             Select Case True
                                 Case TypeOf BlkEnt Is MText
                                     Dim BlkAno As MText = BlkEnt
-                                    AnoPts.Add(BlkAno.Text, SupExtPoint3d.To2D(BlkAno.Location))
+                                    Dim AnoKey As String = BlkAno.Text
+                                    Dim AnoIdx As Integer = 1
+                                    While AnoPts.ContainsKey(AnoKey)
+                                        AnoIdx += 1
+                                        AnoKey = BlkAno.Text & "-" & AnoIdx.ToString
+                                    End While
+                                    AnoPts.Add(AnoKey, SupExtPoint3d.To2D(BlkAno.Location))
                                 Case TypeOf BlkEnt Is Polyline
                                     Dim BlkPly As Polyline = BlkEnt
                                     For Each BlkPt As Point3d In SupExtCurve.Points(BlkPly)
@@ -110,7 +116,8 @@ Public Class SurTplDesign
                             ProgressInit(ActEdt, "Evaluating:", CLng(SrcLen / DstInt))
 
                             'Build Point List
-                            For Ctr As Double = 0.0 To SrcLen Step DstInt
+                            For StaIdx As Integer = 0 To SrcInt
+                                Dim Ctr As Double = If(StaIdx = 0, 0.0, If(StaIdx = SrcInt, SrcLen, StaIdx * DstInt))
 
                                 'Get Path Point
                                 Dim PathPnt As Point3d = PointAtDist(FltCrv, Ctr, True)
@@ -172,6 +179,7 @@ Public Class SurTplDesign
                                 ' Horizontal length of the trial slope line used to search for the
                                 ' surface crossing.
                                 Dim PltDst As Double = 100.0
+                                Dim LftCnt As Integer = 0
 
                                 'Set Ray Intersect Results
                                 For Each BlkRay As KeyValuePair(Of Point2d, Point2d) In RayPts
@@ -196,7 +204,7 @@ Public Class SurTplDesign
                                     If SrcIdx > -1 Then
 
                                         'Build Plot Point
-                                        Dim FrcPnt As Point3d = ModIntPnts(SrcIdx)
+                                        Dim FrcPnt As Point3d = ModIntPnts(SrcIdx + LftCnt)
                                         Dim SrcElv As Double = Surfaces.ElevAtPoint(FrcPnt, SurNam.Text)
                                         Dim SrcDif As Double = SrcElv - FrcPnt.Z
                                         ' DifX holds the rise and DifY the run. For example, base
@@ -217,6 +225,7 @@ Public Class SurTplDesign
                                             ' the points in left-to-right order.
                                             If SrcIdx = 0 Then
                                                 ModIntPnts.Insert(0, IntPnt)
+                                                LftCnt += 1
                                                 Dim ResKey As String = GrpPre & "LFT"
                                                 If ResPts.ContainsKey(ResKey) = False Then
                                                     ResPts.Add(ResKey, New List(Of Point3d) _
@@ -323,6 +332,7 @@ Public Class SurTplDesign
             Using MyTrs As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim ThmRec As BlockTableRecord
                 ThmRec = BlockRecByName(ActDbs, BlkLst.Text, OpenMode.ForRead)
+                Dim OldImg As System.Drawing.Image = PrvImg.Image
                 ' AutoCAD renders a captured image to fit the box. BricsCAD uses the block's
                 ' stored preview icon, stretched to fill it.
                 If ProductType(ActEdt) = ProductEnum.AutoCAD Then
@@ -331,6 +341,7 @@ Public Class SurTplDesign
                     PrvImg.Image = ThmRec.PreviewIcon
                     PrvImg.SizeMode = PictureBoxSizeMode.StretchImage
                 End If
+                If OldImg IsNot Nothing AndAlso OldImg IsNot PrvImg.Image Then OldImg.Dispose()
                 MyTrs.Commit()
             End Using
         End If

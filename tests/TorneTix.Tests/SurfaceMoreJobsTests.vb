@@ -227,6 +227,55 @@ Public Class SurfaceMoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurTplDes_SlopesBothEdgesToGroundAtEveryStation()
+        SdPlaneTin("Ground")
+        PtTrans(Sub()
+                    Dim Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.TopTransaction
+                    Dim Tbl As BlockTable = Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite)
+                    Dim Def As New BlockTableRecord With {.Name = "TPL"}
+                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+                    Dim Tpl As New Polyline()
+                    Tpl.AddVertexAt(0, New Point2d(-5, 0), 0, 0, 0)
+                    Tpl.AddVertexAt(1, New Point2d(0, 0), 0, 0, 0)
+                    Tpl.AddVertexAt(2, New Point2d(5, -1), 0, 0, 0)
+                    Def.AppendEntity(Tpl) : Trn.AddNewlyCreatedDBObject(Tpl, True)
+                    ' Side slopes falling 1 in 2 from both template edges.
+                    For Each Rad As Ray In {New Ray With {.BasePoint = New Point3d(-5, 0, 0), .SecondPoint = New Point3d(-7, -1, 0)},
+                                            New Ray With {.BasePoint = New Point3d(5, -1, 0), .SecondPoint = New Point3d(7, -2, 0)}}
+                        Def.AppendEntity(Rad) : Trn.AddNewlyCreatedDBObject(Rad, True)
+                    Next
+                End Sub)
+        Dim Pth As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(5, 20, 106), New Point3d(30.2, 20, 106)}), False)
+        Dim PthHnd As String = SdAdd(Pth)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurTplDesign),
+                Sub(f)
+                    Find(Of ListBox)(f, "BlkLst").SelectedItem = "TPL"
+                    Find(Of NumericUpDown)(f, "TarInt").Value = 10
+                    Find(Of CheckBox)(f, "GrpRes").Checked = False
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {PthHnd})
+        ' Sections across the path (constant X): 25.2 long at about 10 gives 3 spaces of 8.4.
+        Dim Secs As New List(Of List(Of Point3d))
+        Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            For Each Pl As Polyline3d In SdOfType(Of Polyline3d)().Where(Function(p) p.Handle.ToString() <> PthHnd)
+                Dim Pts As List(Of Point3d) = Pl.Cast(Of ObjectId)().Select(Function(i) CType(Tr.GetObject(i, OpenMode.ForRead), PolylineVertex3d).Position).ToList()
+                If Pts.All(Function(p) Math.Abs(p.X - Pts(0).X) < 0.000001) Then Secs.Add(Pts)
+            Next
+            Tr.Commit()
+        End Using
+        Assert.Equal({5, 13.4, 21.8, 30.2}, Secs.Select(Function(p) Math.Round(p(0).X, 6)).OrderBy(Function(x) x).ToArray())
+        For Each Sec As List(Of Point3d) In Secs
+            ' Catch point, the three template points, catch point: each catch on the ground and
+            ' reached from its own template edge at the 1 in 2 fall.
+            Assert.Equal(5, Sec.Count)
+            For Each Pair As Point3d() In {New Point3d() {Sec(1), Sec(0)}, New Point3d() {Sec(3), Sec(4)}}
+                Assert.Equal(SdPlane(Pair(1).X, Pair(1).Y), Pair(1).Z, 2)
+                Assert.Equal(-0.5, (Pair(1).Z - Pair(0).Z) / Math.Abs(Pair(1).Y - Pair(0).Y), 2)
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SurPltAll_PlotsTinFileAsFacesExaggerated()
         NewDrawing()
         Dim Src As String = Path.Combine(SdScratch(), "plot.mst")
