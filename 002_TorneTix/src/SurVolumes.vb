@@ -158,7 +158,7 @@ Public Class SurVolumes
                 If VolRes.ValRes = True Then
                     Dim CutFacVal As Double = ToDouble(CutFac.Text)
                     Dim FilFacVal As Double = ToDouble(FilFac.Text)
-                    Dim NetVolVal As Double = Subtract(VolRes.FilVol, VolRes.CutVol)
+                    Dim NetVolVal As Double = Subtract(MultiplyBy(VolRes.FilVol, FilFacVal), MultiplyBy(VolRes.CutVol, CutFacVal))
                     ' Total weight is net volume times unit weight.
                     Dim TotWgtVal As Double = MultiplyBy(NetVolVal, ToDouble(WgtFac.Text))
 

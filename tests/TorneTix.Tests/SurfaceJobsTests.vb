@@ -395,12 +395,16 @@ Public Class SurfaceJobsTests
                         Find(Of NumericUpDown)(f, "CmpElv").Value = 110
                         Find(Of CheckBox)(f, "AppBrk").Checked = False
                         Find(Of Control)(f, "LinUni").Text = "Feet"
+                        Find(Of TextBox)(f, "CutFac").Text = "1.30"
+                        Find(Of TextBox)(f, "FilFac").Text = "0.90"
                         Find(Of ToolStrip)(f, "TooStr").Items("CalVol").PerformClick()
                         Res = Find(Of DataGridView)(f, "ResGrd")
                     End Sub)
         Dim Rows As Dictionary(Of String, Object) = Res.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) r.Cells(1).Value)
         ' The plane at 110 lies above the ground (100..106, mean 103) by 7 on average over 1600.
         Assert.Equal(1600 * 7, CDbl(Rows("Fill Volume:")) - CDbl(Rows("Cut Volume:")), 3)
+        ' The net volume takes the fill at its shrink factor and the cut at its swell factor.
+        Assert.Equal(0.9 * CDbl(Rows("Fill Volume:")) - 1.3 * CDbl(Rows("Cut Volume:")), CDbl(Rows("Net Volume:")), 3)
     End Sub
 
     <Fact>
