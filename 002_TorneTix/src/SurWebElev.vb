@@ -37,6 +37,7 @@ Public Class SurWebElev
         If KeyReq And GenStrings.IsValid(GrdApi.Text) = False Then TxtRes = "Selected Server Requires Api Key"
         If GrdMth.Checked = True AndAlso WrkPts.Count = 0 Then TxtRes = "No Grid Points Designated"
         If TilMth.Checked = True AndAlso SupExtExtents3d.IsValid(TilExt) = False Then TxtRes = "No Tile Window Designated"
+        If OutFil.Checked = True AndAlso GenStrings.IsValid(ExtFil.Text) = False Then TxtRes = "No Output File Designated"
 
         If TxtRes = "" Then 'no errors found so far
             Dim WebSet As ComWebElev
@@ -75,13 +76,17 @@ Public Class SurWebElev
                     Dim oPntLst As List(Of Point3d) = Project.ToLatLon(WrkPts, False)
                     LstAlt = WebSet.ElevAtPoints(oPntLst)
                     ' Points are paired with elevations only on a one-to-one count. Otherwise
-                    ' ComPts stays empty and nothing is created, but the form still closes.
+                    ' ComPts stays empty and nothing is created; the user is told, and the form
+                    ' still closes.
                     If LstAlt.Count = oPntLst.Count Then
                         Dim LclCom As New List(Of Point3d)
                         For Xi As Integer = 0 To oPntLst.Count - 1
                             LclCom.Add(New Point3d(oPntLst(Xi).X, oPntLst(Xi).Y, LstAlt(Xi)))
                         Next
                         ComPts = Project.FromLatLon(LclCom, 2)
+                    Else
+                        If MrkExi Then Redraw(ActEdt, Nothing, 1)
+                        MsgBox("Web Elevations Not Returned For All Grid Points", vbExclamation, Text)
                     End If
                     EchoString(ActEdt, "DS> Obtaining Web Elevations ... " & Now.Subtract(oDteObj).TotalSeconds.ToString("0.0000 Seconds"), True)
                     GenSystem.DoEvents()
@@ -122,6 +127,7 @@ Public Class SurWebElev
                         EchoString(ActEdt, "DS> Creating Mesh ... ", False)
                         GenSystem.DoEvents()
                         Dim ACsmMsh As New SubDMesh
+                        Dim MshOk As Boolean = True
                         With ACsmMsh
                             .SetDatabaseDefaults()
                             .LayerId = olayer
@@ -134,11 +140,16 @@ Public Class SurWebElev
                                     .SetSubDMesh(SupExtPntCollection.ToCollection(ComPts), IdxAry, 0)
                                 Else
                                     MsgBox("Error Building Mesh Index", vbExclamation)
+                                    MshOk = False
                                 End If
                             End If
                         End With
-                        AcCurSpcObjId.AppendEntity(ACsmMsh)
-                        ThisTrans.AddNewlyCreatedDBObject(ACsmMsh, True)
+                        If MshOk Then
+                            AcCurSpcObjId.AppendEntity(ACsmMsh)
+                            ThisTrans.AddNewlyCreatedDBObject(ACsmMsh, True)
+                        Else
+                            ACsmMsh.Dispose()
+                        End If
                         EchoString(ActEdt, "DS> Creating Mesh ... " & Now.Subtract(oDteObj2).TotalSeconds.ToString("0.000 Seconds"), True)
                         GenSystem.DoEvents()
                     ElseIf OutSur.Checked Then
@@ -360,6 +371,8 @@ Public Class SurWebElev
         If TilMth.Checked Then
             KeyReq = False
             GrdApi.Enabled = False
+        ElseIf GrdMth.Checked Then
+            WebSrv_SelectedIndexChanged(Nothing, Nothing)
         End If
     End Sub
 
