@@ -261,6 +261,7 @@ Public Class TinSurface
                         _TriLst.AddRange(TriLst.ToArray)
                         _PntCnt = _PntLst.Count
                         _TriCnt = _TriLst.Count
+                        SetEdges()
 
                     Else
                         BrkIgn += 1
@@ -457,6 +458,7 @@ Public Class TinSurface
 
                     ' Save Triangulation Results Triangle List
                     Dim TriVal As TinTriangle = Nothing
+                    _TriLst.Clear()
                     For Each Tri In MshFst.Triangles
                         TriVal.Id1 = Tri.GetVertex(0).ID
                         TriVal.Id2 = Tri.GetVertex(1).ID
@@ -466,6 +468,7 @@ Public Class TinSurface
                     If _PmtStr Then SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> FastMesh Triangulation ... " & Now.Subtract(StrTim).TotalSeconds.ToString("0.000 Seconds"), True) : GenSystem.DoEvents()
 
             End Select
+            _EdgLst.Clear()
 
             ' Return Result
             _ValSur = True
@@ -604,6 +607,8 @@ Public Class TinSurface
         Dim b1, b2, b3, b4 As Boolean, H1, H2, H3, H4 As Boolean
         Dim trA, trB, trC, trD As TinTriangle
         _PntLst.Clear()
+        _TriLst.Clear()
+        _EdgLst.Clear()
         _ExtBox = GrdObj.Extents
         Dim Grow As Integer = GrdObj.NumRow
         Dim Gcol As Integer = GrdObj.NumCol
@@ -679,7 +684,7 @@ Public Class TinSurface
     End Property
     ''' <summary>
     ''' Draws the surface into a block named after the surface and inserts that block in model
-    ''' space. It must run inside an open transaction, because new entities are registered with
+    ''' space unless it is already referenced. It must run inside an open transaction, because new entities are registered with
     ''' the top transaction. Returns the number of parts drawn: one for the bounds, one for a
     ''' whole mesh, or one per face.
     ''' </summary>
@@ -1085,7 +1090,7 @@ Public Class TinSurface
         If ComSurFileIO.ReadTinFile(FilNam, OldHdr, OldEdg, OldTin, OldPnt, False) Then
             GetHeader(OldHdr)
             _PntLst = New List(Of Point3d)(OldPnt)
-            If Not OldEdg Is Nothing Then _EdgLst = New List(Of TinEdge)(OldEdg)
+            If Not OldEdg Is Nothing Then _EdgLst = New List(Of TinEdge)(OldEdg) Else _EdgLst = New List(Of TinEdge)
             _TriLst = New List(Of TinTriangle)(OldTin)
             _CurNam = Path.GetFileNameWithoutExtension(FilNam)
             _ValSur = True
@@ -1343,10 +1348,10 @@ Public Class TinSurface
         RetKvp.Add("MaxEasting", _ExtBox.MaxPoint.X.ToString("F2"))
         RetKvp.Add("MinElevation", _ExtBox.MinPoint.Z.ToString("F2"))
         RetKvp.Add("MaxElevation", _ExtBox.MaxPoint.Z.ToString("F2"))
-        ' These counts come from _PntCnt and _TriCnt, which only ApplyBoundaries and
-        ' ApplyBreakLines set in this class.
-        RetKvp.Add("NumberOfPoints", _PntCnt.ToString)
-        RetKvp.Add("NumberOfTriangles", _TriCnt.ToString)
+        ' These counts come from the current point and triangle lists, or from the stored header
+        ' when only the header was loaded.
+        RetKvp.Add("NumberOfPoints", If(_ValSur, CUInt(_PntLst.Count), _PntCnt).ToString)
+        RetKvp.Add("NumberOfTriangles", If(_ValSur, CUInt(_TriLst.Count), _TriCnt).ToString)
         If ExtPrm And _ValSur Then
             Dim TriLst As List(Of Triangle) = New List(Of Triangle)
             For Each Itm In _TriLst
@@ -1449,9 +1454,9 @@ Public Class TinSurface
             Else
 
                 ' Obtain Volume Triangle
-                Dim VolTri As Triangle = New Triangle(SupExtPoint3d.Flattened(Ptc1, 0), _
-                                                      SupExtPoint3d.Flattened(Ptc2, 0), _
-                                                      SupExtPoint3d.Flattened(Ptc3, 0), 0)
+                Dim VolTri As Triangle = New Triangle(SupExtPoint3d.Flattened(Ptf1, 0), _
+                                                      SupExtPoint3d.Flattened(Ptf2, 0), _
+                                                      SupExtPoint3d.Flattened(Ptf3, 0), 0)
                 CutLst.Add(VolTri) : FilLst.Add(VolTri)
 
             End If
@@ -1481,8 +1486,7 @@ Public Class TinSurface
     End Function
     ''' <summary>
     ''' LoadFile passes a header, which selects this reader instead of the public GetHeader.
-    ''' AddPoint only enlarges _ExtBox, so the stored extents merge with whatever it already
-    ''' holds.
+    ''' _ExtBox is reset to the stored minimum and then enlarged to the stored maximum.
     ''' </summary>
     Private Sub GetHeader(ByVal UseHed As OldHeader)
 
@@ -1492,7 +1496,7 @@ Public Class TinSurface
         _DatTim = UseHed.DatTim
 
         ' Extract Drawing Extents
-        _ExtBox.AddPoint(New Point3d(UseHed.EasMin, UseHed.NorMin, UseHed.ElvMin))
+        _ExtBox = New Extents3d(New Point3d(UseHed.EasMin, UseHed.NorMin, UseHed.ElvMin), New Point3d(UseHed.EasMin, UseHed.NorMin, UseHed.ElvMin))
         _ExtBox.AddPoint(New Point3d(UseHed.EasMax, UseHed.NorMax, UseHed.ElvMax))
 
     End Sub

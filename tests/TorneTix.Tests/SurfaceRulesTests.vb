@@ -36,6 +36,27 @@ Public Class SurfaceRulesTests
         Assert.Equal(SdPlane(12.5, 31), Back.ElevationAt(New Point3d(12.5, 31, 0)), 4)
     End Sub
 
+    <Fact>
+    Public Sub TinStatsCountTheLoadedFileAndTheStoredHeader()
+        SdPlaneTin("Plane")
+        Dim Tin As TinSurface = PlaneSurface()
+        Dim FilNam As String = Path.Combine(SdScratch(), "counted.mst")
+        Dim FromFile As Dictionary(Of String, String) = Nothing, FromHeader As Dictionary(Of String, String) = Nothing
+        Behind(Sub()
+                   Tin.SaveFile(FilNam)
+                   Dim Back As New TinSurface
+                   Back.LoadFile(FilNam)
+                   FromFile = Back.StatDict(False)
+                   Dim Hdr As New TinSurface
+                   Hdr.LoadTin(Surfaces.KeyName("Plane"), True)
+                   FromHeader = Hdr.StatDict(False)
+               End Sub)
+        For Each Stats As Dictionary(Of String, String) In {FromFile, FromHeader}
+            Assert.Equal("25", Stats("NumberOfPoints"))
+            Assert.Equal("32", Stats("NumberOfTriangles"))
+        Next
+    End Sub
+
     <Theory>
     <InlineData("grd", 1)>
     <InlineData("grd", 2)>
