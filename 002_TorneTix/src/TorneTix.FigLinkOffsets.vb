@@ -25,7 +25,7 @@ Public Class FigLinkOffsets
                 Dim OfsSub As New List(Of String)(OfsStg.Split(","c))
                 ' Recalled rows get handle 0, so saving them always creates fresh offsets rather
                 ' than erasing any.
-                WrkGrd.Rows.Add(CDbl(OfsSub(0)), CDbl(OfsSub(1)), 0)
+                WrkGrd.Rows.Add(Double.Parse(OfsSub(0), CultureInfo.InvariantCulture), Double.Parse(OfsSub(1), CultureInfo.InvariantCulture), 0)
             Next
             IsInit = False
             PreviewUpdate()
@@ -115,7 +115,7 @@ Public Class FigLinkOffsets
                 If CurFig.XData IsNot Nothing Then
 
                     'CHECK REGISTERED APPLICATION
-                    If HasAppId(ActDbs(), "DSMW_FEALNKOFS") Then
+                    If HasAppId(ActDbs(), "DSMW_FEALNKOFS") AndAlso CurFig.GetXDataForApplication("DSMW_FEALNKOFS") IsNot Nothing Then
                         XDatAyy = CurFig.GetXDataForApplication("DSMW_FEALNKOFS").AsArray()
 
                         'CHECK IF ANY OFFSETS FOUND
@@ -205,10 +205,10 @@ Public Class FigLinkOffsets
                     ' makes the count check below fail.
                     If NewOfs.Count = 1 Then NewOff.Add(NewOfs.Item(0))
                 Next
-                StaTrn.Commit()
+                If NewOff.Count = WrkGrd.RowCount - 1 Then StaTrn.Commit()
             End Using
             ' XData is written only when every row produced exactly one offset; otherwise the
-            ' offsets just committed stay in the drawing while the figure keeps its old XData.
+            ' transaction above is not committed, so the old offsets and XData stay as they were.
             If NewOff.Count = WrkGrd.RowCount - 1 Then
                 Using TrnSav = CurDbs.TransactionManager.StartTransaction
                     RegAppAdd(CurDbs, "DSMW_UPDATE")
@@ -229,7 +229,7 @@ Public Class FigLinkOffsets
                     For RowIdx As Integer = 0 To WrkGrd.RowCount - 2
                         OffHlv = WrkGrd(0, RowIdx).Value
                         OffVlv = WrkGrd(1, RowIdx).Value
-                        If OffHlv.Add(OffVlv) <> 0 Then
+                        If Not NewOff(RowIdx).IsNull Then
                             OffXdt.Add(New TypedValue(1040, OffHlv))
                             OffXdt.Add(New TypedValue(1040, OffVlv))
                             OffXdt.Add(New TypedValue(1005, NewOff(RowIdx).Handle))
@@ -270,8 +270,8 @@ Public Class FigLinkOffsets
             LstOfs = ""
             For RweIdx As Integer = 0 To WrkGrd.RowCount - 2
                 LstOfs &= IIf(LstOfs.Length > 0, "|", "")
-                LstOfs &= WrkGrd(0, RweIdx).Value.ToString & "," & _
-                          WrkGrd(1, RweIdx).Value.ToString
+                LstOfs &= CDbl(WrkGrd(0, RweIdx).Value).ToString(CultureInfo.InvariantCulture) & "," & _
+                          CDbl(WrkGrd(1, RweIdx).Value).ToString(CultureInfo.InvariantCulture)
             Next
         End If
 

@@ -117,6 +117,27 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub LinkOffsetsLinksAnOffsetWhoseValuesCancelOut()
+        NewDrawing()
+        Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
+                    Sub(f)
+                        Tool(f, "FloDir").Text = "Normal"
+                        Tool(f, "FigLod").PerformClick()
+                        Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                        Dim Row As New DataGridViewRow()
+                        Row.CreateCells(Grd, 2.0, -2.0, "")
+                        Grd.Rows.Add(Row)
+                        Tool(f, "FigSav").PerformClick()
+                        f.Close()
+                    End Sub, {H})
+        ' The stored count names one offset, so its triple is there too.
+        Dim Ofs As Entity = Entities().Single(Function(e) e.Handle.ToString() <> H)
+        Dim Link As Object() = XValues(ByHandle(H), "DSMW_FEALNKOFS")
+        Assert.Equal({"DSMW_FEALNKOFS", "1.0", "N", 1, 2.0, -2.0, Ofs.Handle.ToString()}, Link.Select(Function(v) If(TypeOf v Is Short, CInt(v), If(TypeOf v Is Handle, v.ToString(), v))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub LinkOffsetsRecallBringsBackTheLastSavedRows()
         NewDrawing()
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", "FigLnkOfs", "LstOfs", "5,1|-3,0.5")
