@@ -65,6 +65,7 @@ Public Module TriangleList
         ' vertices up in it, so the list must not change between writing Pnts and Faces.
         SupExtPoint3d.PurgeDups(PointsLst)
         PointsLst.Sort(AddressOf SupExtPoint3d.Point3dByXY)
+        Dim PntCmp As IComparer(Of Point3d) = Comparer(Of Point3d).Create(New Comparison(Of Point3d)(AddressOf SupExtPoint3d.Point3dByXY))
         Dim UniInt As Integer = SupExtEditor.InsUnits(SupExtEditor.ActEdt())
         Using ObjStrWri As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
             ObjStrWri.WriteLine("<?xml version='1.0'?>")
@@ -96,9 +97,9 @@ Public Module TriangleList
             ObjStrWri.WriteLine("        <Faces>")
             For Each Tri As Triangle In TriLst
                 ' Each face is three point ids, found by searching the sorted point list.
-                ID1 = PointsLst.BinarySearch(Tri.PointA)
-                ID2 = PointsLst.BinarySearch(Tri.PointB)
-                ID3 = PointsLst.BinarySearch(Tri.PointC)
+                ID1 = PointsLst.BinarySearch(Tri.PointA, PntCmp)
+                ID2 = PointsLst.BinarySearch(Tri.PointB, PntCmp)
+                ID3 = PointsLst.BinarySearch(Tri.PointC, PntCmp)
                 ObjStrWri.WriteLine(String.Format("          <F>{0} {1} {2}</F>", ID1, ID2, ID3))
             Next
             ObjStrWri.WriteLine("        </Faces>")
@@ -263,6 +264,7 @@ Public Module TriangleList
         For I = 0 To BasLst.Count - 1
             Dim BasTri As Triangle = BasLst(I)
             Dim CmpTri As Triangle = CmpLst(I)
+            VolDif = 0
             Dim TriPntA As Point2d = SupExtPoint3d.To2D(SupExtPoint3d.Rounded(BasTri.PointA, 5))
             If TriPntA.IsEqualTo(SupExtPoint3d.To2D(SupExtPoint3d.Rounded(CmpTri.PointA, 5))) Then
                 Dim TriPntB As Point2d = SupExtPoint3d.To2D(SupExtPoint3d.Rounded(BasTri.PointB, 5))
