@@ -5,7 +5,7 @@ Public Module Vertex3dList
     Dim Rtn As Double = 0
     ' Trapezoid (shoelace) sum, with the last vertex wrapping to the first; Abs makes the result
     ' independent of winding.
-    For I As UInteger = 0 To VtxLst.Count - 1
+    For I As Integer = 0 To VtxLst.Count - 1
       Dim NxtIdx = CUInt(IIf(I < VtxLst.Count - 1, I + 1, 0))
       Dim NxtVtx = VtxLst(NxtIdx)
       Dim Sum = (NxtVtx.Point.X - VtxLst(I).Point.X) * (NxtVtx.Point.Y + VtxLst(I).Point.Y) * 0.5
@@ -16,7 +16,7 @@ Public Module Vertex3dList
     Dim Clkws = SupExtPoint3d.Clockwise(Vertex3dList.Points(VtxLst))
     ' A negative bulge is a clockwise arc, so its segment area is added when it matches the
     ' polygon's winding and subtracted otherwise. Arcs whose CrvSol is false add nothing.
-    For I As UInteger = 0 To VtxLst.Count - 1
+    For I As Integer = 0 To VtxLst.Count - 1
       Dim NxtIdx = CUInt(IIf(I < VtxLst.Count - 1, I + 1, 0))
       If VtxLst(I).Bulge <> 0 Then
         Using Arc As New ExtCurveX("BC", VtxLst(I).Bulge, SupExtMath.Distance(VtxLst(I).Point, VtxLst(NxtIdx).Point, False))
@@ -124,7 +124,7 @@ Public Module Vertex3dList
     ' Open path only: there is no closing segment, and the last vertex's bulge is unused. Arc
     ' length is 4·atan|b| times chord/(2·sin(2·atan|b|)); for example, bulge 1 on a 10 chord gives
     ' π·5 ≈ 15.71.
-    For I As UInteger = 0 To VtxLst.Count - 2
+    For I As Integer = 0 To VtxLst.Count - 2
       Dim Sheet = SupExtMath.Distance(VtxLst(I).Point, VtxLst(I + 1).Point, False)
       If VtxLst(I).Bulge = 0 Then
         Rtn += Sheet
@@ -160,7 +160,7 @@ Public Module Vertex3dList
       If VtxLst(I).Bulge <> 0 Then
         Dim ThsPnt As Point3d = VtxLst(I + 0).Point
         Dim NxtPnt = VtxLst(I + 1).Point
-        Pnt3ds.Add(ThsPnt)
+        If Pnt3ds.Count = 0 OrElse Not Pnt3ds(Pnt3ds.Count - 1).Equals(ThsPnt) Then Pnt3ds.Add(ThsPnt)
         Using Arc As New ExtCurveX(ThsPnt, NxtPnt, VtxLst(I).Bulge)
           Using ARc3d = New CircularArc3d(Arc.BegPnt, Arc.ArcMid, Arc.EndPnt)
             For Each Pnt In ExtCircularArc.Points(ARc3d, MidOrd)
