@@ -708,11 +708,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
         Public Property BreakEnabled As Boolean
-        Public ReadOnly Property HeaderRow As Integer
-            Get
-                Return If(NumRows > 1, 1, 0)
-            End Get
-        End Property
         ''' <summary>Copies cells of a table (this one or another) onto a range: values and/or formats.</summary>
         Public Sub CopyFrom(source As Table, options As TableCopyOptions, sourceRange As CellRange, targetRange As CellRange)
             Touch()
