@@ -19,7 +19,7 @@ Public Class PntAddRadial
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
 
         Dim BecDeg As Double
-        Dim CurDeg As Double
+        Dim CurDeg As Decimal
         Dim EndDeg As Double
         Dim IncDeg As Double
 
@@ -51,6 +51,10 @@ Public Class PntAddRadial
                     ' 20 degree sweep.
                     If EndDeg < BecDeg Then EndDeg += 360.0
                     IncDeg = GenStrings.ToDouble(Me.IncAng.Text)
+                    If IncDeg = 0.0 Then
+                        MsgBox("No Angle Increment Specified", MsgBoxStyle.Exclamation, Me.Text)
+                        Exit Sub
+                    End If
 
                     If Me.OptTrn.Checked Then
 
@@ -69,7 +73,7 @@ Public Class PntAddRadial
                     PntBeg = New List(Of SurveyPoint)
 
                     ' The end azimuth is included only when the steps reach it exactly.
-                    For CurDeg = BecDeg To EndDeg Step IncDeg
+                    For CurDeg = CDec(BecDeg) To CDec(EndDeg) Step CDec(IncDeg)
 
                         NewPnt = New SurveyPoint
 
@@ -221,6 +225,11 @@ Public Class PntAddRadial
 
         Dim PikDis As PromptDoubleResult
         Dim OptDis As PromptDistanceOptions
+
+        If Not HubPnt.ValPik Then
+            MsgBox("Hub Point Not Defined", MsgBoxStyle.Exclamation, Me.Text)
+            Exit Sub
+        End If
 
         ActEdt.FormHide(Me)
 

@@ -200,6 +200,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetLoopAt(loopIndex As Integer) As HatchLoop
             Return DirectCast(_loops(loopIndex).CopyPart(), HatchLoop)
         End Function
+        Public Sub RemoveLoopAt(loopIndex As Integer)
+            Touch()
+            _loops.RemoveAt(loopIndex)
+        End Sub
+        Public Sub InsertLoopAt(loopIndex As Integer, hatchLoop As HatchLoop)
+            Touch()
+            _loops.Insert(loopIndex, DirectCast(hatchLoop.CopyPart(), HatchLoop))
+        End Sub
         Public Function LoopTypeAt(loopIndex As Integer) As HatchLoopTypes
             Return _loops(loopIndex).LoopType
         End Function
@@ -700,11 +708,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
         Public Property BreakEnabled As Boolean
-        Public ReadOnly Property HeaderRow As Integer
-            Get
-                Return If(NumRows > 1, 1, 0)
-            End Get
-        End Property
         ''' <summary>Copies cells of a table (this one or another) onto a range: values and/or formats.</summary>
         Public Sub CopyFrom(source As Table, options As TableCopyOptions, sourceRange As CellRange, targetRange As CellRange)
             Touch()

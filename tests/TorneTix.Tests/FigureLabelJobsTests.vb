@@ -117,6 +117,27 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub LinkOffsetsLinksAnOffsetWhoseValuesCancelOut()
+        NewDrawing()
+        Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
+                    Sub(f)
+                        Tool(f, "FloDir").Text = "Normal"
+                        Tool(f, "FigLod").PerformClick()
+                        Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                        Dim Row As New DataGridViewRow()
+                        Row.CreateCells(Grd, 2.0, -2.0, "")
+                        Grd.Rows.Add(Row)
+                        Tool(f, "FigSav").PerformClick()
+                        f.Close()
+                    End Sub, {H})
+        ' The stored count names one offset, so its triple is there too.
+        Dim Ofs As Entity = Entities().Single(Function(e) e.Handle.ToString() <> H)
+        Dim Link As Object() = XValues(ByHandle(H), "DSMW_FEALNKOFS")
+        Assert.Equal({"DSMW_FEALNKOFS", "1.0", "N", 1, 2.0, -2.0, Ofs.Handle.ToString()}, Link.Select(Function(v) If(TypeOf v Is Short, CInt(v), If(TypeOf v Is Handle, v.ToString(), v))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub LinkOffsetsRecallBringsBackTheLastSavedRows()
         NewDrawing()
         DotNetSupp.GenRegistry.RegPutValue("MapWorks", "FigLnkOfs", "LstOfs", "5,1|-3,0.5")
@@ -304,6 +325,34 @@ Public Class FigureLabelJobsTests
         Assert.Equal("ST1", XValues(Tbl, "DSMW_UPDATE")(1))
         Dim All As List(Of String) = Cells(Tbl)
         Assert.Equal({"TREE", "2", "Oak tree"}, All.Skip(All.IndexOf("TREE")).Take(3).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SymbolLegendWritesItsRowsBelowTheTitleAndHeader()
+        NewDrawing()
+        For Each Nam As String In {"TREE", "POLE"}
+            Dim Rec As ObjectId = CivTrans(Function()
+                                               Dim Db As Database = SupExtDatabase.ActDbs
+                                               Dim Bt As BlockTable = Db.BlockTableId.GetObject(OpenMode.ForWrite)
+                                               Dim Blk As New BlockTableRecord With {.Name = Nam}
+                                               Dim BlkId As ObjectId = Bt.Add(Blk)
+                                               Db.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Blk, True)
+                                               Return BlkId
+                                           End Function)
+            Add(New BlockReference(New Point3d(5, 5, 0), Rec))
+        Next
+        For Each Opt As String In {"IncIns", "ColCnt", "ColDes"}
+            DotNetSupp.GenRegistry.RegPutValue("MapWorks", "GenSymLeg", Opt, "Yes")
+        Next
+        Behind(Sub() GenLegends.SymbolLegend(), "Add", "0,100")
+        Dim Tbl As Table = OfType(Of Table)().Single()
+        Dim All As List(Of String) = Cells(Tbl)
+        Dim Cols As Integer = Tbl.Columns.Count
+        ' Title and header come first; every row below them is a symbol with its count.
+        Assert.Equal("Symbol Table", All(0))
+        Assert.False(IsNumeric(All(Cols + 2)))
+        Assert.All(Enumerable.Range(2, Tbl.Rows.Count - 2), Sub(r) Assert.True(IsNumeric(All(r * Cols + 2))))
+        Assert.Equal({"POLE", "TREE"}, {All((Tbl.Rows.Count - 2) * Cols + 1), All((Tbl.Rows.Count - 1) * Cols + 1)})
     End Sub
 
     <Fact>

@@ -179,6 +179,14 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddOfsOffsetsSquareToTheBaselineAtStationZero()
+        NewWithPoints("1,0,0,5,A", "2,0,100,5,B")
+        Behind(Sub() PntCmdUtils.Offset(), "1", "2", "0", "10", "12", "")
+        Assert.StartsWith("-10,0,5 ", PtAt("3"))
+        Assert.StartsWith("12,0,5 ", PtAt("4"))
+    End Sub
+
+    <Fact>
     Public Sub PntAddSlpAddsPointAtGradeFromTheBeginPoint()
         NewWithPoints("1,0,0,100,A", "2,50,0,0,B")
         Behind(Sub() PntCmdUtils.OnSlope(), "1", "2", "10")
@@ -231,6 +239,13 @@ Public Class PointJobsTests
         NewWithPoints("1,0,0,0,A", "2,10,0,2,B", "3,2,6,4,C")
         Behind(Sub() PntCmdUtils.Average(), "All", "2")
         Assert.Equal({"2 4,2,2 B"}, PtAll())
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtAvgErasesNothingWhenTheRetainedPointIsNotSelected()
+        NewWithPoints("1,0,0,0,A", "2,10,0,2,B", "3,50,50,4,C")
+        Behind(Sub() PntCmdUtils.Average(), "Numbers", "1", "2", "3")
+        Assert.Equal({"1 0,0,0 A", "2 10,0,2 B", "3 50,50,4 C"}, PtAll())
     End Sub
 
     <Fact>
@@ -355,6 +370,30 @@ Public Class PointJobsTests
                         Find(Of Button)(F, "Accept").PerformClick()
                     End Sub)
         Assert.Equal({"1,100,200,10,IP", "2,130,240,14,CP"}, File.ReadAllLines(Fil))
+    End Sub
+
+    <Fact>
+    Public Sub PntFilImpTakesOnlyPointsThatPassEveryFilledMatchBox()
+        NewWithPoints()
+        Dim Fil As String = PtFile("match.txt", "1,200,100,10,IP", "2,240,130,14,CP", "3,245,135,15,CP")
+        Dim Import As Action(Of String(), String) = Sub(Win, Rng)
+                                                        PtDialog(New PntFileImport(),
+                                                                 Sub(F)
+                                                                     Find(Of CheckBox)(F, "MatApp").Checked = True
+                                                                     Find(Of Control)(F, "EasMin").Text = Win(0) : Find(Of Control)(F, "EasMax").Text = Win(1)
+                                                                     Find(Of Control)(F, "NorMin").Text = Win(2) : Find(Of Control)(F, "NorMax").Text = Win(3)
+                                                                     Find(Of Control)(F, "NumRng").Text = Rng
+                                                                     Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                                                                     Find(Of Button)(F, "Accept").PerformClick()
+                                                                 End Sub)
+                                                    End Sub
+        ' A window around points 2 and 3 with a number range of 1 and 2 leaves point 2 alone.
+        Import({"120", "140", "230", "250"}, "1,2")
+        Assert.Equal({"2 130,240,14 CP"}, PtAll())
+        ' A number range with no window takes the numbers in it.
+        NewWithPoints()
+        Import({"", "", "", ""}, "1")
+        Assert.Equal({"1 100,200,10 IP"}, PtAll())
     End Sub
 
     <Fact>
@@ -529,6 +568,24 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntAddGrdReachesTheHighValueOnADecimalInterval()
+        NewWithPoints()
+        PtDialog(New PntAddGrid(),
+                    Sub(F)
+                        Find(Of Control)(F, "LowNor").Text = "0"
+                        Find(Of Control)(F, "LowEas").Text = "0"
+                        Find(Of Control)(F, "HghNor").Text = "0.3"
+                        Find(Of Control)(F, "HghEas").Text = "0"
+                        Find(Of Control)(F, "IntVer").Text = "0.1"
+                        Find(Of Control)(F, "IntHor").Text = "1"
+                        Find(Of Control)(F, "PntElv").Text = "5"
+                        Find(Of Control)(F, "PntDes").Text = "G"
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Assert.Equal({"1 0,0,5 G", "2 0,0.1,5 G", "3 0,0.2,5 G", "4 0,0.3,5 G"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntEdtTrnTranslatesTheGroupFromReferenceToTargetPoint()
         NewWithPoints("9,100,50,3,TARGET")
         PtAddPoints("MOVE", "1,0,0,0,A", "2,10,0,1,B")
@@ -595,6 +652,34 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntCnvBlkPlacesAPointAtTheLeaderTipOfABlockWithoutAttributes()
+        NewWithPoints()
+        PtTrans(Sub()
+                    Dim Dbs As Database = SupExtDatabase.ActDbs
+                    Dim Trn As Transaction = Dbs.TransactionManager.TopTransaction
+                    Dim Tbl As BlockTable = CType(Trn.GetObject(Dbs.BlockTableId, OpenMode.ForWrite), BlockTable)
+                    Dim Def As New BlockTableRecord With {.Name = "TAGPT"}
+                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+                    Dim Ldr As New Leader()
+                    Ldr.AppendVertex(New Point3d(1, 2, 0)) : Ldr.AppendVertex(New Point3d(4, 6, 0))
+                    Dim Parts As New List(Of Entity) From {Ldr, New DBText With {.Position = New Point3d(4, 6, 0), .TextString = "105", .Height = 1},
+                                                           New DBText With {.Position = New Point3d(4, 7, 0), .TextString = "IP", .Height = 1}}
+                    For Each Part As Entity In Parts
+                        Def.AppendEntity(Part) : Trn.AddNewlyCreatedDBObject(Part, True)
+                    Next
+                    Dim Ref As New BlockReference(New Point3d(100, 200, 5), Def.ObjectId)
+                    SupExtDatabase.ModelSpace(Dbs, OpenMode.ForWrite).AppendEntity(Ref) : Trn.AddNewlyCreatedDBObject(Ref, True)
+                End Sub)
+        PtDialog(New PntConvBlock(),
+                    Sub(F)
+                        Find(Of ComboBox)(F, "BlkPos").Text = "Leader Tip"
+                        Find(Of Button)(F, "BlkSel").PerformClick()
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub, {"all"})
+        Assert.Equal({"105 101,202,5 IP"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntCnvTxtMakesAPointAtEachElevationText()
         NewWithPoints()
         PtEntity(New DBText With {.Position = New Point3d(10, 20, 0), .TextString = "123.45", .Height = 1})
@@ -630,6 +715,30 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntShpWrtLeavesTheFieldEmptyForAPointThatLacksItsData()
+        NewWithPoints("1,100,200,10,IP")
+        ' Only point 2 carries the PIPE|SIZE field, so point 1 has no value for that column.
+        PtTrans(Sub() Points.Add(New List(Of SurveyPoint) From {New SurveyPoint(New Point3d(130, 240, 14)) With {
+                    .Point = "2", .RawDescription = "CP", .Layer = "0",
+                    .Extended = New Dictionary(Of String, String) From {{"PIPE|SIZE", "300"}}}}, False))
+        Dim Shp As String = PtFile("size.shp")
+        PtDialog(New PntShapeWrite(),
+                    Sub(F)
+                        Find(Of Control)(F, "OutFil").Text = Shp
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+        Dim Got As New List(Of String)
+        Using Esri As New ShapeFile
+            Esri.Open(Shp)
+            For I As Integer = 0 To CInt(Esri.Count) - 1
+                Dim Dat As Dictionary(Of String, String) = Esri.ReadData(I)
+                Got.Add(Dat("POINT").Trim() & " " & Dat("PIPESIZE").Trim())
+            Next
+        End Using
+        Assert.Equal({"1 ", "2 300"}, Got)
+    End Sub
+
+    <Fact>
     Public Sub PntGrpMgrAddsThePointsInAnElevationRangeToTheGroup()
         NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,2,0,25,C", "4,3,0,12,D")
         PtTrans(Sub() Points.GroupAdd("MID"))
@@ -645,6 +754,28 @@ Public Class PointJobsTests
         Dim Rng As String = ""
         PtTrans(Sub() Rng = Points.GroupRange("MID"))
         Assert.Equal("2,4", Rng)
+    End Sub
+
+    <Fact>
+    Public Sub PntGrpMgrAddsThePointsInsideAnObjectToTheGroup()
+        NewWithPoints("1,0,0,5,A", "2,5,5,15,B", "3,20,20,25,C")
+        PtTrans(Sub() Points.GroupAdd("IN"))
+        Dim Pl As New Polyline()
+        For Each V As Point2d In {New Point2d(2, 2), New Point2d(10, 2), New Point2d(10, 10), New Point2d(2, 10)}
+            Pl.AddVertexAt(Pl.NumberOfVertices, V, 0, 0, 0)
+        Next
+        Pl.Closed = True
+        Dim Hnd As String = PtEntity(Pl)
+        PtDialog(New PntGroupMgr(),
+                    Sub(F)
+                        Find(Of ListBox)(F, "GrpLst").Text = "IN"
+                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = "Add Inside Object"
+                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
+                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
+                    End Sub, {Hnd})
+        Dim Rng As String = ""
+        PtTrans(Sub() Rng = Points.GroupRange("IN"))
+        Assert.Equal("2", Rng)
     End Sub
 
     <Fact>
@@ -784,6 +915,23 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntEdtCluChangesNothingAfterSwitchingToAnEmptyGroup()
+        NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
+        PtTrans(Sub() Points.GroupAdd("EMPTY"))
+        PtDialog(New PntEditClusters(),
+               Sub(F)
+                   Find(Of Control)(F, "FndRad").Text = "1"
+                   Find(Of RadioButton)(F, "PntLow").Checked = True
+                   Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
+                   Find(Of CheckBox)(F, "DesMat").Checked = Not Find(Of CheckBox)(F, "DesMat").Checked
+                   Find(Of CheckBox)(F, "DesMat").Checked = False
+                   Find(Of ComboBox)(F, "GrpLst").Text = "EMPTY"
+                   Find(Of Button)(F, "Accept").PerformClick()
+               End Sub)
+        Assert.Equal({"1 0,0,10 A", "2 0.2,0,12 B", "3 50,50,5 C"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntFilTxtParsesTheColumnsOfADelimitedFile()
         NewWithPoints()
         Dim Fil As String = PtFile("cols.txt", "ID,EAST,NORTH,Z,CODE", "11,300.5,400.25,5,MH", "12,310,420,6,TC")
@@ -804,6 +952,29 @@ Public Class PointJobsTests
                    Next
                End Sub)
         Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, Rows)
+    End Sub
+
+    <Fact>
+    Public Sub PntFilTxtNumbersByLineAndReadsTheNamedDescriptionFieldWhenBoxesAreBlank()
+        NewWithPoints()
+        Dim Fil As String = PtFile("short.txt", "300.5,400.25,MH", "310,420,TC")
+        Dim Rows As New List(Of String)
+        PtDialog(New PntFileText(),
+               Sub(F)
+                   Find(Of Control)(F, "PriFil").Text = Fil
+                   Find(Of Button)(F, "Open").PerformClick()
+                   Find(Of Control)(F, "HdrIgn").Text = "0"
+                   Find(Of Control)(F, "PntFld").Text = ""
+                   Find(Of Control)(F, "EasFld").Text = "1"
+                   Find(Of Control)(F, "NorFld").Text = "2"
+                   Find(Of Control)(F, "ElvFld").Text = ""
+                   Find(Of Control)(F, "DesFld").Text = "3"
+                   Find(Of Button)(F, "Process").PerformClick()
+                   For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
+                       Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
+                   Next
+               End Sub)
+        Assert.Equal({"1|400.25|300.5|0.00|MH", "2|420|310|0.00|TC"}, Rows)
     End Sub
 
 

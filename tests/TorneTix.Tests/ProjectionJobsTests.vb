@@ -250,6 +250,27 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjCnvLlcSkipsABlankLineAmongTheTypedLatLons()
+        PrjKit.Drawing("UTM84-15N")
+        Dim OutFil As String = PrjKit.TempPath("cnvllc_gap.csv")
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjCnvLatLon),
+            Sub(f)
+                Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
+                Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
+                Find(Of RadioButton)(f, "UseDPD").Checked = True
+                Find(Of RadioButton)(f, "OutFil").Checked = True
+                Find(Of TextBox)(f, "PntFil").Text = OutFil
+                Find(Of TextBox)(f, "RawTxt").Text = "1,45.0,-93.0,250.0,Corner" & vbCrLf & vbCrLf & "2,45.1,-93.0,251.0,Pin"
+                PrjKit.ClickTool(f, "PrcDat")
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+        Dim Lines As String() = File.ReadAllLines(OutFil)
+        Assert.Equal(2, Lines.Length)
+        Assert.StartsWith("1,", Lines(0))
+        Assert.True(Lines(1).StartsWith("2,") AndAlso Lines(1).Contains("4994"), Lines(1))
+    End Sub
+
+    <Fact>
     Public Sub PrjDwgSysStoresTheChosenSystemInTheDrawing()
         PrjKit.Drawing("")
         ShownDialog(Sub() Application.ShowModalDialog(New PrjDwgSysSet),
@@ -471,6 +492,42 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjXmlFilKeepsDotDecimalsUnderACommaCulture()
+        PrjKit.Drawing("")
+        Dim SrcFil As String = PrjKit.TempPath("road.xml")
+        Dim TarFil As String = PrjKit.TempPath("road_utm.xml")
+        File.WriteAllText(SrcFil, "<?xml version=""1.0""?>" & vbLf &
+            "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"" version=""1.2"">" &
+            "<Units><Metric linearUnit=""meter"" areaUnit=""squareMeter"" volumeUnit=""cubicMeter""/></Units>" &
+            "<Application name="""" desc="""" version="""" manufacturer="""" manufacturerURL="""" timeStamp=""""/>" &
+            "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.5</CgPoint></CgPoints>" &
+            "<Alignments><Alignment name=""A"" length=""100.5"" staStart=""0.0""><CoordGeom>" &
+            "<Curve radius=""50.25""><Start>45.0 -93.0</Start><Center>45.0 -92.999</Center><End>45.001 -92.999</End></Curve>" &
+            "</CoordGeom></Alignment></Alignments></LandXML>")
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            ShownDialog(Sub() Application.ShowModalDialog(New PrjLandXmlFile),
+                Sub(f)
+                    Find(Of TextBox)(f, "SrcFil").Text = SrcFil
+                    Find(Of TextBox)(f, "TarFil").Text = TarFil
+                    Find(Of TextBox)(f, "SrcCod").Text = "LL84"
+                    Find(Of TextBox)(f, "TarCod").Text = "UTM84-15N"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Dim Doc As New System.Xml.XmlDocument()
+        Doc.Load(TarFil)
+        Assert.Equal("100.5", Doc.GetElementsByTagName("Alignment")(0).Attributes("length").Value)
+        Assert.Equal("50.25", Doc.GetElementsByTagName("Curve")(0).Attributes("radius").Value)
+        Dim Nez As String() = Doc.GetElementsByTagName("CgPoint")(0).InnerText.Split(" "c)
+        Near(4982950.4, CDbl(Nez(0)), 0.5)
+        Assert.Equal("250.5", Nez(2))
+    End Sub
+
+    <Fact>
     Public Sub PrjBlkPlcInsertsBlocksAtTheLatLonsOfACsvFile()
         PrjKit.Drawing("UTM84-15N")
         Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -502,6 +559,29 @@ Public Class ProjectionJobsTests
             Assert.Equal("Oak", SupExtBlockRef.GetAttributes(Ins)("NAME"))
             Trn.Commit()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrjBlkPlcKeepsTheBlockAndLayerColumnsItFoundInTheFile()
+        PrjKit.Drawing("UTM84-15N")
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dim Tbl As BlockTable = CType(Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite), BlockTable)
+            Dim Def As New BlockTableRecord With {.Name = "TREE"}
+            Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
+            Trn.Commit()
+        End Using
+        ' The Area column sorts ahead of BlockName and Layer in the lists.
+        Dim CsvFil As String = PrjKit.TempPath("trees_area.csv")
+        File.WriteAllLines(CsvFil, {"Area,BlockName,Layer,Lat,Long,Elev", "7,TREE,TREES,45.0,-93.0,250"})
+        Using Frm As New PrjBlkPlace
+            Frm.Show()
+            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, CsvFil))
+            Find(Of ComboBox)(Frm, "BlkScl").Text = "1"
+            Find(Of ComboBox)(Frm, "BlkRot").Text = "0"
+            Find(Of Button)(Frm, "Accept").PerformClick()
+        End Using
+        Dim Ins As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
+        Assert.Equal({"TREE", "TREES"}, {Ins.Name, Ins.Layer})
     End Sub
 
     <Fact>

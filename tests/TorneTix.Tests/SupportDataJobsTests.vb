@@ -39,6 +39,29 @@ Public Class SupportDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurSptAnnReplacingOldMarksPassesOverOtherTaggedObjects()
+        SdPlaneTin("Plane")
+        ' A line carrying the update tag that the label jobs write.
+        Dim Lin As New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0))
+        SdAdd(Lin)
+        PtTrans(Sub()
+                    SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs, "DSMW_UPDATE")
+                    Dim Ent As Entity = Lin.ObjectId.GetObject(OpenMode.ForWrite)
+                    Ent.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "LL1"))
+                End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurSpotAnno),
+                Sub(f)
+                    Find(Of RadioButton)(f, "GenSpt").Checked = True
+                    Find(Of CheckBox)(f, "DelOld").Checked = True
+                    Find(Of RadioButton)(f, "MthRnd").Checked = True
+                    Find(Of Button)(f, "PikRnd").PerformClick()
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"10,10", ""})
+        Assert.Single(Inserts("SurSptElv"))
+        Assert.Single(CivEntities().OfType(Of Line)())
+    End Sub
+
+    <Fact>
     Public Sub SurSptAnnCancelClearsTheMarkersOfThePickedSpots()
         SdPlaneTin("Plane")
         Dim Edt As Autodesk.AutoCAD.EditorInput.Editor = AcApp.DocumentManager.MdiActiveDocument.Editor
@@ -200,5 +223,7 @@ Public Class SupportDataJobsTests
         Assert.Equal("TX83-CF", Project.EvaluatePrjString("PROJCS[""NAD_1983_StatePlane_Texas_Central_FIPS_4203_Feet"",GEOGCS[""GCS_North_American_1983"",DATUM[""D_North_American_1983""]],UNIT[""Foot_US"",0.3048006096012192]]"))
         Assert.Equal("LL27", Project.EvaluatePrjString("GEOGCS[""GCS_North_American_1927"",DATUM[""D_North_American_1927"",SPHEROID[""Clarke_1866"",6378206.4,294.9786982]]]"))
         Assert.Equal("", Project.EvaluatePrjString("PROJCS[""Mars_Equidistant"",GEOGCS[""GCS_Mars_2000""]]"))
+        ' A projected system on the WGS 1984 datum is not the lat/long system of that datum.
+        Assert.Equal("", Project.EvaluatePrjString("PROJCS[""WGS_1984_UTM_Zone_15N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984""]],UNIT[""Meter"",1.0]]"))
     End Sub
 End Class

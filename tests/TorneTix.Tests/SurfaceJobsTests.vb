@@ -277,6 +277,19 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurQuiMak_DensityMultipliesElevationsByNeighbourCount()
+        NewDrawing()
+        SdDrawPlanePoints()
+        ' Within 10 a corner point has 2 neighbours, a middle one 4.
+        Behind(Sub() SurCmdUtils.QuickMake(), "all", "Density", "10", "Multiply")
+        Dim Names As Dictionary(Of String, String) = Nothing
+        Behind(Sub() Names = Surfaces.GetNameDict())
+        Dim Pts As List(Of Point3d) = SdStoredTin(Names.Keys.Single()).Points
+        Assert.Equal(SdPlane(0, 0) * 2, Pts.Single(Function(p) p.X = 0 AndAlso p.Y = 0).Z, 6)
+        Assert.Equal(SdPlane(20, 20) * 4, Pts.Single(Function(p) p.X = 20 AndAlso p.Y = 20).Z, 6)
+    End Sub
+
+    <Fact>
     Public Sub SurDrwBnd_OutlinesTheSurface()
         SdPlaneTin("Ground")
         Dim Before As Integer = SdOfType(Of Polyline)().Count
@@ -382,12 +395,16 @@ Public Class SurfaceJobsTests
                         Find(Of NumericUpDown)(f, "CmpElv").Value = 110
                         Find(Of CheckBox)(f, "AppBrk").Checked = False
                         Find(Of Control)(f, "LinUni").Text = "Feet"
+                        Find(Of TextBox)(f, "CutFac").Text = "1.30"
+                        Find(Of TextBox)(f, "FilFac").Text = "0.90"
                         Find(Of ToolStrip)(f, "TooStr").Items("CalVol").PerformClick()
                         Res = Find(Of DataGridView)(f, "ResGrd")
                     End Sub)
         Dim Rows As Dictionary(Of String, Object) = Res.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) r.Cells(1).Value)
         ' The plane at 110 lies above the ground (100..106, mean 103) by 7 on average over 1600.
         Assert.Equal(1600 * 7, CDbl(Rows("Fill Volume:")) - CDbl(Rows("Cut Volume:")), 3)
+        ' The net volume takes the fill at its shrink factor and the cut at its swell factor.
+        Assert.Equal(0.9 * CDbl(Rows("Fill Volume:")) - 1.3 * CDbl(Rows("Cut Volume:")), CDbl(Rows("Net Volume:")), 3)
     End Sub
 
     <Fact>
@@ -571,6 +588,21 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurTinRec_PolylineAmongFacesAddsNoTriangle()
+        NewDrawing()
+        SdDrawPlaneFaces()
+        SdAdd(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(0, 0, 100), New Point3d(40, 40, 106)}), False))
+        SdShown(Sub() AcApp.ShowModalDialog(New SurTinRecon),
+                Sub(f)
+                    Find(Of Button)(f, "ObjSel").PerformClick()
+                    Find(Of RadioButton)(f, "OutSur").Checked = True
+                    Find(Of Control)(f, "SurNam").Text = "Rebuilt"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"all"})
+        Assert.Equal(32, SdStoredTin("Rebuilt").GetTriangleIds.Count)
+    End Sub
+
+    <Fact>
     Public Sub SurManDia_DeletesChosenSurfaceAndItsBlock()
         SdPlaneTin("Ground")
         SdShown(Sub() AcApp.ShowModalDialog(New SurManager),
@@ -657,6 +689,34 @@ Public Class SurfaceJobsTests
         Dim Back As New TinSurface
         Behind(Sub() Back.LoadFile(Tar))
         Assert.Equal(32, Back.GetTriangleIds.Count)
+        Assert.Equal(SdPlane(26, 14), Back.ElevationAt(New Point3d(26, 14, 0)), 4)
+    End Sub
+
+    <Fact>
+    Public Sub SurFilCvt_MultipleWritesChosenFormatIntoOutputFolder()
+        NewDrawing()
+        Dim Dir As String = SdScratch(), OutDir As String = SdScratch()
+        Dim Src As String = Path.Combine(Dir, "plane.asc")
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Dim Grd As New GridSurface("plane", Tin.Extents, 10)
+                   Grd.ApplyTriangulation(Tin)
+                   Grd.IsValid = True
+                   Grd.SaveFile(Src)
+               End Sub)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("CnvMul")
+                    Find(Of DataGridView)(f, "MulGrd").Rows.Add("plane.asc", Dir & Path.DirectorySeparatorChar)
+                    Find(Of ComboBox)(f, "ExpFmt").Text = "LandXML Surface (*.xml)"
+                    Find(Of TextBox)(f, "OutFol").Text = OutDir
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Dim Back As New TinSurface
+        Behind(Sub() Back.LoadFile(Path.Combine(OutDir, "plane.xml")))
         Assert.Equal(SdPlane(26, 14), Back.ElevationAt(New Point3d(26, 14, 0)), 4)
     End Sub
 
