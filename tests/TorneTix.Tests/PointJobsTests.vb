@@ -931,52 +931,38 @@ Public Class PointJobsTests
         Assert.Equal({"1 0,0,10 A", "2 0.2,0,12 B", "3 50,50,5 C"}, PtAll())
     End Sub
 
-    <Fact>
-    Public Sub PntFilTxtParsesTheColumnsOfADelimitedFile()
-        NewWithPoints()
-        Dim Fil As String = PtFile("cols.txt", "ID,EAST,NORTH,Z,CODE", "11,300.5,400.25,5,MH", "12,310,420,6,TC")
+    ' The rows PntFilTxt's grid shows for a file, with the header lines to skip and the columns of
+    ' the point, easting, northing, elevation and description boxes.
+    Private Function TextRows(Fil As String, ParamArray Boxes() As String) As List(Of String)
         Dim Rows As New List(Of String)
         PtDialog(New PntFileText(),
                Sub(F)
                    Find(Of Control)(F, "PriFil").Text = Fil
                    Find(Of Button)(F, "Open").PerformClick()
-                   Find(Of Control)(F, "HdrIgn").Text = "1"
-                   Find(Of Control)(F, "PntFld").Text = "1"
-                   Find(Of Control)(F, "EasFld").Text = "2"
-                   Find(Of Control)(F, "NorFld").Text = "3"
-                   Find(Of Control)(F, "ElvFld").Text = "4"
-                   Find(Of Control)(F, "DesFld").Text = "5"
+                   For I As Integer = 0 To Boxes.Length - 1
+                       Find(Of Control)(F, {"HdrIgn", "PntFld", "EasFld", "NorFld", "ElvFld", "DesFld"}(I)).Text = Boxes(I)
+                   Next
                    Find(Of Button)(F, "Process").PerformClick()
                    For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
                        Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
                    Next
                End Sub)
-        Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, Rows)
+        Return Rows
+    End Function
+
+    <Fact>
+    Public Sub PntFilTxtParsesTheColumnsOfADelimitedFile()
+        NewWithPoints()
+        Dim Fil As String = PtFile("cols.txt", "ID,EAST,NORTH,Z,CODE", "11,300.5,400.25,5,MH", "12,310,420,6,TC")
+        Assert.Equal({"11|400.25|300.5|5|MH", "12|420|310|6|TC"}, TextRows(Fil, "1", "1", "2", "3", "4", "5"))
     End Sub
 
     <Fact>
     Public Sub PntFilTxtNumbersByLineAndReadsTheNamedDescriptionFieldWhenBoxesAreBlank()
         NewWithPoints()
         Dim Fil As String = PtFile("short.txt", "300.5,400.25,MH", "310,420,TC")
-        Dim Rows As New List(Of String)
-        PtDialog(New PntFileText(),
-               Sub(F)
-                   Find(Of Control)(F, "PriFil").Text = Fil
-                   Find(Of Button)(F, "Open").PerformClick()
-                   Find(Of Control)(F, "HdrIgn").Text = "0"
-                   Find(Of Control)(F, "PntFld").Text = ""
-                   Find(Of Control)(F, "EasFld").Text = "1"
-                   Find(Of Control)(F, "NorFld").Text = "2"
-                   Find(Of Control)(F, "ElvFld").Text = ""
-                   Find(Of Control)(F, "DesFld").Text = "3"
-                   Find(Of Button)(F, "Process").PerformClick()
-                   For Each R As DataGridViewRow In Find(Of DataGridView)(F, "ResGrd").Rows
-                       Rows.Add(String.Join("|", R.Cells.Cast(Of DataGridViewCell).Select(Function(C) C.Value)))
-                   Next
-               End Sub)
-        Assert.Equal({"1|400.25|300.5|0.00|MH", "2|420|310|0.00|TC"}, Rows)
+        Assert.Equal({"1|400.25|300.5|0.00|MH", "2|420|310|0.00|TC"}, TextRows(Fil, "0", "", "1", "2", "", "3"))
     End Sub
-
 
     <Fact>
     Public Sub PntSetNxtKeepsTheSetNumberUntilThePointsPassIt()
