@@ -329,16 +329,24 @@ Public Class PointJobsTests
         Assert.Equal({"1 3,0,7 A"}, PtAll())
     End Sub
 
+    ' Imports the file through PntFilImp. With match boxes given (the lowest and highest easting and
+    ' northing, then the number range), the match is applied; with none, it is off.
+    Private Sub ImportFile(Fil As String, ParamArray Boxes() As String)
+        PtDialog(New PntFileImport(),
+                 Sub(F)
+                     Find(Of CheckBox)(F, "MatApp").Checked = Boxes.Length > 0
+                     For I As Integer = 0 To Boxes.Length - 1
+                         Find(Of Control)(F, {"EasMin", "EasMax", "NorMin", "NorMax", "NumRng"}(I)).Text = Boxes(I)
+                     Next
+                     Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
+                     Find(Of Button)(F, "Accept").PerformClick()
+                 End Sub)
+    End Sub
+
     <Fact>
     Public Sub PntFilImpPostsThePointsOfATextFile()
         NewWithPoints()
-        Dim Fil As String = PtFile("imp.txt", "1,200,100,10,IP", "2,240,130,14,CP")
-        PtDialog(New PntFileImport(),
-                                        Sub(F)
-                                            Find(Of CheckBox)(F, "MatApp").Checked = False
-                                            Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
-                                            Find(Of Button)(F, "Accept").PerformClick()
-                                        End Sub)
+        ImportFile(PtFile("imp.txt", "1,200,100,10,IP", "2,240,130,14,CP"))
         Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
         ' Each point is an insert of the symbol shipped in Data\Points beside TorneTix.dll.
         Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(Run("LIST", "all"), " INSERT .*Name=""MWPOINT""").Count)
@@ -376,23 +384,12 @@ Public Class PointJobsTests
     Public Sub PntFilImpTakesOnlyPointsThatPassEveryFilledMatchBox()
         NewWithPoints()
         Dim Fil As String = PtFile("match.txt", "1,200,100,10,IP", "2,240,130,14,CP", "3,245,135,15,CP")
-        Dim Import As Action(Of String(), String) = Sub(Win, Rng)
-                                                        PtDialog(New PntFileImport(),
-                                                                 Sub(F)
-                                                                     Find(Of CheckBox)(F, "MatApp").Checked = True
-                                                                     Find(Of Control)(F, "EasMin").Text = Win(0) : Find(Of Control)(F, "EasMax").Text = Win(1)
-                                                                     Find(Of Control)(F, "NorMin").Text = Win(2) : Find(Of Control)(F, "NorMax").Text = Win(3)
-                                                                     Find(Of Control)(F, "NumRng").Text = Rng
-                                                                     Find(Of DataGridView)(F, "PrcGrd").Rows.Add(Path.GetFileName(Fil), Path.GetDirectoryName(Fil) & Path.DirectorySeparatorChar)
-                                                                     Find(Of Button)(F, "Accept").PerformClick()
-                                                                 End Sub)
-                                                    End Sub
         ' A window around points 2 and 3 with a number range of 1 and 2 leaves point 2 alone.
-        Import({"120", "140", "230", "250"}, "1,2")
+        ImportFile(Fil, "120", "140", "230", "250", "1,2")
         Assert.Equal({"2 130,240,14 CP"}, PtAll())
         ' A number range with no window takes the numbers in it.
         NewWithPoints()
-        Import({"", "", "", ""}, "1")
+        ImportFile(Fil, "", "", "", "", "1")
         Assert.Equal({"1 100,200,10 IP"}, PtAll())
     End Sub
 
@@ -549,39 +546,29 @@ Public Class PointJobsTests
         Assert.Equal({"1 100,100,10 HUB", "2 100,110,4 RAD", "3 110,100,4 RAD", "4 100,90,4 RAD"}, PtAll())
     End Sub
 
+    ' Adds the grid of points PntAddGrd makes from the low northing and easting, the high northing and
+    ' easting, the vertical and horizontal intervals, and the points' elevation and description.
+    Private Sub AddGrid(ParamArray Boxes() As String)
+        PtDialog(New PntAddGrid(),
+                    Sub(F)
+                        For I As Integer = 0 To Boxes.Length - 1
+                            Find(Of Control)(F, {"LowNor", "LowEas", "HghNor", "HghEas", "IntVer", "IntHor", "PntElv", "PntDes"}(I)).Text = Boxes(I)
+                        Next
+                        Find(Of Button)(F, "Accept").PerformClick()
+                    End Sub)
+    End Sub
+
     <Fact>
     Public Sub PntAddGrdAddsAGridOfPoints()
         NewWithPoints()
-        PtDialog(New PntAddGrid(),
-                    Sub(F)
-                        Find(Of Control)(F, "LowNor").Text = "0"
-                        Find(Of Control)(F, "LowEas").Text = "0"
-                        Find(Of Control)(F, "HghNor").Text = "10"
-                        Find(Of Control)(F, "HghEas").Text = "20"
-                        Find(Of Control)(F, "IntVer").Text = "10"
-                        Find(Of Control)(F, "IntHor").Text = "10"
-                        Find(Of Control)(F, "PntElv").Text = "5"
-                        Find(Of Control)(F, "PntDes").Text = "G"
-                        Find(Of Button)(F, "Accept").PerformClick()
-                    End Sub)
+        AddGrid("0", "0", "10", "20", "10", "10", "5", "G")
         Assert.Equal({"1 0,0,5 G", "2 10,0,5 G", "3 20,0,5 G", "4 0,10,5 G", "5 10,10,5 G", "6 20,10,5 G"}, PtAll())
     End Sub
 
     <Fact>
     Public Sub PntAddGrdReachesTheHighValueOnADecimalInterval()
         NewWithPoints()
-        PtDialog(New PntAddGrid(),
-                    Sub(F)
-                        Find(Of Control)(F, "LowNor").Text = "0"
-                        Find(Of Control)(F, "LowEas").Text = "0"
-                        Find(Of Control)(F, "HghNor").Text = "0.3"
-                        Find(Of Control)(F, "HghEas").Text = "0"
-                        Find(Of Control)(F, "IntVer").Text = "0.1"
-                        Find(Of Control)(F, "IntHor").Text = "1"
-                        Find(Of Control)(F, "PntElv").Text = "5"
-                        Find(Of Control)(F, "PntDes").Text = "G"
-                        Find(Of Button)(F, "Accept").PerformClick()
-                    End Sub)
+        AddGrid("0", "0", "0.3", "0", "0.1", "1", "5", "G")
         Assert.Equal({"1 0,0,5 G", "2 0,0.1,5 G", "3 0,0.2,5 G", "4 0,0.3,5 G"}, PtAll())
     End Sub
 
@@ -693,10 +680,9 @@ Public Class PointJobsTests
         Assert.Equal({"1 10,20,123.45 "}, PtAll())
     End Sub
 
-    <Fact>
-    Public Sub PntShpWrtWritesTheGroupAsAPointShapeFile()
-        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
-        Dim Shp As String = PtFile("pnts.shp")
+    ' Writes the drawing's points to the shape file through PntShpWrt; returns a line a record, as Row
+    ' makes it from the record's point and data fields.
+    Private Function ShapeRows(Shp As String, Row As Func(Of Point3d, Dictionary(Of String, String), String)) As List(Of String)
         PtDialog(New PntShapeWrite(),
                     Sub(F)
                         Find(Of Control)(F, "OutFil").Text = Shp
@@ -707,10 +693,16 @@ Public Class PointJobsTests
             Esri.Open(Shp)
             For I As Integer = 0 To CInt(Esri.Count) - 1
                 Dim P As Point3d = Esri.ReadPoint(I)
-                Dim Dat As Dictionary(Of String, String) = Esri.ReadData(I)
-                Got.Add(Dat("POINT").Trim() & " " & P.X & "," & P.Y & "," & P.Z & " " & Dat("RAWDEPTION").Trim() & " " & Dat("ELEVATION").Trim())
+                Got.Add(Row(P, Esri.ReadData(I)))
             Next
         End Using
+        Return Got
+    End Function
+
+    <Fact>
+    Public Sub PntShpWrtWritesTheGroupAsAPointShapeFile()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        Dim Got As List(Of String) = ShapeRows(PtFile("pnts.shp"), Function(P, Dat) Dat("POINT").Trim() & " " & P.X & "," & P.Y & "," & P.Z & " " & Dat("RAWDEPTION").Trim() & " " & Dat("ELEVATION").Trim())
         Assert.Equal({"1 100,200,0 IP 10", "2 130,240,0 CP 14"}, Got)
     End Sub
 
@@ -721,39 +713,33 @@ Public Class PointJobsTests
         PtTrans(Sub() Points.Add(New List(Of SurveyPoint) From {New SurveyPoint(New Point3d(130, 240, 14)) With {
                     .Point = "2", .RawDescription = "CP", .Layer = "0",
                     .Extended = New Dictionary(Of String, String) From {{"PIPE|SIZE", "300"}}}}, False))
-        Dim Shp As String = PtFile("size.shp")
-        PtDialog(New PntShapeWrite(),
-                    Sub(F)
-                        Find(Of Control)(F, "OutFil").Text = Shp
-                        Find(Of Button)(F, "Accept").PerformClick()
-                    End Sub)
-        Dim Got As New List(Of String)
-        Using Esri As New ShapeFile
-            Esri.Open(Shp)
-            For I As Integer = 0 To CInt(Esri.Count) - 1
-                Dim Dat As Dictionary(Of String, String) = Esri.ReadData(I)
-                Got.Add(Dat("POINT").Trim() & " " & Dat("PIPESIZE").Trim())
-            Next
-        End Using
+        Dim Got As List(Of String) = ShapeRows(PtFile("size.shp"), Function(P, Dat) Dat("POINT").Trim() & " " & Dat("PIPESIZE").Trim())
         Assert.Equal({"1 ", "2 300"}, Got)
     End Sub
+
+    ' The group's number range after PntGrpMgr runs the command on it, with the tool strip's first and
+    ' second fields filled as given and the answers to the command's prompts.
+    Private Function GroupRangeAfter(Grp As String, Cmd As String, Answers() As String, ParamArray Fields() As String) As String
+        PtDialog(New PntGroupMgr(),
+                    Sub(F)
+                        Find(Of ListBox)(F, "GrpLst").Text = Grp
+                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = Cmd
+                        For I As Integer = 0 To Fields.Length - 1
+                            PtPart(Of ToolStripTextBox)(F, {"FldOne", "FldTwo"}(I)).Text = Fields(I)
+                        Next
+                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
+                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
+                    End Sub, Answers)
+        Dim Rng As String = ""
+        PtTrans(Sub() Rng = Points.GroupRange(Grp))
+        Return Rng
+    End Function
 
     <Fact>
     Public Sub PntGrpMgrAddsThePointsInAnElevationRangeToTheGroup()
         NewWithPoints("1,0,0,5,A", "2,1,0,15,B", "3,2,0,25,C", "4,3,0,12,D")
         PtTrans(Sub() Points.GroupAdd("MID"))
-        PtDialog(New PntGroupMgr(),
-                    Sub(F)
-                        Find(Of ListBox)(F, "GrpLst").Text = "MID"
-                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = "Add Elevation Range"
-                        PtPart(Of ToolStripTextBox)(F, "FldOne").Text = "10"
-                        PtPart(Of ToolStripTextBox)(F, "FldTwo").Text = "20"
-                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
-                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
-                    End Sub)
-        Dim Rng As String = ""
-        PtTrans(Sub() Rng = Points.GroupRange("MID"))
-        Assert.Equal("2,4", Rng)
+        Assert.Equal("2,4", GroupRangeAfter("MID", "Add Elevation Range", Nothing, "10", "20"))
     End Sub
 
     <Fact>
@@ -766,16 +752,7 @@ Public Class PointJobsTests
         Next
         Pl.Closed = True
         Dim Hnd As String = PtEntity(Pl)
-        PtDialog(New PntGroupMgr(),
-                    Sub(F)
-                        Find(Of ListBox)(F, "GrpLst").Text = "IN"
-                        PtPart(Of ToolStripComboBox)(F, "CmdLst").Text = "Add Inside Object"
-                        PtPart(Of ToolStripButton)(F, "CmdBeg").PerformClick()
-                        PtPart(Of ToolStripButton)(F, "Accept").PerformClick()
-                    End Sub, {Hnd})
-        Dim Rng As String = ""
-        PtTrans(Sub() Rng = Points.GroupRange("IN"))
-        Assert.Equal("2", Rng)
+        Assert.Equal("2", GroupRangeAfter("IN", "Add Inside Object", {Hnd}))
     End Sub
 
     <Fact>
@@ -896,21 +873,27 @@ Public Class PointJobsTests
         Assert.Equal("5,6", Pos.X & "," & Pos.Y)
     End Sub
 
-    <Fact>
-    Public Sub PntEdtCluMergesPointsCloserThanTheRadiusIntoTheLowestNumber()
-        NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
+    ' Runs PntEdtClu with a radius of 1 on all points, the radio buttons named checked and the
+    ' description match toggled on and off; then, when one is named, switches to that group.
+    Private Sub MergeClusters(Grp As String, ParamArray Radios() As String)
         PtDialog(New PntEditClusters(),
                Sub(F)
                    Find(Of Control)(F, "FndRad").Text = "1"
-                   Find(Of RadioButton)(F, "CrdAvg").Checked = True
-                   Find(Of RadioButton)(F, "ElvAvg").Checked = True
-                   Find(Of RadioButton)(F, "PntLow").Checked = True
-                   Find(Of RadioButton)(F, "DesLon").Checked = True
+                   For Each Nam As String In Radios
+                       Find(Of RadioButton)(F, Nam).Checked = True
+                   Next
                    Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
                    Find(Of CheckBox)(F, "DesMat").Checked = Not Find(Of CheckBox)(F, "DesMat").Checked
                    Find(Of CheckBox)(F, "DesMat").Checked = False
+                   If Grp IsNot Nothing Then Find(Of ComboBox)(F, "GrpLst").Text = Grp
                    Find(Of Button)(F, "Accept").PerformClick()
                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PntEdtCluMergesPointsCloserThanTheRadiusIntoTheLowestNumber()
+        NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
+        MergeClusters(Nothing, "CrdAvg", "ElvAvg", "PntLow", "DesLon")
         Assert.Equal({"1 0.1,0,11 A", "3 50,50,5 C"}, PtAll())
     End Sub
 
@@ -918,16 +901,7 @@ Public Class PointJobsTests
     Public Sub PntEdtCluChangesNothingAfterSwitchingToAnEmptyGroup()
         NewWithPoints("1,0,0,10,A", "2,0.2,0,12,B", "3,50,50,5,C")
         PtTrans(Sub() Points.GroupAdd("EMPTY"))
-        PtDialog(New PntEditClusters(),
-               Sub(F)
-                   Find(Of Control)(F, "FndRad").Text = "1"
-                   Find(Of RadioButton)(F, "PntLow").Checked = True
-                   Find(Of ComboBox)(F, "GrpLst").Text = "_All Points"
-                   Find(Of CheckBox)(F, "DesMat").Checked = Not Find(Of CheckBox)(F, "DesMat").Checked
-                   Find(Of CheckBox)(F, "DesMat").Checked = False
-                   Find(Of ComboBox)(F, "GrpLst").Text = "EMPTY"
-                   Find(Of Button)(F, "Accept").PerformClick()
-               End Sub)
+        MergeClusters("EMPTY", "PntLow")
         Assert.Equal({"1 0,0,10 A", "2 0.2,0,12 B", "3 50,50,5 C"}, PtAll())
     End Sub
 
