@@ -154,14 +154,28 @@ Friend Module SurDwg
                End Sub
     End Function
 
-    ''' <summary>A LAS file of the plane's 25 points, class 2, written by the plug-in's point cloud file.</summary>
-    Function SdLas(fileName As String) As String
+    ''' <summary>
+    ''' A LAS file of the plane's 25 points (or of the points given), class 2, written by the plug-in's
+    ''' point cloud file.
+    ''' </summary>
+    Function SdLas(fileName As String, Optional pts As List(Of Point3d) = Nothing) As String
         Behind(Sub()
                    Using Cf As New CloudFile
-                       Cf.AddList(SdPlanePoints())
+                       Cf.AddList(If(pts, SdPlanePoints()))
                        Cf.SetClassValue(2)
                        Cf.Export(fileName)
                    End Using
+               End Sub)
+        Return fileName
+    End Function
+
+    ''' <summary>A TIN file of the plane, built and written by the plug-in's TIN surface.</summary>
+    Function SdTinFile(fileName As String) As String
+        Behind(Sub()
+                   Dim Tin As New TinSurface
+                   Tin.SetPoints(SdPlanePoints())
+                   Tin.Build(True)
+                   Tin.SaveFile(fileName)
                End Sub)
         Return fileName
     End Function
@@ -362,13 +376,7 @@ Public Class SurfaceJobsTests
     <Fact>
     Public Sub SurFilImp_ImportsTinFile()
         NewDrawing()
-        Dim TinFil As String = Path.Combine(SdScratch(), "Hill.mst")
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(TinFil)
-               End Sub)
+        Dim TinFil As String = SdTinFile(Path.Combine(SdScratch(), "Hill.mst"))
         SdShown(Sub() SurCmdUtils.Import(), Sub(f) SdAnswerFile(f, TinFil))
         Dim Tin2 As TinSurface = SdStoredTin("Hill")
         Assert.Equal(32, Tin2.GetTriangleIds.Count)
@@ -570,17 +578,22 @@ Public Class SurfaceJobsTests
         Assert.InRange(Grd.ElevationAt(New Point3d(5, 5, 0)), -100.0, -94.0)
     End Sub
 
-    <Fact>
-    Public Sub SurTinRec_RebuildsTinFromFaces()
-        NewDrawing()
-        SdDrawPlaneFaces()
+    ''' <summary>Rebuilds the drawing's objects (all chosen) into a TIN stored under name, in the TIN rebuild dialog.</summary>
+    Private Sub RebuildTin(name As String)
         SdShown(Sub() AcApp.ShowModalDialog(New SurTinRecon),
                 Sub(f)
                     Find(Of Button)(f, "ObjSel").PerformClick()
                     Find(Of RadioButton)(f, "OutSur").Checked = True
-                    Find(Of Control)(f, "SurNam").Text = "Rebuilt"
+                    Find(Of Control)(f, "SurNam").Text = name
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub, {"all"})
+    End Sub
+
+    <Fact>
+    Public Sub SurTinRec_RebuildsTinFromFaces()
+        NewDrawing()
+        SdDrawPlaneFaces()
+        RebuildTin("Rebuilt")
         Dim Tin As TinSurface = SdStoredTin("Rebuilt")
         Assert.Equal(32, Tin.GetTriangleIds.Count)
         Assert.Equal(25, Tin.Points.Count)
@@ -592,13 +605,7 @@ Public Class SurfaceJobsTests
         NewDrawing()
         SdDrawPlaneFaces()
         SdAdd(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(0, 0, 100), New Point3d(40, 40, 106)}), False))
-        SdShown(Sub() AcApp.ShowModalDialog(New SurTinRecon),
-                Sub(f)
-                    Find(Of Button)(f, "ObjSel").PerformClick()
-                    Find(Of RadioButton)(f, "OutSur").Checked = True
-                    Find(Of Control)(f, "SurNam").Text = "Rebuilt"
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub, {"all"})
+        RebuildTin("Rebuilt")
         Assert.Equal(32, SdStoredTin("Rebuilt").GetTriangleIds.Count)
     End Sub
 
@@ -668,14 +675,8 @@ Public Class SurfaceJobsTests
     Public Sub SurFilCvt_ConvertsTinFileToLandXml()
         NewDrawing()
         Dim Dir As String = SdScratch()
-        Dim Src As String = Path.Combine(Dir, "hill.mst")
+        Dim Src As String = SdTinFile(Path.Combine(Dir, "hill.mst"))
         Dim Tar As String = Path.Combine(Dir, "hill.xml")
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(Src)
-               End Sub)
         SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
                 Sub(f)
                     Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
@@ -849,14 +850,8 @@ Public Class SurfaceJobsTests
     Public Sub SurMulPrc_ConvertsTinFilesToChosenFormat()
         NewDrawing()
         Dim Dir As String = SdScratch()
-        Dim Src As String = Path.Combine(Dir, "hill.mst")
+        Dim Src As String = SdTinFile(Path.Combine(Dir, "hill.mst"))
         Dim OutDir As String = Directory.CreateDirectory(Path.Combine(Dir, "out")).FullName
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(Src)
-               End Sub)
         SdShown(Sub() AcApp.ShowModalDialog(New SurMultiProc),
                 Sub(f)
                     SdRow(Of ListBox)(f, "Files:").Items.Add(Src)

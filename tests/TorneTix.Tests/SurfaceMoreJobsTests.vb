@@ -7,22 +7,34 @@ Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
 ''' <summary>More surface jobs (Sur* commands), each run behind its licence check on input built here.</summary>
 Public Class SurfaceMoreJobsTests
 
-    <Fact>
-    Public Sub SurMasPts_MakesTinFromLidarFileClasses()
-        NewDrawing()
-        Dim Las As String = SdLas(Path.Combine(SdScratch(), "mass.las"))
+    ''' <summary>
+    ''' Makes a TIN stored under name from every class of a LAS file, in the mass points dialog, with
+    ''' no filter but, where an interval is given, the one keeping the points within tolerance of its levels.
+    ''' </summary>
+    Private Sub MassTin(las As String, name As String, Optional interval As Decimal = 0, Optional tolerance As Decimal = 0)
         SdShown(Sub() AcApp.ShowModalDialog(New SurMassPoints),
                 Sub(f)
-                    SdNested(Sub() SdItem(f, "TbrOpn").PerformClick(), Las)
+                    SdNested(Sub() SdItem(f, "TbrOpn").PerformClick(), las)
                     SdItem(f, "ClaAll").PerformClick()
-                    For Each Opt As String In {"BndApp", "DisApp", "ElvApp", "FacApp", "IntApp"}
+                    For Each Opt As String In {"BndApp", "DisApp", "ElvApp", "FacApp"}
                         Find(Of CheckBox)(f, Opt).Checked = False
                     Next
+                    Find(Of CheckBox)(f, "IntApp").Checked = interval > 0
+                    If interval > 0 Then
+                        Find(Of NumericUpDown)(f, "IntVal").Value = interval
+                        Find(Of NumericUpDown)(f, "IntTol").Value = tolerance
+                    End If
                     Find(Of RadioButton)(f, "OutTin").Checked = True
-                    Find(Of TextBox)(f, "TinNam").Text = "Mass"
+                    Find(Of TextBox)(f, "TinNam").Text = name
                     SdNested(Sub() Find(Of Button)(f, "PrcTog").PerformClick())
                     f.Close()
                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SurMasPts_MakesTinFromLidarFileClasses()
+        NewDrawing()
+        MassTin(SdLas(Path.Combine(SdScratch(), "mass.las")), "Mass")
         Dim Tin As TinSurface = SdStoredTin("Mass")
         Assert.Equal(25, Tin.Points.Count)
         Assert.Equal(SdPlane(13, 27), Tin.ElevationAt(New Point3d(13, 27, 0)), 2)
@@ -32,29 +44,8 @@ Public Class SurfaceMoreJobsTests
     Public Sub SurMasPts_IntervalKeepsPointsJustBelowAContour()
         NewDrawing()
         ' The plane lowered by 0.05: the 15 points on whole units now sit 0.05 below one.
-        Dim Las As String = Path.Combine(SdScratch(), "low.las")
-        Behind(Sub()
-                   Using Cf As New CloudFile
-                       Cf.AddList(SdPlanePoints().Select(Function(p) New Point3d(p.X, p.Y, p.Z - 0.05)).ToList())
-                       Cf.SetClassValue(2)
-                       Cf.Export(Las)
-                   End Using
-               End Sub)
-        SdShown(Sub() AcApp.ShowModalDialog(New SurMassPoints),
-                Sub(f)
-                    SdNested(Sub() SdItem(f, "TbrOpn").PerformClick(), Las)
-                    SdItem(f, "ClaAll").PerformClick()
-                    For Each Opt As String In {"BndApp", "DisApp", "ElvApp", "FacApp"}
-                        Find(Of CheckBox)(f, Opt).Checked = False
-                    Next
-                    Find(Of CheckBox)(f, "IntApp").Checked = True
-                    Find(Of NumericUpDown)(f, "IntVal").Value = 1
-                    Find(Of NumericUpDown)(f, "IntTol").Value = 0.1D
-                    Find(Of RadioButton)(f, "OutTin").Checked = True
-                    Find(Of TextBox)(f, "TinNam").Text = "Mass"
-                    SdNested(Sub() Find(Of Button)(f, "PrcTog").PerformClick())
-                    f.Close()
-                End Sub)
+        Dim Las As String = SdLas(Path.Combine(SdScratch(), "low.las"), SdPlanePoints().Select(Function(p) New Point3d(p.X, p.Y, p.Z - 0.05)).ToList())
+        MassTin(Las, "Mass", 1, 0.1D)
         Assert.Equal(15, SdStoredTin("Mass").Points.Count)
     End Sub
 
@@ -192,9 +183,12 @@ Public Class SurfaceMoreJobsTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub SurTplDes_SweepsTemplateBlockAlongPath()
-        SdPlaneTin("Ground")
+    ''' <summary>
+    ''' Defines the template block TPL (a polyline from -5,0 over 0,0 to 5,-1, and the side slopes given)
+    ''' and sweeps it, in the template dialog, every 10 along a 3D path from start to finish; gives the
+    ''' path's handle.
+    ''' </summary>
+    Private Function SweepTemplate(start As Point3d, finish As Point3d, ParamArray slopes As Ray()) As String
         PtTrans(Sub()
                     Dim Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.TopTransaction
                     Dim Tbl As BlockTable = Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite)
@@ -205,9 +199,11 @@ Public Class SurfaceMoreJobsTests
                     Tpl.AddVertexAt(1, New Point2d(0, 0), 0, 0, 0)
                     Tpl.AddVertexAt(2, New Point2d(5, -1), 0, 0, 0)
                     Def.AppendEntity(Tpl) : Trn.AddNewlyCreatedDBObject(Tpl, True)
+                    For Each Rad As Ray In slopes
+                        Def.AppendEntity(Rad) : Trn.AddNewlyCreatedDBObject(Rad, True)
+                    Next
                 End Sub)
-        Dim Pth As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(10, 20, 110), New Point3d(30, 20, 110)}), False)
-        Dim PthHnd As String = SdAdd(Pth)
+        Dim PthHnd As String = SdAdd(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({start, finish}), False))
         SdShown(Sub() AcApp.ShowModalDialog(New SurTplDesign),
                 Sub(f)
                     Find(Of ListBox)(f, "BlkLst").SelectedItem = "TPL"
@@ -215,6 +211,13 @@ Public Class SurfaceMoreJobsTests
                     Find(Of CheckBox)(f, "GrpRes").Checked = False
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub, {PthHnd})
+        Return PthHnd
+    End Function
+
+    <Fact>
+    Public Sub SurTplDes_SweepsTemplateBlockAlongPath()
+        SdPlaneTin("Ground")
+        Dim PthHnd As String = SweepTemplate(New Point3d(10, 20, 110), New Point3d(30, 20, 110))
         ' A section every 10 along the path heading east: the template's left (-5) lies north.
         Dim Secs As New List(Of String)
         Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -229,31 +232,10 @@ Public Class SurfaceMoreJobsTests
     <Fact>
     Public Sub SurTplDes_SlopesBothEdgesToGroundAtEveryStation()
         SdPlaneTin("Ground")
-        PtTrans(Sub()
-                    Dim Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.TopTransaction
-                    Dim Tbl As BlockTable = Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite)
-                    Dim Def As New BlockTableRecord With {.Name = "TPL"}
-                    Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
-                    Dim Tpl As New Polyline()
-                    Tpl.AddVertexAt(0, New Point2d(-5, 0), 0, 0, 0)
-                    Tpl.AddVertexAt(1, New Point2d(0, 0), 0, 0, 0)
-                    Tpl.AddVertexAt(2, New Point2d(5, -1), 0, 0, 0)
-                    Def.AppendEntity(Tpl) : Trn.AddNewlyCreatedDBObject(Tpl, True)
-                    ' Side slopes falling 1 in 2 from both template edges.
-                    For Each Rad As Ray In {New Ray With {.BasePoint = New Point3d(-5, 0, 0), .SecondPoint = New Point3d(-7, -1, 0)},
-                                            New Ray With {.BasePoint = New Point3d(5, -1, 0), .SecondPoint = New Point3d(7, -2, 0)}}
-                        Def.AppendEntity(Rad) : Trn.AddNewlyCreatedDBObject(Rad, True)
-                    Next
-                End Sub)
-        Dim Pth As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(5, 20, 106), New Point3d(30.2, 20, 106)}), False)
-        Dim PthHnd As String = SdAdd(Pth)
-        SdShown(Sub() AcApp.ShowModalDialog(New SurTplDesign),
-                Sub(f)
-                    Find(Of ListBox)(f, "BlkLst").SelectedItem = "TPL"
-                    Find(Of NumericUpDown)(f, "TarInt").Value = 10
-                    Find(Of CheckBox)(f, "GrpRes").Checked = False
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub, {PthHnd})
+        ' Side slopes falling 1 in 2 from both template edges.
+        Dim PthHnd As String = SweepTemplate(New Point3d(5, 20, 106), New Point3d(30.2, 20, 106),
+                                             New Ray With {.BasePoint = New Point3d(-5, 0, 0), .SecondPoint = New Point3d(-7, -1, 0)},
+                                             New Ray With {.BasePoint = New Point3d(5, -1, 0), .SecondPoint = New Point3d(7, -2, 0)})
         ' Sections across the path (constant X): 25.2 long at about 10 gives 3 spaces of 8.4.
         Dim Secs As New List(Of List(Of Point3d))
         Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -275,31 +257,32 @@ Public Class SurfaceMoreJobsTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub SurPltAll_PlotsTinFileAsFacesExaggerated()
-        NewDrawing()
-        Dim Src As String = Path.Combine(SdScratch(), "plot.mst")
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(Src)
-               End Sub)
+    ''' <summary>
+    ''' Plots a TIN file with the plot all dialog, drawn as the option drawAs, heights above 100 doubled,
+    ''' the interior drawn: the boxes cleared are emptied, the options unticked are cleared.
+    ''' </summary>
+    Private Sub PlotTinFile(fileName As String, drawAs As String, cleared As String(), unticked As String())
         SdShown(Sub() AcApp.ShowModalDialog(New SurPlotAll),
                 Sub(f)
-                    SdNested(Sub() Find(Of Button)(f, "FilSel").PerformClick(), Src)
-                    Find(Of RadioButton)(f, "DrwFac").PerformClick()
-                    Find(Of TextBox)(f, "SrcTxt").Text = ""
-                    Find(Of TextBox)(f, "LimMin").Text = ""
-                    Find(Of TextBox)(f, "LimMax").Text = ""
+                    SdNested(Sub() Find(Of Button)(f, "FilSel").PerformClick(), fileName)
+                    Find(Of RadioButton)(f, drawAs).PerformClick()
+                    For Each Box As String In cleared
+                        Find(Of TextBox)(f, Box).Text = ""
+                    Next
                     Find(Of ComboBox)(f, "VerExg").Text = "2"
                     Find(Of TextBox)(f, "VerBas").Text = "100"
-                    For Each Opt As String In {"DrwExt", "GrpRes", "ZomRes", "PltNul"}
+                    For Each Opt As String In unticked
                         Find(Of CheckBox)(f, Opt).Checked = False
                     Next
                     Find(Of CheckBox)(f, "DrwInt").Checked = True
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SurPltAll_PlotsTinFileAsFacesExaggerated()
+        NewDrawing()
+        PlotTinFile(SdTinFile(Path.Combine(SdScratch(), "plot.mst")), "DrwFac", {"SrcTxt", "LimMin", "LimMax"}, {"DrwExt", "GrpRes", "ZomRes", "PltNul"})
         ' Each of the 32 triangles as a face, its heights above 100 doubled.
         Dim Faces As List(Of Face) = SdOfType(Of Face)()
         Assert.Equal(32, Faces.Count)
@@ -312,26 +295,7 @@ Public Class SurfaceMoreJobsTests
     <Fact>
     Public Sub SurPltAll_PlotsTinFileAsExaggeratedMeshOfEveryTriangle()
         NewDrawing()
-        Dim Src As String = Path.Combine(SdScratch(), "plotmesh.mst")
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(Src)
-               End Sub)
-        SdShown(Sub() AcApp.ShowModalDialog(New SurPlotAll),
-                Sub(f)
-                    SdNested(Sub() Find(Of Button)(f, "FilSel").PerformClick(), Src)
-                    Find(Of RadioButton)(f, "DrwSdm").PerformClick()
-                    Find(Of TextBox)(f, "SrcTxt").Text = ""
-                    Find(Of ComboBox)(f, "VerExg").Text = "2"
-                    Find(Of TextBox)(f, "VerBas").Text = "100"
-                    For Each Opt As String In {"DrwExt", "ZomRes"}
-                        Find(Of CheckBox)(f, Opt).Checked = False
-                    Next
-                    Find(Of CheckBox)(f, "DrwInt").Checked = True
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub)
+        PlotTinFile(SdTinFile(Path.Combine(SdScratch(), "plotmesh.mst")), "DrwSdm", {"SrcTxt"}, {"DrwExt", "ZomRes"})
         ' All 32 triangles as faces of the 25 points: each a count of 3 and three indexes.
         Dim Msh As SubDMesh = SdOfType(Of SubDMesh)().Single()
         Assert.Equal(25, Msh.NumberOfVertices)
@@ -343,12 +307,7 @@ Public Class SurfaceMoreJobsTests
         NewDrawing()
         ' A folder of few neighbours (the temp folder holds thousands, slow to open in the tree).
         Dim Dir As String = Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "TorneTix.ReviewTest")).FullName
-        Behind(Sub()
-                   Dim Tin As New TinSurface
-                   Tin.SetPoints(SdPlanePoints())
-                   Tin.Build(True)
-                   Tin.SaveFile(Path.Combine(Dir, "review.mst"))
-               End Sub)
+        SdTinFile(Path.Combine(Dir, "review.mst"))
         Dim Typ As Boolean
         SdShown(Sub() AcApp.ShowModalDialog(New SurReview),
                 Sub(f)
