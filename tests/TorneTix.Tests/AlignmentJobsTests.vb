@@ -567,6 +567,16 @@ Public Class PlacementJobsTests
         Return CivEntities().OfType(Of Polyline)().Select(Function(p) p.Elevation & " " & p.Layer).ToList()
     End Function
 
+    ' PlcDelInt on every contour, with the major interval given.
+    Private Sub DelIntermediates(majInt As String)
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PlcIntermediate),
+                    Sub(f)
+                        Find(Of Button)(f, "SelPol").PerformClick()
+                        Find(Of TextBox)(f, "MajInt").Text = majInt
+                        Find(Of Button)(f, "Accept").PerformClick()
+                    End Sub, "all")
+    End Sub
+
     <Fact>
     Public Sub PlcSetElvNumbersContoursAlongAFence()
         NewDrawing()
@@ -590,24 +600,14 @@ Public Class PlacementJobsTests
     <Fact>
     Public Sub PlcDelIntErasesTheIntermediateContours()
         Contours()
-        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PlcIntermediate),
-                    Sub(f)
-                        Find(Of Button)(f, "SelPol").PerformClick()
-                        Find(Of TextBox)(f, "MajInt").Text = "10"
-                        Find(Of Button)(f, "Accept").PerformClick()
-                    End Sub, "all")
+        DelIntermediates("10")
         Assert.Equal({"100 0"}, Levels())
     End Sub
 
     <Fact>
     Public Sub PlcDelIntKeepsEveryContourWhenTheIntervalIsZero()
         Contours()
-        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PlcIntermediate),
-                    Sub(f)
-                        Find(Of Button)(f, "SelPol").PerformClick()
-                        Find(Of TextBox)(f, "MajInt").Text = "0"
-                        Find(Of Button)(f, "Accept").PerformClick()
-                    End Sub, "all")
+        DelIntermediates("0")
         Assert.Equal({"96 0", "98 0", "100 0", "102 0", "104 0"}, Levels())
     End Sub
 

@@ -404,17 +404,22 @@ Public Class CivilViewJobsTests
         Assert.True(Inked > 50, "ground line drawn: " & Inked)
     End Sub
 
+    ' SecConPts on the point group given, into the series given (tolerances 0.5 and 1, 50 each side).
+    Private Sub ConnectPoints(group As String, series As String)
+        PtDialog(New SecConnect,
+                 Sub(f)
+                     Find(Of ComboBox)(f, "GrpLst").SelectedItem = group
+                     Fill(f, "CenTol=0.5", "DefTol=1", "MaxLft=50", "MaxRgt=50", "SerNam=" & series)
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+    End Sub
+
     <Fact>
     Public Sub SecConPtsJoinsThePointsSquareToEachCentrePoint()
         NewWithPoints()
         CivAlign("CL", 1000, 0, 20, 200, 20)
         PtAddPoints("XS", "1,50,20,99,CL", "2,50,40,101,EP", "3,50,-10,102,EP", "4,150,20,98,CL", "5,150,30,100,EP")
-        PtDialog(New SecConnect,
-                 Sub(f)
-                     Find(Of ComboBox)(f, "GrpLst").SelectedItem = "XS"
-                     Fill(f, "CenTol=0.5", "DefTol=1", "MaxLft=50", "MaxRgt=50", "SerNam=CL-Points")
-                     Find(Of Button)(f, "Accept").PerformClick()
-                 End Sub)
+        ConnectPoints("XS", "CL-Points")
         Assert.Equal({"CL-Points: 50,40,101 50,20,99 50,-10,102", "CL-Points: 150,30,100 150,20,98"}, Sections())
     End Sub
 
@@ -423,12 +428,7 @@ Public Class CivilViewJobsTests
         NewWithPoints()
         CivAlign("CL", 1000, 0, 20, 200, 20)
         PtAddPoints("XS", "1,50,20,99,CL", "2,50,40,101,EP", "3,50,40,101,EP", "4,50,-10,102,EP")
-        PtDialog(New SecConnect,
-                 Sub(f)
-                     Find(Of ComboBox)(f, "GrpLst").SelectedItem = "XS"
-                     Fill(f, "CenTol=0.5", "DefTol=1", "MaxLft=50", "MaxRgt=50", "SerNam=CL-Points")
-                     Find(Of Button)(f, "Accept").PerformClick()
-                 End Sub)
+        ConnectPoints("XS", "CL-Points")
         Assert.Equal({"CL-Points: 50,40,101 50,20,99 50,-10,102"}, Sections())
     End Sub
 

@@ -80,10 +80,8 @@ Public Class FigureLabelJobsTests
         Assert.False(Ovr.PrcActTog)
     End Sub
 
-    <Fact>
-    Public Sub LinkOffsetsDrawsTheOffsetLinksItToTheFigureAndReloadsItForEditing()
-        NewDrawing()
-        Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
+    ' FigLinkOffsets on the figure of the handle given: one offset row (horizontal, vertical) saved.
+    Private Sub LinkOffset(hnd As String, hor As Double, ver As Double)
         ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
                     Sub(f)
                         Tool(f, "FloDir").Text = "Normal"
@@ -91,11 +89,18 @@ Public Class FigureLabelJobsTests
                         ' A row filled before it joins the grid, as a typed row arrives whole.
                         Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
                         Dim Row As New DataGridViewRow()
-                        Row.CreateCells(Grd, 5.0, 1.0, "")
+                        Row.CreateCells(Grd, hor, ver, "")
                         Grd.Rows.Add(Row)
                         Tool(f, "FigSav").PerformClick()
                         f.Close()
-                    End Sub, {H})
+                    End Sub, {hnd})
+    End Sub
+
+    <Fact>
+    Public Sub LinkOffsetsDrawsTheOffsetLinksItToTheFigureAndReloadsItForEditing()
+        NewDrawing()
+        Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
+        LinkOffset(H, 5.0, 1.0)
         Dim Ofs As Entity = Entities().Single(Function(e) e.Handle.ToString() <> H)
         Assert.All(Rounded(Ofs), Sub(p) Assert.Equal(5.0, Math.Abs(p.Y)))
         Assert.All(Rounded(Ofs), Sub(p) Assert.Equal(11.0, p.Z))
@@ -120,17 +125,7 @@ Public Class FigureLabelJobsTests
     Public Sub LinkOffsetsLinksAnOffsetWhoseValuesCancelOut()
         NewDrawing()
         Dim H As String = Pline3d(False, 0, 0, 10, 100, 0, 10)
-        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("FigLinkOffsets")),
-                    Sub(f)
-                        Tool(f, "FloDir").Text = "Normal"
-                        Tool(f, "FigLod").PerformClick()
-                        Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
-                        Dim Row As New DataGridViewRow()
-                        Row.CreateCells(Grd, 2.0, -2.0, "")
-                        Grd.Rows.Add(Row)
-                        Tool(f, "FigSav").PerformClick()
-                        f.Close()
-                    End Sub, {H})
+        LinkOffset(H, 2.0, -2.0)
         ' The stored count names one offset, so its triple is there too.
         Dim Ofs As Entity = Entities().Single(Function(e) e.Handle.ToString() <> H)
         Dim Link As Object() = XValues(ByHandle(H), "DSMW_FEALNKOFS")

@@ -228,21 +228,26 @@ Public Class ProjectionJobsTests
         Near(4982950.4, CDbl(Sent(1)), 0.005)
     End Sub
 
-    <Fact>
-    Public Sub PrjCnvLlcConvertsTypedLatLonsIntoAPointFile()
-        PrjKit.Drawing("UTM84-15N")
-        Dim OutFil As String = PrjKit.TempPath("cnvllc.csv")
-        Dim Shown As Type = ShownDialog(Sub() Application.ShowModalDialog(New PrjCnvLatLon),
+    ''' <summary>PrjCnvLlc: the lat/lon lines typed, converted from LL84 to UTM84-15N into the point file; the dialog shown.</summary>
+    Private Shared Function CnvLatLon(outFil As String, rawTxt As String) As Type
+        Return ShownDialog(Sub() Application.ShowModalDialog(New PrjCnvLatLon),
             Sub(f)
                 Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
                 Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
                 Find(Of RadioButton)(f, "UseDPD").Checked = True
                 Find(Of RadioButton)(f, "OutFil").Checked = True
-                Find(Of TextBox)(f, "PntFil").Text = OutFil
-                Find(Of TextBox)(f, "RawTxt").Text = "1,45.0,-93.0,250.0,Corner" & vbCrLf & "2,45.1,-93.0,251.0,Pin"
+                Find(Of TextBox)(f, "PntFil").Text = outFil
+                Find(Of TextBox)(f, "RawTxt").Text = rawTxt
                 PrjKit.ClickTool(f, "PrcDat")
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub)
+    End Function
+
+    <Fact>
+    Public Sub PrjCnvLlcConvertsTypedLatLonsIntoAPointFile()
+        PrjKit.Drawing("UTM84-15N")
+        Dim OutFil As String = PrjKit.TempPath("cnvllc.csv")
+        Dim Shown As Type = CnvLatLon(OutFil, "1,45.0,-93.0,250.0,Corner" & vbCrLf & "2,45.1,-93.0,251.0,Pin")
         Assert.Equal(GetType(PrjCnvLatLon), Shown)
         Dim Lines As String() = File.ReadAllLines(OutFil)
         Assert.Contains(Lines, Function(l) l.StartsWith("1,") AndAlso l.Contains("4982950.") AndAlso l.Contains("500000") AndAlso l.Contains("Corner"))
@@ -253,17 +258,7 @@ Public Class ProjectionJobsTests
     Public Sub PrjCnvLlcSkipsABlankLineAmongTheTypedLatLons()
         PrjKit.Drawing("UTM84-15N")
         Dim OutFil As String = PrjKit.TempPath("cnvllc_gap.csv")
-        ShownDialog(Sub() Application.ShowModalDialog(New PrjCnvLatLon),
-            Sub(f)
-                Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
-                Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
-                Find(Of RadioButton)(f, "UseDPD").Checked = True
-                Find(Of RadioButton)(f, "OutFil").Checked = True
-                Find(Of TextBox)(f, "PntFil").Text = OutFil
-                Find(Of TextBox)(f, "RawTxt").Text = "1,45.0,-93.0,250.0,Corner" & vbCrLf & vbCrLf & "2,45.1,-93.0,251.0,Pin"
-                PrjKit.ClickTool(f, "PrcDat")
-                Find(Of Button)(f, "Accept").PerformClick()
-            End Sub)
+        CnvLatLon(OutFil, "1,45.0,-93.0,250.0,Corner" & vbCrLf & vbCrLf & "2,45.1,-93.0,251.0,Pin")
         Dim Lines As String() = File.ReadAllLines(OutFil)
         Assert.Equal(2, Lines.Length)
         Assert.StartsWith("1,", Lines(0))
@@ -465,24 +460,34 @@ Public Class ProjectionJobsTests
         Near(Tx.X, CDbl(Got.Groups(2).Value), 0.01)
     End Sub
 
+    ''' <summary>Writes a LandXML 1.2 file in meters holding the elements given.</summary>
+    Private Shared Sub LandXml(fil As String, body As String)
+        File.WriteAllText(fil, "<?xml version=""1.0""?>" & vbLf &
+            "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"" version=""1.2"">" &
+            "<Units><Metric linearUnit=""meter"" areaUnit=""squareMeter"" volumeUnit=""cubicMeter""/></Units>" &
+            "<Application name="""" desc="""" version="""" manufacturer="""" manufacturerURL="""" timeStamp=""""/>" &
+            body & "</LandXML>")
+    End Sub
+
+    ''' <summary>PrjXmlFil: the LandXML file reprojected from LL84 to UTM84-15N into the target file.</summary>
+    Private Shared Sub XmlFile(srcFil As String, tarFil As String)
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjLandXmlFile),
+            Sub(f)
+                Find(Of TextBox)(f, "SrcFil").Text = srcFil
+                Find(Of TextBox)(f, "TarFil").Text = tarFil
+                Find(Of TextBox)(f, "SrcCod").Text = "LL84"
+                Find(Of TextBox)(f, "TarCod").Text = "UTM84-15N"
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub PrjXmlFilReprojectsTheCogoPointsOfALandXmlFile()
         PrjKit.Drawing("")
         Dim SrcFil As String = PrjKit.TempPath("site.xml")
         Dim TarFil As String = PrjKit.TempPath("site_utm.xml")
-        File.WriteAllText(SrcFil, "<?xml version=""1.0""?>" & vbLf &
-            "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"" version=""1.2"">" &
-            "<Units><Metric linearUnit=""meter"" areaUnit=""squareMeter"" volumeUnit=""cubicMeter""/></Units>" &
-            "<Application name="""" desc="""" version="""" manufacturer="""" manufacturerURL="""" timeStamp=""""/>" &
-            "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.0</CgPoint></CgPoints></LandXML>")
-        ShownDialog(Sub() Application.ShowModalDialog(New PrjLandXmlFile),
-            Sub(f)
-                Find(Of TextBox)(f, "SrcFil").Text = SrcFil
-                Find(Of TextBox)(f, "TarFil").Text = TarFil
-                Find(Of TextBox)(f, "SrcCod").Text = "LL84"
-                Find(Of TextBox)(f, "TarCod").Text = "UTM84-15N"
-                Find(Of Button)(f, "Accept").PerformClick()
-            End Sub)
+        LandXml(SrcFil, "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.0</CgPoint></CgPoints>")
+        XmlFile(SrcFil, TarFil)
         Dim Doc As New System.Xml.XmlDocument()
         Doc.Load(TarFil)
         Dim Nez As String() = Doc.GetElementsByTagName("CgPoint")(0).InnerText.Split(" "c)
@@ -496,25 +501,14 @@ Public Class ProjectionJobsTests
         PrjKit.Drawing("")
         Dim SrcFil As String = PrjKit.TempPath("road.xml")
         Dim TarFil As String = PrjKit.TempPath("road_utm.xml")
-        File.WriteAllText(SrcFil, "<?xml version=""1.0""?>" & vbLf &
-            "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"" version=""1.2"">" &
-            "<Units><Metric linearUnit=""meter"" areaUnit=""squareMeter"" volumeUnit=""cubicMeter""/></Units>" &
-            "<Application name="""" desc="""" version="""" manufacturer="""" manufacturerURL="""" timeStamp=""""/>" &
-            "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.5</CgPoint></CgPoints>" &
+        LandXml(SrcFil, "<CgPoints><CgPoint name=""1"">45.0 -93.0 250.5</CgPoint></CgPoints>" &
             "<Alignments><Alignment name=""A"" length=""100.5"" staStart=""0.0""><CoordGeom>" &
             "<Curve radius=""50.25""><Start>45.0 -93.0</Start><Center>45.0 -92.999</Center><End>45.001 -92.999</End></Curve>" &
-            "</CoordGeom></Alignment></Alignments></LandXML>")
+            "</CoordGeom></Alignment></Alignments>")
         Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
-            ShownDialog(Sub() Application.ShowModalDialog(New PrjLandXmlFile),
-                Sub(f)
-                    Find(Of TextBox)(f, "SrcFil").Text = SrcFil
-                    Find(Of TextBox)(f, "TarFil").Text = TarFil
-                    Find(Of TextBox)(f, "SrcCod").Text = "LL84"
-                    Find(Of TextBox)(f, "TarCod").Text = "UTM84-15N"
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub)
+            XmlFile(SrcFil, TarFil)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Cul
         End Try
@@ -527,30 +521,39 @@ Public Class ProjectionJobsTests
         Assert.Equal("250.5", Nez(2))
     End Sub
 
-    <Fact>
-    Public Sub PrjBlkPlcInsertsBlocksAtTheLatLonsOfACsvFile()
-        PrjKit.Drawing("UTM84-15N")
+    ''' <summary>Defines the block TREE holding the entities given.</summary>
+    Private Shared Sub TreeBlock(ParamArray ents As Entity())
         Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
             Dim Tbl As BlockTable = CType(Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite), BlockTable)
             Dim Def As New BlockTableRecord With {.Name = "TREE"}
             Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
-            Dim Cir As New Circle(Point3d.Origin, Vector3d.ZAxis, 1.0)
-            Def.AppendEntity(Cir) : Trn.AddNewlyCreatedDBObject(Cir, True)
-            Dim Att As New AttributeDefinition(Point3d.Origin, "", "NAME", "Name", ObjectId.Null)
-            Def.AppendEntity(Att) : Trn.AddNewlyCreatedDBObject(Att, True)
+            For Each Ent As Entity In ents
+                Def.AppendEntity(Ent) : Trn.AddNewlyCreatedDBObject(Ent, True)
+            Next
             Trn.Commit()
         End Using
-        Dim CsvFil As String = PrjKit.TempPath("trees.csv")
-        File.WriteAllLines(CsvFil, {"BlockName,Name,Lat,Long,Elev", "TREE,Oak,45.0,-93.0,250"})
+    End Sub
+
+    ''' <summary>PrjBlkPlc on the CSV file given, at scale 1 and rotation 0.</summary>
+    Private Shared Sub PlaceBlocks(csvFil As String)
         ' The dialog's file picker is a dialog of its own, so the form is shown modeless here and
         ' only the picker is driven.
         Using Frm As New PrjBlkPlace
             Frm.Show()
-            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, CsvFil))
+            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, csvFil))
             Find(Of ComboBox)(Frm, "BlkScl").Text = "1"
             Find(Of ComboBox)(Frm, "BlkRot").Text = "0"
             Find(Of Button)(Frm, "Accept").PerformClick()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrjBlkPlcInsertsBlocksAtTheLatLonsOfACsvFile()
+        PrjKit.Drawing("UTM84-15N")
+        TreeBlock(New Circle(Point3d.Origin, Vector3d.ZAxis, 1.0), New AttributeDefinition(Point3d.Origin, "", "NAME", "Name", ObjectId.Null))
+        Dim CsvFil As String = PrjKit.TempPath("trees.csv")
+        File.WriteAllLines(CsvFil, {"BlockName,Name,Lat,Long,Elev", "TREE,Oak,45.0,-93.0,250"})
+        PlaceBlocks(CsvFil)
         Dim Ins As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
         Assert.Equal("TREE", Ins.Name)
         Near(500000.0, Ins.Position.X, 0.01)
@@ -564,22 +567,11 @@ Public Class ProjectionJobsTests
     <Fact>
     Public Sub PrjBlkPlcKeepsTheBlockAndLayerColumnsItFoundInTheFile()
         PrjKit.Drawing("UTM84-15N")
-        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
-            Dim Tbl As BlockTable = CType(Trn.GetObject(SupExtDatabase.ActDbs.BlockTableId, OpenMode.ForWrite), BlockTable)
-            Dim Def As New BlockTableRecord With {.Name = "TREE"}
-            Tbl.Add(Def) : Trn.AddNewlyCreatedDBObject(Def, True)
-            Trn.Commit()
-        End Using
+        TreeBlock()
         ' The Area column sorts ahead of BlockName and Layer in the lists.
         Dim CsvFil As String = PrjKit.TempPath("trees_area.csv")
         File.WriteAllLines(CsvFil, {"Area,BlockName,Layer,Lat,Long,Elev", "7,TREE,TREES,45.0,-93.0,250"})
-        Using Frm As New PrjBlkPlace
-            Frm.Show()
-            ShownDialog(Sub() Find(Of Button)(Frm, "FilSel").PerformClick(), Sub(f) PrjKit.AnswerFile(f, CsvFil))
-            Find(Of ComboBox)(Frm, "BlkScl").Text = "1"
-            Find(Of ComboBox)(Frm, "BlkRot").Text = "0"
-            Find(Of Button)(Frm, "Accept").PerformClick()
-        End Using
+        PlaceBlocks(CsvFil)
         Dim Ins As BlockReference = PrjKit.Entities().OfType(Of BlockReference)().Single()
         Assert.Equal({"TREE", "TREES"}, {Ins.Name, Ins.Layer})
     End Sub
