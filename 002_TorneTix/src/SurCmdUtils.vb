@@ -97,18 +97,18 @@ Public Module SurCmdUtils
       Dim tris As List(Of Triangle) = tin.GetTrianglesBasic()
       ' Each triangle is added as a closed subject path, and the union of all of them gives the
       ' surface outline, including holes, as separate paths.
-      Dim c As New ClipEngine.Clipper(0)
+      Dim c As New ClipperLib.Clipper(0)
       For Each tri As Triangle In tris
-        Dim sub1 As New List(Of ClipEngine.IntPoint)()
-        sub1.Add(New ClipEngine.IntPoint(CLng(tri.PointA.X * Cfact), CLng(tri.PointA.Y * Cfact)))
-        sub1.Add(New ClipEngine.IntPoint(CLng(tri.PointB.X * Cfact), CLng(tri.PointB.Y * Cfact)))
-        sub1.Add(New ClipEngine.IntPoint(CLng(tri.PointC.X * Cfact), CLng(tri.PointC.Y * Cfact)))
-        c.AddPath(sub1, ClipEngine.PolyType.ptSubject, True)
+        Dim sub1 As New List(Of ClipperLib.IntPoint)()
+        sub1.Add(New ClipperLib.IntPoint(CLng(tri.PointA.X * Cfact), CLng(tri.PointA.Y * Cfact)))
+        sub1.Add(New ClipperLib.IntPoint(CLng(tri.PointB.X * Cfact), CLng(tri.PointB.Y * Cfact)))
+        sub1.Add(New ClipperLib.IntPoint(CLng(tri.PointC.X * Cfact), CLng(tri.PointC.Y * Cfact)))
+        c.AddPath(sub1, ClipperLib.PolyType.ptSubject, True)
       Next
 
-      Dim solution As New List(Of List(Of ClipEngine.IntPoint))()
-      If c.Execute(ClipEngine.ClipType.ctUnion, solution, ClipEngine.PolyFillType.pftEvenOdd) AndAlso solution.Count > 0 Then
-        For Each l As List(Of ClipEngine.IntPoint) In solution
+      Dim solution As New List(Of List(Of ClipperLib.IntPoint))()
+      If c.Execute(ClipperLib.ClipType.ctUnion, solution, ClipperLib.PolyFillType.pftEvenOdd) AndAlso solution.Count > 0 Then
+        For Each l As List(Of ClipperLib.IntPoint) In solution
           Dim points As New List(Of Point3d)()
           Dim plItem As New Polyline()
           For k As Integer = 0 To l.Count - 1

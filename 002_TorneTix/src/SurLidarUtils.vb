@@ -106,32 +106,32 @@ Public Module SurLidarUtils
                 ' becomes 12345679 and comes back as 1234.5679 after the division at the vertex
                 ' step below.
                 Const MltFac As Double = 10000.0#
-                Dim tCLR As New ClipEngine.Clipper(0)
+                Dim tCLR As New ClipperLib.Clipper(0)
                 For Each tGT As Triangle In TriangleList
-                    Dim tLip As New List(Of ClipEngine.IntPoint)
-                    tLip.Add(New ClipEngine.IntPoint(Math.Round(tGT.PointA.X * MltFac), _
+                    Dim tLip As New List(Of ClipperLib.IntPoint)
+                    tLip.Add(New ClipperLib.IntPoint(Math.Round(tGT.PointA.X * MltFac), _
                                                      Math.Round(tGT.PointA.Y * MltFac)))
-                    tLip.Add(New ClipEngine.IntPoint(Math.Round(tGT.PointB.X * MltFac), _
+                    tLip.Add(New ClipperLib.IntPoint(Math.Round(tGT.PointB.X * MltFac), _
                                                      Math.Round(tGT.PointB.Y * MltFac)))
-                    tLip.Add(New ClipEngine.IntPoint(Math.Round(tGT.PointC.X * MltFac), _
+                    tLip.Add(New ClipperLib.IntPoint(Math.Round(tGT.PointC.X * MltFac), _
                                                      Math.Round(tGT.PointC.Y * MltFac)))
                     ' Each triangle is added as a closed subject path. No clip paths are added, so
                     ' the union merges the triangles among themselves.
-                    tCLR.AddPath(tLip, ClipEngine.PolyType.ptSubject, True)
+                    tCLR.AddPath(tLip, ClipperLib.PolyType.ptSubject, True)
                 Next
 
-                Dim tLiPL As New List(Of List(Of ClipEngine.IntPoint))
+                Dim tLiPL As New List(Of List(Of ClipperLib.IntPoint))
                 ' Under even-odd fill, a region covered by two subject paths counts as outside.
                 ' Only areas covered once by the triangles end up inside the result. Neighbouring
                 ' triangles that only share an edge merge normally.
-                If tCLR.Execute(ClipEngine.ClipType.ctUnion, _
+                If tCLR.Execute(ClipperLib.ClipType.ctUnion, _
                                 tLiPL, _
-                                ClipEngine.PolyFillType.pftEvenOdd) = True Then
+                                ClipperLib.PolyFillType.pftEvenOdd) = True Then
                     If tLiPL.Count > 0 Then
                         ' Each returned path becomes its own closed polyline. Holes in the merged
                         ' area come back as separate paths and are drawn when they are large
                         ' enough.
-                        For Each tLIP2 As List(Of ClipEngine.IntPoint) In tLiPL
+                        For Each tLIP2 As List(Of ClipperLib.IntPoint) In tLiPL
                             Dim tPLN As New Polyline
                             For tIdx As Integer = 0 To tLIP2.Count - 1
                                 ' Vertices are divided by the same factor so the outline lands
