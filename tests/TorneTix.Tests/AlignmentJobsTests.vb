@@ -96,7 +96,7 @@ Friend Module CivDrawing
     Function CivXdata(ent As Entity, app As String) As List(Of String)
         Dim Rb As ResultBuffer = ent.GetXDataForApplication(app)
         If Rb Is Nothing Then Return New List(Of String)
-        Return Rb.AsArray().Select(Function(t) CStr(t.Value.ToString())).ToList()
+        Return Rb.AsArray().Select(Function(t) t.Value.ToString()).ToList()
     End Function
 
     Sub CivNear(expected As Double, actual As Double, Optional tol As Double = 0.001)
