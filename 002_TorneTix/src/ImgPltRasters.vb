@@ -113,10 +113,9 @@ Public Class ImgPltRasters
                 Dim RstSclLin As Double = RstHgtMod / CDbl(RstHgtPix)
 
                 ' World-file origins refer to the centre of the upper-left pixel, hence the
-                ' half-pixel shift. RstUly holds the X value and RstUlx holds the Y value, and
-                ' they are written in that order.
-                Dim RstUly As Double = MinPntMod3d.X + (RstSclPix * 0.5)
-                Dim RstUlx As Double = MaxPntMod3d.Y - (RstSclLin * 0.5)
+                ' half-pixel shift.
+                Dim RstUlx As Double = MinPntMod3d.X + (RstSclPix * 0.5)
+                Dim RstUly As Double = MaxPntMod3d.Y - (RstSclLin * 0.5)
                 Dim RstWldExt As String = "." & OutFmt.Text.ToLower
                 ' Builds the world-file suffix from the image extension's first and last letters,
                 ' so ".png" gives ".pg" and then ".pgw". The extension must have at least four
@@ -132,8 +131,8 @@ Public Class ImgPltRasters
                   ' The y pixel size is negative because image rows run downward while model Y
                   ' runs upward.
                   ImgWld.WriteLine("-" & RstSclLin.ToString("F16"))
-                  ImgWld.WriteLine(RstUly.ToString("F16"))
                   ImgWld.WriteLine(RstUlx.ToString("F16"))
+                  ImgWld.WriteLine(RstUly.ToString("F16"))
                   ImgWld.Close()
                 End Using
               Else
