@@ -837,11 +837,10 @@ Public Module MapLabels
         If Not SupExtBlockRec.LoadFromPath(GenDatFol, "LabTagBlk") Then Exit Sub
 
         'SET DEFAULT VARIABLES
-        Dim LinTag As Int32 = LastTagValue("C")
+        Dim CrvTag As Int32 = LastTagValue("C")
         ' Both counters start at the highest existing tag number, so new tags continue the
-        ' sequence. LinTag holds the "C" count and feeds the curve tags below, and CrvTag holds
-        ' the "L" count and feeds the line tags.
-        Dim CrvTag As Int32 = LastTagValue("L")
+        ' sequence.
+        Dim LinTag As Int32 = LastTagValue("L")
         Dim InsOri As Boolean = LblTxtOri
         Dim TexSiz As Double = ActDbs.Textsize
         Dim AddLis As New List(Of ObjectId)
@@ -891,9 +890,9 @@ Public Module MapLabels
                                     AddLis.Add(AddLinSeg(ActDbs.Textsize, BegPnt, EndPnt, LblTxtOri))
                                 Else
                                     'ADD LINEAR TAG
-                                    CrvTag += 1
+                                    LinTag += 1
                                     AddTagLab(TexSiz, MidPnt, AngleMath(BegPnt, EndPnt),
-                                              "L" & CrvTag.ToString, "LT1", EntOid)
+                                              "L" & LinTag.ToString, "LT1", EntOid)
                                 End If
                                 EntLis.Add(Rounded(MidPnt, 2))
                             End If
@@ -931,9 +930,9 @@ Public Module MapLabels
                                     AddLis.Add(AddCrvSeg(ActDbs.Textsize, BegPnt, EndPnt, LabPnt))
                                 Else
                                     'ADD CURVE TAG
-                                    LinTag += 1
+                                    CrvTag += 1
                                     AddTagLab(TexSiz, LabPnt, AngleMath(BegPnt, EndPnt),
-                                              "C" & LinTag.ToString, "CT1", EntOid)
+                                              "C" & CrvTag.ToString, "CT1", EntOid)
                                 End If
                                 EntLis.Add(Rounded(LabPnt, 2))
                             End If
