@@ -210,7 +210,7 @@ Public Module GenFigures
         Dim SlpArc As Double
         Dim SlpDeg As Double
 
-        Dim LenLst As New List(Of Double)
+        Dim GrdLst As New List(Of Double)
         Dim MidLst As List(Of Point3d) = SupExtCurve.MidPoints(PrcEnt)
         Dim RatLst As New List(Of Double)
         Dim SlpLst As New List(Of Double)
@@ -250,8 +250,7 @@ Public Module GenFigures
             RatWgt += (RatVal * LenXY)
             SlpArc += (SlpDeg * LenXY)
 
-            ' LenLst holds the per-segment grades.
-            LenLst.Add(GrdVal)
+            GrdLst.Add(GrdVal)
             RatLst.Add(RatVal)
             SlpLst.Add(SlpDeg)
 
@@ -272,9 +271,9 @@ Public Module GenFigures
         FigPrp.Add("FigCls", SupExtEntity.IsClosed(PrcEnt))
         FigPrp.Add("FigDes", NamDes.Item2)
         FigPrp.Add("FigNam", NamDes.Item1)
-        FigPrp.Add("GrdAvg", DotNetSupp.GenDouble.Average(LenLst))
-        FigPrp.Add("GrdMax", DotNetSupp.GenDouble.Maximum(LenLst))
-        FigPrp.Add("GrdMin", DotNetSupp.GenDouble.Minimum(LenLst))
+        FigPrp.Add("GrdAvg", DotNetSupp.GenDouble.Average(GrdLst))
+        FigPrp.Add("GrdMax", DotNetSupp.GenDouble.Maximum(GrdLst))
+        FigPrp.Add("GrdMin", DotNetSupp.GenDouble.Minimum(GrdLst))
         FigPrp.Add("GrdOvr", IIf(LenSum > 0.0#, (LenVrt / LenSum) * 100.0#, 0.0#))
         FigPrp.Add("GrdWgt", DotNetSupp.GenDouble.DivideBy(GrdWgt, LenSum))
         FigPrp.Add("LenFlt", SupExtCurve.Length2D(PrcEnt))
