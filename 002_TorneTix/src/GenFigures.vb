@@ -81,7 +81,7 @@ Public Module GenFigures
                         ' sampled unchanged.
                         If ParVal.Equals(0.0#) Then
                             ParVal += 0.00000001
-                        ElseIf ParVal.Equals(CDbl(Poly3d.EndParam)) Then
+                        ElseIf ParVal.Equals(Poly3d.EndParam) Then
                             ParVal -= 0.00000001
                         End If
 

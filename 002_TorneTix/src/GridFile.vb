@@ -532,8 +532,8 @@ Public Class GridFile
 
 
                     If Header1 = "binterr" Then
-                        _NumCol = CInt(BinFil.ReadInt32()) ' # Columns
-                        _NumRow = CInt(BinFil.ReadInt32()) ' # Rows
+                        _NumCol = BinFil.ReadInt32() ' # Columns
+                        _NumRow = BinFil.ReadInt32() ' # Rows
                         EleDat = BinFil.ReadInt16() ' data size
                         DatTyp = BinFil.ReadInt16() ' floating point flag
                         DatCod = BinFil.ReadInt16() ' horizontal units
