@@ -199,7 +199,7 @@ Module MapCommon
             CltChr.Position = SupExtMath.PntPolar(CenPnt, SupExtMath.Azimuth(CenPnt, CltChr.Position) - StpRot, DimLin, Double.MinValue)
             CltChr.Rotation = SupExtMath.AngleMath(CenPnt, CltChr.Position) + 4.7122
             ' Colour index 0 is ByBlock, so the text takes the colour of the block it ends up in.
-            CltChr.ColorIndex = 0
+            CltChr.ColorIndex = SupExtColor.ColorByBlock
             InsLst.Add(CltChr)
         Next
         CltCrv = InsLst
