@@ -92,7 +92,7 @@ Public Class PntFileImport
                                 End If
                                 ' The description box is a VB Like pattern. Points with an empty
                                 ' description are not tested against it.
-                                If (Me.DesLik.Text.Length > 0 AndAlso Pnt.RawDescription.ToString.Length > 0) Then _
+                                If (Me.DesLik.Text.Length > 0 AndAlso Pnt.RawDescription.Length > 0) Then _
                                     FilOkay = (FilOkay AndAlso (Pnt.RawDescription Like Me.DesLik.Text))
                             End If
                             ' Renumbering and flattening happen after matching, so the tests see

@@ -677,7 +677,7 @@ Public Partial Class PrjLandXmlFile
 
                     SrcCod.Text = .AutCod
                     SrcNum.Text = CStr(.EpsCod)
-                    SrcDes.Text = CStr(.DesStr)
+                    SrcDes.Text = .DesStr
 
                     ' Only systems of type "P" get a unit value in the Tag. Unit values other than
                     ' 2 and 6 leave the units text empty.
@@ -764,7 +764,7 @@ Public Partial Class PrjLandXmlFile
 
                     TarCod.Text = .AutCod
                     TarNum.Text = CStr(.EpsCod)
-                    TarDes.Text = CStr(.DesStr)
+                    TarDes.Text = .DesStr
 
                     TarUni.Text = ""
                     If (.SysTyp = "P") Then
