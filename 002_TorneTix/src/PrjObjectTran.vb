@@ -287,12 +287,12 @@ Public Class PrjObjectTran
             End Using
             OrgMin = Exts.MinPoint
             OrgMax = Exts.MaxPoint
-            OrgLLN.Text = Format(OrgMin.Y, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            OrgLLE.Text = Format(OrgMin.X, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            OrgLLZ.Text = Format(OrgMin.Z, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            OrgURN.Text = Format(OrgMax.Y, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            OrgURE.Text = Format(OrgMax.X, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            OrgURZ.Text = Format(OrgMax.Z, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
+            OrgLLN.Text = Format(OrgMin.Y, DotNetSupp.GenFormat.FormatStr(4, False))
+            OrgLLE.Text = Format(OrgMin.X, DotNetSupp.GenFormat.FormatStr(4, False))
+            OrgLLZ.Text = Format(OrgMin.Z, DotNetSupp.GenFormat.FormatStr(4, False))
+            OrgURN.Text = Format(OrgMax.Y, DotNetSupp.GenFormat.FormatStr(4, False))
+            OrgURE.Text = Format(OrgMax.X, DotNetSupp.GenFormat.FormatStr(4, False))
+            OrgURZ.Text = Format(OrgMax.Z, DotNetSupp.GenFormat.FormatStr(4, False))
 
             ' Transform to New Coordinate System
             '
@@ -300,12 +300,12 @@ Public Class PrjObjectTran
             ' Only these two corners are projected, so the projected box is an estimate of where
             ' the objects land, not their recomputed extents.
             PrjMax = Project.TransformPoint(SrcTxt.Text, TarTxt.Text, OrgMax)
-            PrjLLN.Text = Format(PrjMin.Y, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            PrjLLE.Text = Format(PrjMin.X, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            PrjLLZ.Text = Format(PrjMin.Z, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            PrjURN.Text = Format(PrjMax.Y, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            PrjURE.Text = Format(PrjMax.X, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
-            PrjURZ.Text = Format(PrjMax.Z, CStr(DotNetSupp.GenFormat.FormatStr(4, False)))
+            PrjLLN.Text = Format(PrjMin.Y, DotNetSupp.GenFormat.FormatStr(4, False))
+            PrjLLE.Text = Format(PrjMin.X, DotNetSupp.GenFormat.FormatStr(4, False))
+            PrjLLZ.Text = Format(PrjMin.Z, DotNetSupp.GenFormat.FormatStr(4, False))
+            PrjURN.Text = Format(PrjMax.Y, DotNetSupp.GenFormat.FormatStr(4, False))
+            PrjURE.Text = Format(PrjMax.X, DotNetSupp.GenFormat.FormatStr(4, False))
+            PrjURZ.Text = Format(PrjMax.Z, DotNetSupp.GenFormat.FormatStr(4, False))
 
             ' Output Warning Dialog for Raster Images
             '
