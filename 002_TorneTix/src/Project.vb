@@ -1102,9 +1102,7 @@ Public Module Project
 
   Public Function XmlInfo(ByVal SysNam As String) As String
 
-    Dim StrVal As String = ""
-
-    Return StrVal
+    Return ""
 
   End Function
 
