@@ -18,9 +18,9 @@ Public Partial Class PntFileText
                 Cursor = Cursors.WaitCursor
                 ' Events are pumped so the wait cursor shows before the file is read.
                 DoEvents()
-                Using Sysiii As New StreamReader(PriFil.Text, System.Text.Encoding.Default)
-                    Do While Sysiii.Peek >= 0
-                        RawLin = Sysiii.ReadLine()
+                Using FilRdr As New StreamReader(PriFil.Text, System.Text.Encoding.Default)
+                    Do While FilRdr.Peek >= 0
+                        RawLin = FilRdr.ReadLine()
                         ' The delimiter is taken from the first line that contains one and never
                         ' changes after that. A comma wins over a tab, and a tab wins over the
                         ' Other text.
@@ -39,7 +39,7 @@ Public Partial Class PntFileText
                         ' separator Process_Click splits on.
                         RawTxtTmp &= IIf(RawTxtTmp.Length > 0, vbCrLf, "")
                     Loop
-                    Sysiii.Close()
+                    FilRdr.Close()
                 End Using
                 RawTxt.SuspendLayout()
                 RawTxt.Text = RawTxtTmp
