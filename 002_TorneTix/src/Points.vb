@@ -101,7 +101,7 @@ Public Module Points
 
     Dim Trans As Transaction
 
-    Dim Pointtt As AttributeDefinition
+    Dim AttDef As AttributeDefinition
 
     Dim Entity As Entity
     Dim EntOid As ObjectId
@@ -176,8 +176,8 @@ Public Module Points
         Entity = DirectCast(EntOid.GetObject(OpenMode.ForRead), Entity)
         ' IF IT IS DEFINITION RECORD STORE IT FOR ATTRIBUTE REFERENCES
         If TypeOf Entity Is AttributeDefinition Then
-          Pointtt = CType(Entity, AttributeDefinition)
-          TxtLst.Add(Pointtt)
+          AttDef = CType(Entity, AttributeDefinition)
+          TxtLst.Add(AttDef)
         End If   ' OF TYPE IF
       Next
 
