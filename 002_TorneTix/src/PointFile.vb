@@ -391,14 +391,14 @@ Public Class PointFile
                 If LofLen > Len(HedCrd) Then
                     Seek(CrdNum, 1)
                     FileGet(CrdNum, HedCrd)
-                    Dim PntLst As Integer = LofLen - Len(HedCrd)
-                    Dim BytCnt As String = StripTerminator(HedCrd.FilFmt)
+                    Dim BytCnt As Integer = LofLen - Len(HedCrd)
+                    Dim FilFmt As String = StripTerminator(HedCrd.FilFmt)
                     ' The alpha layout is a 104-byte header (8 + 3×32) followed by 66-byte records
                     ' (3×8 + 32 + 10). The remainder must divide evenly by 66 and the format text
                     ' must begin with the marker that Export writes for .CRD. For example, 104 +
                     ' 660 bytes gives 10 points.
-                    If PntLst Mod 66 = 0 And Left(BytCnt, 14) = "New CRD Format" Then
-                        PntCnt = PntLst / 66
+                    If BytCnt Mod 66 = 0 And Left(FilFmt, 14) = "New CRD Format" Then
+                        PntCnt = BytCnt / 66
                         For Ix As Integer = 0 To PntCnt - 1
                             FileGet(CrdNum, HedAph)
                             Dim LstExt As New SurveyPoint
