@@ -210,10 +210,10 @@ Public Class SurGridEdit
                 For R = 0 To SurObj.RowCount - 1
                     For C = 0 To SurObj.ColumnCount - 1
                         If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value Is Nothing Then
-                            Dat(R, C) = CDbl(SurObj.NullValue)
+                            Dat(R, C) = SurObj.NullValue
                         Else
                             If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value.ToString = "" Then
-                                Dat(R, C) = CDbl(SurObj.NullValue)
+                                Dat(R, C) = SurObj.NullValue
                             Else
                                 Dat(R, C) = CDbl(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value)
                                 ' The minimum and maximum cover non-empty cells only. If every

@@ -199,7 +199,7 @@ Public Module TriangleList
         Dim PntExt As Extents3d
         ' Strict comparisons keep the first triangle that reaches the lowest or highest slope.
         For Each Tri As Triangle In TriLst
-            PntLst.AddRange(CType(Tri.Points, IEnumerable(Of Point3d)))
+            PntLst.AddRange(Tri.Points)
             Dim Are2D As Double = Tri.Area2D
             Dim Are3D As Double = Tri.Area3D
             SumAre2D += Are2D
