@@ -26,7 +26,7 @@ Public NotInheritable Class SupExtProfile
         CloAct = PlnObj.Closed
         If VerLst.Count > 2 Then
             Dim ClrIdx As Integer = PlnObj.ColorIndex
-            If ClrIdx = 256 Then ClrIdx = CType(PlnObj.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord).Color.ColorIndex
+            If ClrIdx = ColorByLayer Then ClrIdx = CType(PlnObj.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord).Color.ColorIndex
             ClrLst.Add(ClrIdx)
             LayLst.Add(PlnObj.Layer)
         End If

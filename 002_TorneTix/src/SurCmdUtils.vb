@@ -639,7 +639,7 @@ Public Module SurCmdUtils
                 Using FacOfs As Face = FacInf.Clone
                   FacOfs.LayerId = SupExtDatabase.ActDbs.Clayer
                   ' Color 256 is ByLayer, so the offset copy takes the current layer's color.
-                  FacOfs.ColorIndex = 256
+                  FacOfs.ColorIndex = ColorByLayer
                   Dim FacNrm As Vector3d = SupExtFace.Normal(FacInf)
                   ' A negative distance offsets to the other side of the face.
                   FacNrm = FacNrm.MultiplyBy(GetDbl.Value)

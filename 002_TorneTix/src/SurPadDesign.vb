@@ -309,7 +309,7 @@ Public Class SurPadDesign
         ' Repeating the first point as the fourth vertex makes the four-corner Face a triangle.
         NewFac.SetVertexAt(3, TriEnt.PointA)
         ' Color index 256 is ByLayer, so faces take the layer's color.
-        NewFac.ColorIndex = 256
+        NewFac.ColorIndex = ColorByLayer
         ' An invalid id leaves the database default layer from SetDatabaseDefaults.
         If LayOid.IsValid Then NewFac.LayerId = LayOid
         MspRec.AppendEntity(NewFac)

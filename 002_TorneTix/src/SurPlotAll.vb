@@ -406,7 +406,7 @@ Partial Public Class SurPlotAll
                                     '---Create Face
                                     Dim NewFac As New Face(AddPt1, AddPt2, AddPt3, AddPt4, True, True, True, True)
                                     ' 256 is ByLayer.
-                                    NewFac.ColorIndex = 256
+                                    NewFac.ColorIndex = ColorByLayer
 
                                     '---Append Entity
                                     BlkRec.AppendEntity(NewFac)
@@ -612,7 +612,7 @@ Partial Public Class SurPlotAll
                             '---Create Face
                             Dim NewFac As New Face(AddPt1, AddPt2, AddPt3, AddPt4, True, True, True, True)
                             ' 256 is ByLayer.
-                            NewFac.ColorIndex = 256
+                            NewFac.ColorIndex = ColorByLayer
 
                             '---Add to Drawing
                             BlkRec.AppendEntity(NewFac)
@@ -762,7 +762,7 @@ Partial Public Class SurPlotAll
                     WrkObj.SetDatabaseDefaults()
 
                     '---Set Color
-                    WrkObj.ColorIndex = 256
+                    WrkObj.ColorIndex = ColorByLayer
 
                     '---Set Closed
                     WrkObj.Closed = True
@@ -1201,7 +1201,7 @@ Partial Public Class SurPlotAll
                     NewPln.SetDatabaseDefaults()
 
                     '---Initial Color
-                    NewPln.ColorIndex = 256
+                    NewPln.ColorIndex = ColorByLayer
 
                     '---Set Closed
                     NewPln.Closed = True

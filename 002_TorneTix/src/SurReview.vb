@@ -405,7 +405,7 @@ Public Class SurReview
                 LclPly = New Polyline(4)
                 LclPly.SetDatabaseDefaults()
                 ' Color index 256 is ByLayer, so the outline takes the current layer's color.
-                LclPly.ColorIndex = 256
+                LclPly.ColorIndex = ColorByLayer
                 LclPly.Closed = True
                 ' The corners run from the minimum point up, across and down to form a closed
                 ' rectangle; Z is dropped because the polyline is 2D.
