@@ -1795,7 +1795,7 @@ SkipMod:
         Dim FirPoint As Point3d
         Dim SecPoint As Point3d
         Dim PntExte As Extents3d
-        Dim LSpZ1g As laszip.net.LASzip
+        Dim LasRdr As laszip.net.LASzip
         Dim TrgCls As Byte
         Dim SrcPrjCod As String
         Dim PrjXFrm As ProjectX
@@ -1821,16 +1821,16 @@ SkipMod:
             End If
 
             '--- Fetch File Info
-            LSpZ1g = New laszip.net.LASzip()
-            LSpZ1g.open_reader(FilFulNam, True)
+            LasRdr = New laszip.net.LASzip()
+            LasRdr.open_reader(FilFulNam, True)
 
             '--- Use Extents to Avoid Files Outside Search Limits
-            FirPoint = New Point3d(LSpZ1g.header.min_x, _
-                                   LSpZ1g.header.min_y, _
-                                   LSpZ1g.header.min_z)
-            SecPoint = New Point3d(LSpZ1g.header.max_x, _
-                                   LSpZ1g.header.max_y, _
-                                   LSpZ1g.header.max_z)
+            FirPoint = New Point3d(LasRdr.header.min_x, _
+                                   LasRdr.header.min_y, _
+                                   LasRdr.header.min_z)
+            SecPoint = New Point3d(LasRdr.header.max_x, _
+                                   LasRdr.header.max_y, _
+                                   LasRdr.header.max_z)
 
             '--- Transform Extents Points if Specified
             If PrjXFrm IsNot Nothing Then
@@ -1847,14 +1847,14 @@ SkipMod:
                 ReDim PntCrds(2)
 
                 '--- Prepare Point Limits
-                TotPnts = LSpZ1g.header.number_of_point_records
-                If TotPnts = 0 Then TotPnts = CType(LSpZ1g.header.extended_number_of_point_records, UInt32)
+                TotPnts = LasRdr.header.number_of_point_records
+                If TotPnts = 0 Then TotPnts = CType(LasRdr.header.extended_number_of_point_records, UInt32)
                 For PntIdx As Integer = 0 To TotPnts - 1
 
                     '--- Get Next Point
-                    LSpZ1g.read_point()
-                    LSpZ1g.get_coordinates(PntCrds)
-                    TrgCls = CloudSupport.ClassValue(LSpZ1g.point.classification)
+                    LasRdr.read_point()
+                    LasRdr.get_coordinates(PntCrds)
+                    TrgCls = CloudSupport.ClassValue(LasRdr.point.classification)
                     ' The class test comes before the transformation, so excluded points cost no
                     ' projection work.
                     If ClsLst.Contains(TrgCls.ToString) = False Then Continue For
@@ -1872,7 +1872,7 @@ SkipMod:
                     tGrdLst.Add(New Point3d(PntCrds(0), PntCrds(1), PntCrds(2)))
 
                     '--- Gather Colors
-                    rgbArray = LSpZ1g.point.rgb
+                    rgbArray = LasRdr.point.rgb
                     ' Any channel above 256 is taken as 16-bit colour, and then all three channels
                     ' are divided by 256. Example: (65280, 32768, 0) becomes (255, 128, 0). A
                     ' value of exactly 256 does not trigger the division and is clamped to 255
@@ -1900,8 +1900,8 @@ SkipMod:
                 Next
             End If ' specified area check
             '--- Zap Variables
-            LSpZ1g.close_reader()
-            LSpZ1g = Nothing
+            LasRdr.close_reader()
+            LasRdr = Nothing
             If PrjXFrm IsNot Nothing Then
                 ' Each transformation belongs to one file and is released before the next file
                 ' sets up its own.
@@ -2013,14 +2013,14 @@ SkipMod:
                             SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Analyzing: ", 100)
 
                             '--- Prepare Transform
-                            Dim xLpwp84 As Double, xLply84 As Double, xLplz84 As Double
+                            Dim xLplx84 As Double, xLply84 As Double, xLplz84 As Double
                             LidPntCnt = tLR.PointCount
                             For LidPntIdx As UInt32 = 0 To LidPntCnt - 1 : tLR.GetPoint()
-                                xLpwp84 = tLR.Easting
+                                xLplx84 = tLR.Easting
                                 xLply84 = tLR.Northing
                                 xLplz84 = tLR.Elevation
-                                ProXfm.TransformXYZ(xLpwp84, xLply84, xLplz84)
-                                tLW.SetPoint(xLpwp84, xLply84, xLplz84)
+                                ProXfm.TransformXYZ(xLplx84, xLply84, xLplz84)
+                                tLW.SetPoint(xLplx84, xLply84, xLplz84)
                                 tLW.SetClass(tLR.Classification)
                                 tLW.SetIntensity(tLR.Intensity)
                                 tLW.SetColor(tLR.Color)
