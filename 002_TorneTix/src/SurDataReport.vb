@@ -259,15 +259,15 @@ Public Class SurDataReport
 
                 Next
 
-                Dim TmpTow As DataRow = RepTbl.Rows.Add()
+                Dim TmpRow As DataRow = RepTbl.Rows.Add()
 
-                TmpTow("Area2D") = SubF2D
-                TmpTow("Area3D") = SubF3D
+                TmpRow("Area2D") = SubF2D
+                TmpRow("Area3D") = SubF3D
 
                 ' Share of the selection total, e.g. 30 of 120 gives 25. Before any selection both
                 ' totals are 0, so the result is NaN rather than an exception.
-                TmpTow("Perc2D") = (SubF2D / FltTot * 100.0)
-                TmpTow("Perc3D") = (SubF3D / SurTot * 100.0)
+                TmpRow("Perc2D") = (SubF2D / FltTot * 100.0)
+                TmpRow("Perc3D") = (SubF3D / SurTot * 100.0)
 
                 TotP2D += (SubF2D / FltTot) * 100.0
                 TotP3D += (SubF3D / SurTot) * 100.0
