@@ -424,8 +424,8 @@ Public Class SurGridCreate
 
                 Using AcTrn As Transaction = ActDbs.TransactionManager.StartTransaction
 
-                    For Each AcObdId As ObjectId In SelObj.Value.GetObjectIds
-                        Dim AcEnt As Entity = AcObdId.GetObject(OpenMode.ForRead)
+                    For Each AcObjId As ObjectId In SelObj.Value.GetObjectIds
+                        Dim AcEnt As Entity = AcObjId.GetObject(OpenMode.ForRead)
 
                         PntLst.AddRange(SupExtEntity.Points(AcEnt, -1))
                     Next
