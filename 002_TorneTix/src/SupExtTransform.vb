@@ -262,7 +262,7 @@ Public Module SupExtTransform
 
                 ' Running index into PntLst, shared by all polyline loops in the order GetPoints
                 ' emitted them.
-                Dim pLstrecter As Integer = 0
+                Dim PntIdx As Integer = 0
 
                 Using ChkObj As Hatch = ChkOid.GetObject(OpenMode.ForWrite)
                     For Loopindex As Integer = 0 To ChkObj.NumberOfLoops - 1
@@ -271,9 +271,9 @@ Public Module SupExtTransform
                         If (ChkObj.LoopTypeAt(Loopindex) And HatchLoopTypes.Polyline) = HatchLoopTypes.Polyline Then
                             For vertIndex As Integer = 0 To loop2D.Polyline.Count - 1
                                 ' Z is dropped; hatch boundary vertices are 2D.
-                                Dim loopVertex As Point2d = New Point2d(PntLst(pLstrecter).X, PntLst(pLstrecter).Y)
+                                Dim loopVertex As Point2d = New Point2d(PntLst(PntIdx).X, PntLst(PntIdx).Y)
                                 loop2D.Polyline.Item(vertIndex).Vertex = loopVertex
-                                pLstrecter += 1
+                                PntIdx += 1
                             Next
                             ChkObj.RemoveLoopAt(Loopindex)
                             ChkObj.InsertLoopAt(Loopindex, loop2D)
