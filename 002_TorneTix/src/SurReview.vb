@@ -165,7 +165,7 @@ Public Class SurReview
 
     Private Sub DirTreSet(ByVal TarFol As String)
 
-        Dim Chimes As String(), TrgNod As TreeNode, ParNod As TreeNode, FndNod() As TreeNode, LclKey As String = ""
+        Dim FolPrt As String(), TrgNod As TreeNode, ParNod As TreeNode, FndNod() As TreeNode, LclKey As String = ""
         Dim I As Int16
 
         ' Check for path
@@ -178,14 +178,14 @@ Public Class SurReview
                 ' Rebuilds the node keys one level at a time, for example "C:\Data\Survey" gives
                 ' "C:\", then "C:\Data", then "C:\Data\Survey". Each level is filled and expanded
                 ' before the next key is searched for.
-                Chimes = Split(TarFol, "\")
-                For I = 0 To UBound(Chimes)
+                FolPrt = Split(TarFol, "\")
+                For I = 0 To UBound(FolPrt)
                     If I = 0 Then
-                        LclKey = LclKey & Chimes(I) & "\"
+                        LclKey = LclKey & FolPrt(I) & "\"
                     ElseIf I = 1 Then
-                        LclKey = LclKey & Chimes(I)
+                        LclKey = LclKey & FolPrt(I)
                     Else
-                        LclKey = LclKey & "\" & Chimes(I)
+                        LclKey = LclKey & "\" & FolPrt(I)
                     End If
                     FndNod = DirTre.Nodes.Find(LclKey, True)
                     If FndNod.Length > 0 Then
