@@ -1540,13 +1540,13 @@ Public Module SurCmdUtils
                       ' ring) is drawn as a spill arrow.
                       Dim SegLst As List(Of Segment) = SupExtPoint3d.Bisectors(ConLoc, DstIns, ClkWis)
                       Dim RecExt As Extents3d = SupExtPoint3d.Extents(ConLoc)
-                      For Each Segunt As Segment In SegLst
-                        If SupExtMath.PntInPoly(Segunt.EndPnt, RecExt, ConLoc, False) = False Then
-                          Dim ProElv As Double = Surfaces.ElevAtPoint(Segunt.EndPnt, SurInf.SurNam)
-                          SupExtPoint3d.SetElevAbsolute(Segunt.EndPnt, ProElv)
-                          If Segunt.Slope < 0 Then
-                            SupExtEditor.DrawLine(ActEdt, Segunt.BegPnt, Segunt.EndPnt, 7)
-                            SupExtEditor.DrawArrow(ActEdt, Segunt.EndPnt, SupExtMath.Azimuth(Segunt.BegPnt, Segunt.EndPnt), 2)
+                      For Each CurSeg As Segment In SegLst
+                        If SupExtMath.PntInPoly(CurSeg.EndPnt, RecExt, ConLoc, False) = False Then
+                          Dim ProElv As Double = Surfaces.ElevAtPoint(CurSeg.EndPnt, SurInf.SurNam)
+                          SupExtPoint3d.SetElevAbsolute(CurSeg.EndPnt, ProElv)
+                          If CurSeg.Slope < 0 Then
+                            SupExtEditor.DrawLine(ActEdt, CurSeg.BegPnt, CurSeg.EndPnt, 7)
+                            SupExtEditor.DrawArrow(ActEdt, CurSeg.EndPnt, SupExtMath.Azimuth(CurSeg.BegPnt, CurSeg.EndPnt), 2)
                           End If
                         End If
                       Next
