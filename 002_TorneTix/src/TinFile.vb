@@ -642,12 +642,12 @@ Public Class TinFile
                         .BaseStream.Seek(100, IO.SeekOrigin.Begin)
                         _PntLst = New List(Of Autodesk.AutoCAD.Geometry.Point3d)(CapacityFor(NumPnt, .BaseStream, 33))
                         _TriLst = New List(Of TinSupport.TinTriangle)(CapacityFor(NumTri, .BaseStream, 24))
-                        Dim TmpDye As Byte 'Monotonically Increasing Point Code
+                        Dim TmpCde As Byte 'Monotonically Increasing Point Code
                         Dim PntNum As Integer
                         Dim PntDef As Integer
                         Dim EleVal As Double, NorVal As Double, EasVal As Double
                         For PntCnt As Integer = 0 To NumPnt - 1
-                            TmpDye = .ReadByte 'Monotonically Increasing Point Code
+                            TmpCde = .ReadByte 'Monotonically Increasing Point Code
                             PntNum = .ReadInt32 'Point Number
                             PntDef = .ReadInt32 'Point Definition
                             NorVal = .ReadDouble * ConFce
