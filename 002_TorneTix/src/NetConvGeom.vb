@@ -102,7 +102,7 @@ Public Class NetConvGeom
                     Dim UniCon As Double = 1.0
                     ' Same test as at load, where 6 shows the m and mm labels. Size is typed in mm
                     ' or in, depth in m or ft.
-                    If Project.SystemDetails("").UniVal = 6 Then
+                    If Project.SystemDetails("").UniVal = SupExtUnits.UnitEnum.Meter Then
                         UniCon = 0.001 'M to MM
                     Else
                         UniCon = 1 / 12 'Ft to In
@@ -159,7 +159,7 @@ Public Class NetConvGeom
         DepDef.Text = CStr(GenRegistry.RegGetValue("MapWorks", ObjKey, "DepDef", "3.00"))
         SizDef.Text = CStr(GenRegistry.RegGetValue("MapWorks", ObjKey, "SizDef", "4.00"))
         DelSrc.Checked = CBool(GenRegistry.RegGetValue("MapWorks", ObjKey, "DelSrc", False))
-        If Project.SystemDetails("").UniVal = 6 Then
+        If Project.SystemDetails("").UniVal = SupExtUnits.UnitEnum.Meter Then
             DepUni.Text = "m"
             SizUni.Text = "mm"
         Else

@@ -294,7 +294,7 @@ Public Module SurLidarUtils
 
                             '--- Grid Mesh Spacing
                             Dim PrjObj As Project.PrjDatRec = Project.SystemDetails("")
-                            Dim GrdMshSpc As Double = IIf(PrjObj.UniVal = 6, 2.0#, 5.0#)
+                            Dim GrdMshSpc As Double = IIf(PrjObj.UniVal = SupExtUnits.UnitEnum.Meter, 2.0#, 5.0#)
 
                             '----------------------------------------------------------------------------------------------------
                             ' Analyze... figure out the buildings.

@@ -630,7 +630,7 @@ Public Class TinFile
         ElseIf FilExt = ".TRM" Then
             'TerraModel Surface File
             'TerraSurveyor Surface File
-            Dim ConFce As Double = IIf(Project.SystemDetails("").UniVal = 6, 1.0, 3.28083333)
+            Dim ConFce As Double = IIf(Project.SystemDetails("").UniVal = SupExtUnits.UnitEnum.Meter, 1.0, 3.28083333)
             Using TrmRdr As New System.IO.BinaryReader(System.IO.File.Open(FilNam, IO.FileMode.Open, IO.FileAccess.Read))
                 With TrmRdr
                     .BaseStream.Seek(0, IO.SeekOrigin.Begin)
