@@ -24,12 +24,12 @@ Partial Public Module PntCmdUtils
                 If objPntEnd.ValPik Then
                     'Set Up The Drawing Part
                     Dim dblAng As Double = Azimuth(objPntBeg.PntLoc, objPntEnd.PntLoc)
-                    Dim dblHrz As Double = Distance(objPntBeg.PntLoc, objPntEnd.PntLoc, True)
-                    Dim dblSlp As Double = Distance(objPntBeg.PntLoc, objPntEnd.PntLoc, False)
+                    Dim dblSlp As Double = Distance(objPntBeg.PntLoc, objPntEnd.PntLoc, True)
+                    Dim dblHrz As Double = Distance(objPntBeg.PntLoc, objPntEnd.PntLoc, False)
                     Dim dblVrt As Double = objPntEnd.PntLoc.Z - objPntBeg.PntLoc.Z
                     EchoString(ActEdt(), "(" & objPntBeg.PntNam & ">" & objPntEnd.PntNam & ")  " & _
-                               "S:" & dblHrz.ToString("0.000") & "  " & _
-                               "H:" & dblSlp.ToString("0.000") & "  " & _
+                               "S:" & dblSlp.ToString("0.000") & "  " & _
+                               "H:" & dblHrz.ToString("0.000") & "  " & _
                                "V:" & dblVrt.ToString("0.000"), True)
                     DrawLine(ActEdt(), objPntBeg.PntLoc, objPntEnd.PntLoc, 7)
                     DrawTriangle(ActEdt(), objPntBeg.PntLoc, 8)
@@ -58,10 +58,10 @@ Partial Public Module PntCmdUtils
                             objPtl.Northing = objPWL.Y
                             objPtl.Easting = objPWL.X
                             ' Elevation is interpolated by the ratio of the entered distance to
-                            ' dblSlp. With dblSlp 100, dblVrt 2.0 and an entry of 25, the point
-                            ' gets 0.5 added. Coincident picks make dblSlp zero and the quotient
+                            ' dblHrz. With dblHrz 100, dblVrt 2.0 and an entry of 25, the point
+                            ' gets 0.5 added. Coincident picks make dblHrz zero and the quotient
                             ' non-finite.
-                            objPtl.Elevation = objPWL.Z + (dblVrt * (objRes.Value / dblSlp))
+                            objPtl.Elevation = objPWL.Z + (dblVrt * (objRes.Value / dblHrz))
                             objPtl.RawDescription = objPntBeg.PntNam & ":" & objPntEnd.PntNam & "@" & objRes.Value.ToString("0.00")
                             'Draw (Finishing Touches)
                             DrawDot(ActEdt(), objPtl.Location, 8)
