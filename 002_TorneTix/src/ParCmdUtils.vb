@@ -26,7 +26,7 @@ Module ParCmdUtils
         Dim objIds As List(Of ObjectId) = SupExtEntity.BreakupAll(selIds, False)
 
         Call EchoString(ActEdt, "DS> Total of (" & objIds.Count & ") Objects Remain ... " & _
-                        CDbl(Now.Subtract(dtcSta).TotalSeconds).ToString("0.0000 Seconds"), True)
+                        Now.Subtract(dtcSta).TotalSeconds.ToString("0.0000 Seconds"), True)
 
         ' Allow other processes to have some time
         GenSystem.DoEvents()
@@ -95,7 +95,7 @@ Module ParCmdUtils
         Next
 
         Call EchoString(ActEdt, "DS> PreProcessing Selected Objects ... " & _
-                               CDbl(Now.Subtract(dtcSta).TotalSeconds).ToString("0.0000 Seconds"), True)
+                               Now.Subtract(dtcSta).TotalSeconds.ToString("0.0000 Seconds"), True)
 
         GenSystem.DoEvents()
 
@@ -207,7 +207,7 @@ Module ParCmdUtils
             Next
 
             Call EchoString(ActEdt, "DS> Converting Polyline Objects ... " & _
-                    CDbl(Now.Subtract(dtcSta).TotalSeconds).ToString("0.0000 Seconds"), True)
+                    Now.Subtract(dtcSta).TotalSeconds.ToString("0.0000 Seconds"), True)
 
             GenSystem.DoEvents()
             Call SetStatus(ActEdt, "")

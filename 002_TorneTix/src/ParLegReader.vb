@@ -37,7 +37,7 @@ Partial Public Class ParLegReader
     Private Sub CrvDms_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CrvDms.Click
         Dim tmpDms As String = InputBox("Enter delta angle in DDD.MMSS format:", Me.Text)
         If IsValid(tmpDms) = True Then
-            FDA.Text = Format(Dms2DD(tmpDms), CStr(FormatStr(8, False)))
+            FDA.Text = Format(Dms2DD(tmpDms), FormatStr(8, False))
         End If
     End Sub
     Private Sub CrvCal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CrvCal.Click

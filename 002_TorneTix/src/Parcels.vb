@@ -636,7 +636,7 @@ Public Module Parcels 'Manage parcel groups
                         Dim BlkRef As BlockReference = CType(CurEnt, BlockReference)
                         ' Block references are listed by block name; every other entity by its
                         ' type name.
-                        RetLst.Add(CStr(BlkRef.Name))
+                        RetLst.Add(BlkRef.Name)
                     Case Else
                         RetLst.Add(CurEnt.GetType.Name)
                 End Select

@@ -70,7 +70,7 @@ Partial Public Class PntAddTraverse
                                                 WrkGrd(Itm, i).Value = CDbl(LinSplit(Itm))
                                             End If
                                         Else
-                                            WrkGrd(Itm, i).Value = CStr(LinSplit(Itm))
+                                            WrkGrd(Itm, i).Value = LinSplit(Itm)
                                         End If
                                     End If
                                 Next
@@ -98,7 +98,7 @@ Partial Public Class PntAddTraverse
                     While sr.Peek >= 0
                         ' Tokens are split on single spaces after StripDouble and then unquoted
                         ' one by one, so the indexes below count tokens, not characters.
-                        Dim lsDataLine As String = GenStrings.StripDouble(CStr(sr.ReadLine().Trim))
+                        Dim lsDataLine As String = GenStrings.StripDouble(sr.ReadLine().Trim)
                         Dim lsAns As New List(Of String)(lsDataLine.Split({" "c}))
                         For n = 0 To lsAns.Count - 1
                             lsAns(n) = GenStrings.UnQuote(lsAns(n))

@@ -358,8 +358,8 @@ Partial Public Module PntCmdUtils
     Using oTrans As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
 
       Dim bRedraw As Boolean = False
-      Dim sPntLoc As String = CStr(DotNetSupp.GenFormat.FormatStr( _
-                        CInt(Application.GetSystemVariable("LUPREC")), True))
+      Dim sPntLoc As String = DotNetSupp.GenFormat.FormatStr( _
+                        CInt(Application.GetSystemVariable("LUPREC")), True)
 
       Dim oPtkOpt1 As New PromptKeywordOptions(vbCrLf + "DS> Method ")
       oPtkOpt1.Keywords.Add("Arc")

@@ -397,7 +397,7 @@ Partial Public Module PntCmdUtils
                 ' LUPREC is the drawing's linear precision. GetSystemVariable returns Object,
                 ' hence CInt. The resulting format is applied to northing, easting and elevation
                 ' alike.
-                Dim NumFmt As String = CStr(FormatStr(CInt(ApplicationServices.Application.GetSystemVariable("LUPREC")), True))
+                Dim NumFmt As String = FormatStr(CInt(ApplicationServices.Application.GetSystemVariable("LUPREC")), True)
                 For Each ValPnt As SurveyPoint In ValPts
                     EchoString(ActEdt(), String.Format("{0}  {1}  {2}  {3}  {4}", ValPnt.Point, ValPnt.Northing.ToString(NumFmt), ValPnt.Easting.ToString(NumFmt), ValPnt.Elevation.ToString(NumFmt), ValPnt.FullDescription), True)
                 Next
