@@ -717,8 +717,7 @@ Public Module Parcels 'Manage parcel groups
 
     'Functions -----------------------------------------------------------------
     Public Function GetObjectId(ByVal ParNam As String) As ObjectId 'Parcel
-        Dim RetVal = ObjectId.Null
-        Return RetVal
+        Return ObjectId.Null
     End Function
 #End Region
 
