@@ -51,7 +51,7 @@ Partial Public Module PntCmdUtils
               Case "Flip"
                 ' This is a half turn about the Z axis through the centre of the attribute's
                 ' extents, so the text turns over in place.
-                objAttRef.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Rotation(3.14159265359, New Autodesk.AutoCAD.Geometry.Vector3d(0, 0, 1), SupExtExtents3d.Center(objAttRef.GeometricExtents)))
+                objAttRef.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Rotation(Math.PI, New Autodesk.AutoCAD.Geometry.Vector3d(0, 0, 1), SupExtExtents3d.Center(objAttRef.GeometricExtents)))
               Case "Lock"
                 objAttRef.LockPositionInBlock = True
               Case "Position"
