@@ -47,7 +47,7 @@ Public Module CircularArcBy
         Dim TmpAzm As Double
         Dim MidPnt As Point3d
         Dim NewPnt As Point3d
-        Dim RadVal As Double
+        Dim MidOrd As Double
 
         If BulFac <> 0 Then
             TmpAzm = Azimuth(ChdBeg, ChdEnd)
@@ -58,14 +58,14 @@ Public Module CircularArcBy
             DelAngR = Math.Atan(Math.Abs(BulFac)) * 4
             Radius = CircCHord / (2 * Math.Sin(DelAngR / 2))
             ' This is the middle ordinate, the gap between the chord midpoint and the arc.
-            RadVal = Radius * (1 - Math.Cos(DelAngR / 2))
+            MidOrd = Radius * (1 - Math.Cos(DelAngR / 2))
             NewPnt = Nothing
             ' The middle point is set square to the chord, on opposite sides for the two
             ' directions.
             If ArcDir = ExtCircularArc.ArcDirection.CounterClockWise Then
-                NewPnt = PntPolar(MidPnt, Azimuth(ChdBeg, ChdEnd) + 90, RadVal, Double.MinValue)
+                NewPnt = PntPolar(MidPnt, Azimuth(ChdBeg, ChdEnd) + 90, MidOrd, Double.MinValue)
             ElseIf ArcDir = ExtCircularArc.ArcDirection.ClockWise Then
-                NewPnt = PntPolar(MidPnt, Azimuth(ChdBeg, ChdEnd) + 270, RadVal, Double.MinValue)
+                NewPnt = PntPolar(MidPnt, Azimuth(ChdBeg, ChdEnd) + 270, MidOrd, Double.MinValue)
             End If
             Return New CircularArc3d(ChdBeg, NewPnt, ChdEnd)
         Else
@@ -110,7 +110,7 @@ Public Module CircularArcBy
         Dim CirCen As Point3d
         Dim IntCnt As Integer
         Dim ComAng As Double
-        Dim RadVal As Double
+        Dim MidOrd As Double
         Dim StaPnt As Point3d
         Dim BndPnt As Point3d
 
@@ -130,10 +130,10 @@ Public Module CircularArcBy
             ComAng = IIf(ComAng > 180, ComAng - 180, 180 - ComAng)
             DelAngR = ComAng.ToRadians
             Radius = CircCHord / (2 * Math.Sin(DelAngR / 2))
-            RadVal = Radius * (1 - Math.Cos(DelAngR / 2))
+            MidOrd = Radius * (1 - Math.Cos(DelAngR / 2))
             ' The middle point moves from the chord midpoint toward the tangent intersection by
             ' the middle ordinate.
-            BndPnt = PntPolar(MidPnt, Azimuth(MidPnt, IntPnt), RadVal, Double.MinValue)
+            BndPnt = PntPolar(MidPnt, Azimuth(MidPnt, IntPnt), MidOrd, Double.MinValue)
             Return New CircularArc3d(ChdBeg, BndPnt, ChdEnd)
         Else
             Return Nothing
