@@ -213,9 +213,9 @@ Public Module ExtCircularArc
         ' This is the arc length of one segment whose middle ordinate equals MidOrd. R=100 and
         ' MidOrd=0.1 give acos(0.999)=0.04472 and a length of 8.944. MidOrd above 2R makes
         ' acos undefined.
-        Dim ArcChd As Double = CirArc.Radius * 2 * ArcCosine((CirArc.Radius - MidOrd) / CirArc.Radius)         'Arc Chord
-        ' Fix truncates, so each segment is at least ArcChd long.
-        PrmInc = CirArc.EndAngle / Fix(ArcLength3D(CirArc) / ArcChd)
+        Dim SegLen As Double = CirArc.Radius * 2 * ArcCosine((CirArc.Radius - MidOrd) / CirArc.Radius)         'Segment Length
+        ' Fix truncates, so each segment is at least SegLen long.
+        PrmInc = CirArc.EndAngle / Fix(ArcLength3D(CirArc) / SegLen)
         ' Stepping starts at PrmInc and stops just short of EndAngle, so both end points are
         ' left out.
         For Prm As Double = PrmInc To (CirArc.EndAngle - 0.0000001) Step PrmInc
