@@ -330,21 +330,21 @@ Public Class CoordTransform
 		For ColOutsd = 0 To _NumRow - 2 Step 1 ''Note, do NOT look for maximum /  minimum in the last column
 			''Find the maximum/minimum value in the new column
 			MaxRow = ColOutsd
-			TempVal1 = Math.Abs(CDbl(_MatDat(ColOutsd, ColOutsd))) '' init with the Col, Col element
+			TempVal1 = Math.Abs(_MatDat(ColOutsd, ColOutsd)) '' init with the Col, Col element
 			''Control the outside where at critical points will find a pivot value which is the largest within this column or a given row 
 			For RowInsd = ColOutsd + 1 To _NumRow - 1 Step 1
 				' The row with the largest absolute value in this column becomes the pivot,
 				' which limits the growth of rounding error. Ties keep the upper row because
 				' the comparison is strict.
-				If Math.Abs(CDbl(_MatDat(RowInsd, ColOutsd))) > TempVal1 Then
-					TempVal1 = Math.Abs(CDbl(_MatDat(RowInsd, ColOutsd)))
+				If Math.Abs(_MatDat(RowInsd, ColOutsd)) > TempVal1 Then
+					TempVal1 = Math.Abs(_MatDat(RowInsd, ColOutsd))
 					MaxRow = RowInsd
 				End If
 			Next
 
 			''Swap row the ColOutsd row (to get the "consistent diagonal" and MaxRow (with a new largest or pivot value)
 			If MaxRow <> ColOutsd Then
-				TempVal = CDbl(0.0) ''Default the temporary value to be swapped
+				TempVal = 0.0 ''Default the temporary value to be swapped
 				' The whole row is swapped, including the constants column, so each equation
 				' stays intact.
 				For ColInsd = 0 To _NumCol - 1 Step 1
@@ -356,7 +356,7 @@ Public Class CoordTransform
 
 			''Ok, now determine if we can divide it the Pivot value by this value
 			''Test to see that the value in the position we want to convert to 0 is meaningful first
-			If (Math.Abs(CDbl(_MatDat(ColOutsd, ColOutsd))) > _PrcVal) Then
+			If (Math.Abs(_MatDat(ColOutsd, ColOutsd)) > _PrcVal) Then
 				''For all of the subsequent rows, divide by the pivot member and subtract the "new" pivot row from the rows below and keep track of old values are obtained at each step 
 				For RowInsd = ColOutsd + 1 To _NumRow - 1 Step 1
 					' Entries already at or below _PrcVal are treated as zero and skipped.
@@ -368,21 +368,21 @@ Public Class CoordTransform
 					End If
 					' The eliminated column is cleared directly instead of computed, which
 					' also discards any small entry skipped above.
-					_MatDat(RowInsd, ColOutsd) = CDbl(0.0)
+					_MatDat(RowInsd, ColOutsd) = 0.0
 				Next
 			Else
 				''What is this pivot value is zero, only set that one value to zero
-				_MatDat(ColOutsd, ColOutsd) = CDbl(0.0)
+				_MatDat(ColOutsd, ColOutsd) = 0.0
 			End If
 		Next
 
 		''Now that the triangularization of the matrix is complete begin the reverse sweep
 		For Row As Integer = _NumRow - 1 To 1 Step -1 ''Go through each of the rows moving toward the first ROW (0)
 			''Ensure that given row, that the element at row, row, is more stringently than _PrcVal greater than zero.
-			If Math.Abs(CDbl(_MatDat(Row, Row))) > _PrcVal Then
+			If Math.Abs(_MatDat(Row, Row)) > _PrcVal Then
 				''Only use the triangle of values and the last column; one, reduce none zero values by dividing then by reducing them by a product
 				For RowTwo As Integer = Row - 1 To 0 Step -1 ''traversing the array by subtracting the same factors from rows above the row containing pivot specified by Row
-					If Math.Abs(CDbl(_MatDat(RowTwo, Row))) > _PrcVal Then
+					If Math.Abs(_MatDat(RowTwo, Row)) > _PrcVal Then
 						TempVal = _MatDat(RowTwo, Row) / _MatDat(Row, Row)
 						''The row containing the present pivot value (Row), needs to be subtracted from all of the preceding rows
 						For ColThree As Integer = Row + 1 To _NumCol - 1 Step 1
@@ -390,7 +390,7 @@ Public Class CoordTransform
 						Next
 					End If
 					''Clear value
-					_MatDat(RowTwo, Row) = CDbl(0.0)
+					_MatDat(RowTwo, Row) = 0.0
 				Next
 			End If
 		Next
@@ -398,13 +398,13 @@ Public Class CoordTransform
 		''Scale everything by the pivot value
 		For Row As Integer = 0 To _NumRow - 1 Step 1
 			''Ensure that given Row:Row pivot that we are not going to attempt division by zero or by a value that is too small 
-			If (Math.Abs(CDbl(_MatDat(Row, Row))) > _PrcVal) Then
+			If (Math.Abs(_MatDat(Row, Row)) > _PrcVal) Then
 				' Starting right of the diagonal means the divisor is still read from the
 				' pivot before it is reset to 1.
 				For ColFour As Integer = Row + 1 To _NumCol - 1 Step 1
 					_MatDat(Row, ColFour) /= _MatDat(Row, Row)
 				Next
-				_MatDat(Row, Row) = CDbl(1.0) ''Reestablish the one in the pivot row element
+				_MatDat(Row, Row) = 1.0 ''Reestablish the one in the pivot row element
 			End If
 		Next
 
