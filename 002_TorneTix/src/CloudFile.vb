@@ -397,7 +397,7 @@ Public Class CloudFile : Implements IDisposable
                 ' never negative. Z 12.37 on a 0.5 grid gives 12.37 - 12.0 = 0.37; Z -12.37
                 ' gives -12.37 - (-12.5) = 0.13. A point at 12.48, just under a grid line, has
                 ' RemVal 0.48.
-                RemVal = ChkRec.Z - CDbl(Int(ChkRec.Z / IntVal) * IntVal)
+                RemVal = ChkRec.Z - Int(ChkRec.Z / IntVal) * IntVal
                 If System.Math.Abs(RemVal) > TolVal Then
                     ChkRec.S = CloudSupport.PointState.Inactive
                     _DatLst.Item(ScnInd) = ChkRec
@@ -1027,7 +1027,7 @@ Public Class CloudFile : Implements IDisposable
                     WriteSingle(BinWrt, 0.0F, 1)
                     WriteSingle(BinWrt, 0.0F, 1)
                     WriteSingle(BinWrt, 0.0F, 1)
-                    WriteByte(BinWrt, CByte(ColBlk), 1)
+                    WriteByte(BinWrt, ColBlk, 1)
                     WriteUInt32(BinWrt, 1, 1)
                     WriteUInt32(BinWrt, _DatLst.Count, 1)
                     WriteByte(BinWrt, CByte(1), 1)
@@ -1180,13 +1180,13 @@ Public Class CloudFile : Implements IDisposable
                 Using BinWrt As New BinaryWriter(File.Open(FilNam, FileMode.Create), Encoding.ASCII)
                     WriteString(BinWrt, "MPB02", 0, False)
                     WriteInt32(BinWrt, PrjCod, 1)
-                    BinWrt.Write(CInt(_DatLst.Count))      ''RecCnt
-                    BinWrt.Write(CDbl(_MinEas))                   ''MinEas
-                    BinWrt.Write(CDbl(_MinNor))                   ''MinNor
-                    BinWrt.Write(CDbl(_MinElv))                   ''MinElv
-                    BinWrt.Write(CDbl(_MaxEas))                   ''MaxEas
-                    BinWrt.Write(CDbl(_MaxNor))                   ''MaxNor
-                    BinWrt.Write(CDbl(_MaxElv))                   ''MaxElv
+                    BinWrt.Write(_DatLst.Count)            ''RecCnt
+                    BinWrt.Write(_MinEas)                         ''MinEas
+                    BinWrt.Write(_MinNor)                         ''MinNor
+                    BinWrt.Write(_MinElv)                         ''MinElv
+                    BinWrt.Write(_MaxEas)                         ''MaxEas
+                    BinWrt.Write(_MaxNor)                         ''MaxNor
+                    BinWrt.Write(_MaxElv)                         ''MaxElv
                     For RecInd As Integer = 0 To _DatLst.Count - 1
                         Dim OutRec As CloudSupport.CloudPoint = _DatLst.Item(RecInd)
                         WriteDouble(BinWrt, OutRec.X, 1)
