@@ -229,7 +229,7 @@ Module ComDrawing
       LabTxt.Attachment = AttachmentPoint.TopCenter
       LabTxt.TextHeight = _TxtHgt
       LabTxt.Location = New Point3d(HorGrd, GrdMin.Y - (_TxtHgt * 0.95), 0)
-      LabTxt.Contents = CStr(HorGrd.ToString("0"))
+      LabTxt.Contents = HorGrd.ToString("0")
       LabTxt.Layer = _GrdLay
       LabTxt.ColorIndex = IIf(_GrdLay = "0", 0, 256)
       BlkRec.AppendEntity(LabTxt)
@@ -256,7 +256,7 @@ Module ComDrawing
       LabTxt.Attachment = AttachmentPoint.MiddleRight
       LabTxt.TextHeight = _TxtHgt
       LabTxt.Location = New Point3d((VtxP1.X - (_TxtHgt * 0.5)), VtxP1.Y, 0)
-      LabTxt.Contents = CStr(VerGrd.ToString("0"))
+      LabTxt.Contents = VerGrd.ToString("0")
       LabTxt.Layer = _GrdLay
       LabTxt.ColorIndex = IIf(_GrdLay = "0", 0, 256)
       BlkRec.AppendEntity(LabTxt)

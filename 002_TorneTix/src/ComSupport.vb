@@ -342,9 +342,9 @@ Module ComSupport
     Dim EchoStr As String
     ' The prompt shows the current slope three ways. For 50: atan(0.5) is about 26.565°, then 50%,
     ' then 2:1.
-    SlpTxt = SlpTxt & CDbl(GenDouble.ToDegrees(System.Math.Atan(GenDouble.DivideBy(SlpVal, 100.0)))).ToString & "°, "
-    SlpTxt = SlpTxt & CDbl(SlpVal).ToString & "%, "
-    SlpTxt = SlpTxt & CDbl(GenDouble.MultiplyBy(GenDouble.DivideBy(1.0, SlpVal), 100.0)).ToString & ":1"
+    SlpTxt = SlpTxt & GenDouble.ToDegrees(System.Math.Atan(GenDouble.DivideBy(SlpVal, 100.0))).ToString & "°, "
+    SlpTxt = SlpTxt & SlpVal.ToString & "%, "
+    SlpTxt = SlpTxt & GenDouble.MultiplyBy(GenDouble.DivideBy(1.0, SlpVal), 100.0).ToString & ":1"
     EchoStr = vbCrLf & "DS> " & PmtStr & " (" & SlpTxt & "):"
     Dim SlpOpt As New Autodesk.AutoCAD.EditorInput.PromptStringOptions(EchoStr)
     SlpOpt.DefaultValue = SlpVal.ToString
