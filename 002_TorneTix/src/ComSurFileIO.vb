@@ -122,9 +122,9 @@ Public Module ComSurFileIO
             For iPtr = 0 To TinHed.NumTri - 1
 
                 ' Get vertex locations
-                Dim Loc1 As Point3d = PrcPnt(CInt(PrcTri(CInt(iPtr)).Id1))
-                Dim Loc2 As Point3d = PrcPnt(CInt(PrcTri(CInt(iPtr)).Id2))
-                Dim Loc3 As Point3d = PrcPnt(CInt(PrcTri(CInt(iPtr)).Id3))
+                Dim Loc1 As Point3d = PrcPnt(PrcTri(iPtr).Id1)
+                Dim Loc2 As Point3d = PrcPnt(PrcTri(iPtr).Id2)
+                Dim Loc3 As Point3d = PrcPnt(PrcTri(iPtr).Id3)
 
                 ' Add triangle
                 TriLst.Add(New Triangle(Loc1, Loc2, Loc3, 0))
@@ -397,18 +397,18 @@ Public Module ComSurFileIO
         For Each PrcTin As TinSupport.TinTriangle In PrcTri
 
             ' Load ids into variables sorted ascending
-            Id1 = CInt(PrcTin.Id1)
-            Idx1 = CInt(PrcTin.Id2)
+            Id1 = PrcTin.Id1
+            Idx1 = PrcTin.Id2
             If Id1 > Idx1 Then
                 GenSystem.SwapWith(Of Integer)(Id1, Idx1)
             End If
-            Id2 = CInt(PrcTin.Id2)
-            Idx2 = CInt(PrcTin.Id3)
+            Id2 = PrcTin.Id2
+            Idx2 = PrcTin.Id3
             If Id2 > Idx2 Then
                 GenSystem.SwapWith(Of Integer)(Id2, Idx2)
             End If
-            Id3 = CInt(PrcTin.Id3)
-            Idx3 = CInt(PrcTin.Id1)
+            Id3 = PrcTin.Id3
+            Idx3 = PrcTin.Id1
             If Id3 > Idx3 Then
                 GenSystem.SwapWith(Of Integer)(Id3, Idx3)
             End If
@@ -520,14 +520,14 @@ Public Module ComSurFileIO
 
             ' Get neighbors
             Dim NbrCur As New TinNeighbor
-            Dim Id1 As Integer = CInt(TinTri(I).Id1)
-            Dim Id11 As Integer = CInt(TinTri(I).Id2)
+            Dim Id1 As Integer = TinTri(I).Id1
+            Dim Id11 As Integer = TinTri(I).Id2
             If Id1 > Id11 Then GenSystem.SwapWith(Of Integer)(Id1, Id11)
-            Dim Id2 As Integer = CInt(TinTri(I).Id2)
-            Dim Id21 As Integer = CInt(TinTri(I).Id3)
+            Dim Id2 As Integer = TinTri(I).Id2
+            Dim Id21 As Integer = TinTri(I).Id3
             If Id2 > Id21 Then GenSystem.SwapWith(Of Integer)(Id2, Id21)
-            Dim Id3 As Integer = CInt(TinTri(I).Id3)
-            Dim Id31 As Integer = CInt(TinTri(I).Id1)
+            Dim Id3 As Integer = TinTri(I).Id3
+            Dim Id31 As Integer = TinTri(I).Id1
             If Id3 > Id31 Then GenSystem.SwapWith(Of Integer)(Id3, Id31)
             ' Each lookup scans every triangle, so total work grows with the square of the
             ' triangle count.
@@ -557,14 +557,14 @@ Public Module ComSurFileIO
         For I = 0 To TinTri.Length - 1
             ' Skipping SkpInd stops a triangle from matching its own edge.
             If I <> SkpInd Then
-                Dim Id1 As Integer = CInt(TinTri(I).Id1)
-                Dim Id11 As Integer = CInt(TinTri(I).Id2)
+                Dim Id1 As Integer = TinTri(I).Id1
+                Dim Id11 As Integer = TinTri(I).Id2
                 If Id1 > Id11 Then GenSystem.SwapWith(Of Integer)(Id1, Id11)
-                Dim Id2 As Integer = CInt(TinTri(I).Id2)
-                Dim Id21 As Integer = CInt(TinTri(I).Id3)
+                Dim Id2 As Integer = TinTri(I).Id2
+                Dim Id21 As Integer = TinTri(I).Id3
                 If Id2 > Id21 Then GenSystem.SwapWith(Of Integer)(Id2, Id21)
-                Dim Id3 As Integer = CInt(TinTri(I).Id3)
-                Dim Id31 As Integer = CInt(TinTri(I).Id1)
+                Dim Id3 As Integer = TinTri(I).Id3
+                Dim Id31 As Integer = TinTri(I).Id1
                 If Id3 > Id31 Then GenSystem.SwapWith(Of Integer)(Id3, Id31)
                 If Id1 = BegInd And Id11 = EndInd Then
                     NbrInd = I

@@ -42,7 +42,7 @@ Public Class ComSysSelect
             WrkGrd.Rows.Clear()
             For i = 0 To WrkGrd.ColumnCount - 1
                 ' Auto-sizing is off while rows are added, then applied once at the end.
-                WrkGrd.Columns(CInt(i)).AutoSizeMode = DataGridViewAutoSizeColumnMode.None
+                WrkGrd.Columns(i).AutoSizeMode = DataGridViewAutoSizeColumnMode.None
             Next
             ' Keeps WrkGrd_SelectionChanged from looking up details for every row added during the
             ' refill.
@@ -54,7 +54,7 @@ Public Class ComSysSelect
                 ' valid unit name get no Tag, so they are hidden whenever a unit is chosen.
                 UniNam = SupExtUnits.UnitName(CType(PrjRec.UniVal, SupExtUnits.UnitEnum)).ToUpper
                 If GenStrings.IsValid(UniNam) Then
-                    WrkGrd.Rows(CInt(j)).Tag = UniNam
+                    WrkGrd.Rows(j).Tag = UniNam
                     If Not UniLst.Items.Contains(UniNam) Then
                         UniLst.Items.Add(UniNam)
                     End If
@@ -62,7 +62,7 @@ Public Class ComSysSelect
             Next
             IsInit = False
             WrkGrd.AutoResizeColumns()
-            WrkGrd.Columns(CInt(2)).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            WrkGrd.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             WrkGrd.Rows(0).Selected = True
             WrkGrd.ResumeLayout()
             Call GenDataGrid.Sort(WrkGrd, 0, "A")
@@ -109,10 +109,10 @@ Public Class ComSysSelect
             ' selects row 0. That is why the search starts at row 1.
             CatLst.Text = Project.FindCategory(PasVal.Text)
             For i = 1 To WrkGrd.RowCount - 1
-                If WrkGrd.Rows(CInt(i)).Cells(0).Value = PasVal.Text Then
-                    WrkGrd.CurrentCell = WrkGrd.Item(0, CInt(i))
-                    WrkGrd.Rows(CInt(i)).Selected = True
-                    WrkGrd.FirstDisplayedScrollingRowIndex = CInt(i)
+                If WrkGrd.Rows(i).Cells(0).Value = PasVal.Text Then
+                    WrkGrd.CurrentCell = WrkGrd.Item(0, i)
+                    WrkGrd.Rows(i).Selected = True
+                    WrkGrd.FirstDisplayedScrollingRowIndex = i
                     Exit For
                 End If
             Next
