@@ -308,7 +308,7 @@ Public Class EntDataFloat
 
     Private Sub ResGrdButtons()
 
-        Dim GrdCnt As Boolean = CBool(WrkGrd.RowCount > 0)
+        Dim GrdCnt As Boolean = WrkGrd.RowCount > 0
 
         ' An empty grid can still be saved on an xdata table, which removes the xdata.
         ObjSav.Enabled = GrdCnt OrElse XdaAct
