@@ -456,8 +456,7 @@ Friend Module ComPipes
     End Function
     'Returns a null structure object Id
     Public Function StructureNull() As AcDb.ObjectId
-        Dim StrNull As AcDb.ObjectId = AcDb.ObjectId.Null
-        Return StrNull
+        Return AcDb.ObjectId.Null
     End Function
     'Returns a list of structure objects
     Public Function StructuresSelect(CurEdt As AcEd.Editor) As List(Of AcDb.ObjectId)
