@@ -89,7 +89,6 @@ Public Module ExtProperties
         ' Used to alter entities in real time from a DataSet
         Dim RowCnt As Integer
         Dim OidCnt As Integer
-        Dim Sucess As Boolean = False ' Logic to signal success or failure
         Dim OidLst As New List(Of ObjectId)
         For Each DatTab As DataTable In DatSet.Tables
             If DatTab.Columns.Contains("Handle") Then
@@ -239,9 +238,8 @@ Public Module ExtProperties
         ' The selection is replaced only when at least one object changed. Otherwise the current
         ' selection is kept.
         If OidLst.Count > 0 Then SetSelection(ActEdt, OidLst)
-        ' Sucess reports whether at least one value was changed.
-        Sucess = (OidCnt > 0)
-        Return Sucess
+        ' True when at least one value was changed.
+        Return OidCnt > 0
     End Function
 
     '##################################################################################################
