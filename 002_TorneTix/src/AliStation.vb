@@ -171,7 +171,7 @@ Public Class AliStation
                         WrkRef.SetDatabaseDefaults()
                         WrkRef.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
                         WrkRef.LayerId = SupExtDatabase.LayerAdd(ActDbs, DrwLay.Text, -1)
-                        WrkRef.ColorIndex = 0
+                        WrkRef.ColorIndex = SupExtColor.ColorByBlock
                         WrkRef.Rotation = WrkDir
 
                         ModSpc.AppendEntity(WrkRef)
@@ -276,7 +276,7 @@ Public Class AliStation
                                             IntRef.SetDatabaseDefaults()
                                             IntRef.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
                                             IntRef.LayerId = SupExtDatabase.LayerAdd(ActDbs, DrwLay.Text, -1)
-                                            IntRef.ColorIndex = 0
+                                            IntRef.ColorIndex = SupExtColor.ColorByBlock
 
                                             ModSpc.AppendEntity(IntRef)
                                             ModTrn.AddNewlyCreatedDBObject(IntRef, True)
@@ -319,7 +319,7 @@ Public Class AliStation
                                         Dim BegLin As New Line(WrkCrv.BegPnt, WrkCrv.IntPnt)
                                         BegLin.SetDatabaseDefaults()
                                         BegLin.LayerId = SupExtDatabase.LayerAdd(ActDbs, DrwLay.Text, -1)
-                                        BegLin.ColorIndex = 0
+                                        BegLin.ColorIndex = SupExtColor.ColorByBlock
                                         ModSpc.AppendEntity(BegLin)
                                         ModTrn.AddNewlyCreatedDBObject(BegLin, True)
                                         GeoOid.Add(BegLin.ObjectId)
@@ -327,7 +327,7 @@ Public Class AliStation
                                         Dim EndLin As New Line(WrkCrv.EndPnt, WrkCrv.IntPnt)
                                         EndLin.SetDatabaseDefaults()
                                         EndLin.LayerId = SupExtDatabase.LayerAdd(ActDbs, DrwLay.Text, -1)
-                                        EndLin.ColorIndex = 0
+                                        EndLin.ColorIndex = SupExtColor.ColorByBlock
                                         ModSpc.AppendEntity(EndLin)
                                         ModTrn.AddNewlyCreatedDBObject(EndLin, True)
                                         GeoOid.Add(EndLin.ObjectId)
@@ -389,7 +389,7 @@ Public Class AliStation
                             WrkRef.SetDatabaseDefaults()
                             WrkRef.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
                             WrkRef.LayerId = SupExtDatabase.LayerAdd(ActDbs, DrwLay.Text, -1)
-                            WrkRef.ColorIndex = 0
+                            WrkRef.ColorIndex = SupExtColor.ColorByBlock
                             ' Same 0.1 back/ahead sampling as the markers. The half turn at
                             ' distance 0 undoes the reversed sense of the forward sample.
                             WrkRef.Rotation = SupExtMath.AngleMath(WrkPnt, SupExtCurve.PointAtDist(AliCrv, IIf(WrkSta = 0, WrkSta + 0.1, WrkSta - 0.1), True))
