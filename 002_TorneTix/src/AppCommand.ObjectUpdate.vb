@@ -969,11 +969,11 @@ Partial Public Class AppCommand
                                 DirFmt = DirFmt.Replace("[ST," & I.ToString & "]", SnaSta.ToString("0+00." & StrDup(I, "0")))
                                 DirFmt = DirFmt.Replace("[OF," & I.ToString & "]", SnaOff.ToString("0." & StrDup(I, "0")))
                             Next
-                            Dim MutTxt As MText = LidRef.MText
+                            Dim MulTxt As MText = LidRef.MText
                             ' The edited MText is assigned back to the leader; changing Contents
                             ' on the returned object alone does not update the leader.
-                            MutTxt.Contents = DirFmt
-                            LidRef.MText = MutTxt
+                            MulTxt.Contents = DirFmt
+                            LidRef.MText = MulTxt
                         End If
                     End If
 
