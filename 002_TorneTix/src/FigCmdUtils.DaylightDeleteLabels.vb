@@ -199,16 +199,16 @@ Partial Module FigCmdUtils
                                 End Using
                                 '
                                 If Projections = "Yes" AndAlso OprOlds.Count > 0 Then
-                                    Dim AddGrpKyr As String
+                                    Dim AddGrpKey As String
                                     Dim DcyDctDrw As DBDictionary
                                     Dim NewGroup As Group
                                     ' The group is keyed by a date-time key, and it must be in the
                                     ' dictionary and the transaction before entities can be
                                     ' appended.
-                                    AddGrpKyr = GenDateTime.DateTimeKey()
+                                    AddGrpKey = GenDateTime.DateTimeKey()
                                     DcyDctDrw = CType(SupExtDatabase.ActDbs.GroupDictionaryId.GetObject(OpenMode.ForWrite), DBDictionary)
                                     NewGroup = New Group("Added: " & Format(Now, ""), True)
-                                    DcyDctDrw.SetAt(AddGrpKyr, NewGroup)
+                                    DcyDctDrw.SetAt(AddGrpKey, NewGroup)
                                     DAtaTrans.AddNewlyCreatedDBObject(NewGroup, True)
                                     NewGroup.Append(SupExtObjectId.ToCollection(OprOlds))
                                 End If
