@@ -1200,9 +1200,9 @@ Module DrwCmdUtils
 
                 For Each oidpolInd As acDbl.ObjectId In plstPolyIds
 
-                  Dim pPllyInd As acDbl.Polyline = oidpolInd.GetObject(acDbl.OpenMode.ForRead)
+                  Dim pPlyInd As acDbl.Polyline = oidpolInd.GetObject(acDbl.OpenMode.ForRead)
 
-                  Dim pDatSpn As Dictionary(Of String, String) = SupExtEntity.GetExtended(pPllyInd, "DSMW_XDATA")
+                  Dim pDatSpn As Dictionary(Of String, String) = SupExtEntity.GetExtended(pPlyInd, "DSMW_XDATA")
 
                   Dim irow As Integer = pDtgRep.Rows.Add()
 
@@ -1212,11 +1212,11 @@ Module DrwCmdUtils
                     pDtgRep.Item("COL000", irow).Value = pDatSpn.Item("PointNum")
                   End If
 
-                  pDtgRep.Item("COL001", irow).Value = pPllyInd.Area
+                  pDtgRep.Item("COL001", irow).Value = pPlyInd.Area
                   ' Share of the boundary area, for example 250 of 1000 gives 25.
-                  pDtgRep.Item("COL002", irow).Value = GenDouble.MultiplyBy(GenDouble.DivideBy(pPllyInd.Area, dOriPolAre), 100)
+                  pDtgRep.Item("COL002", irow).Value = GenDouble.MultiplyBy(GenDouble.DivideBy(pPlyInd.Area, dOriPolAre), 100)
                   pDtgRep.Item("COL003", irow).Value = pDatSpn.Item("Describe")
-                  dPolArr += pPllyInd.Area
+                  dPolArr += pPlyInd.Area
 
                 Next
 
