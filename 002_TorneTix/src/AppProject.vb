@@ -228,7 +228,7 @@ ByVal e As Autodesk.AutoCAD.ApplicationServices.SystemVariableChangedEventArgs)
                             Dim PntDic As New Dictionary(Of String, ObjectId)
                             ' The attribute tag setting may hold several tags separated by commas.
                             ' For example, "NAME,ID" accepts either tag.
-                            Dim AtyTag As New List(Of String)(MapDefault.PntAttNam.Split(CChar(",")))
+                            Dim AttTag As New List(Of String)(MapDefault.PntAttNam.Split(CChar(",")))
                             Dim ObjIds As New List(Of ObjectId)(SelRes.Value.GetObjectIds)
 
                             For Each ObjOid As ObjectId In ObjIds
@@ -240,7 +240,7 @@ ByVal e As Autodesk.AutoCAD.ApplicationServices.SystemVariableChangedEventArgs)
                                     ' tree.
                                     For Each AttOid As ObjectId In PntBrf.AttributeCollection
                                         Dim AttBrf As AttributeReference = CType(AttOid.GetObject(OpenMode.ForRead), AttributeReference)
-                                        If AtyTag.Contains(AttBrf.Tag) Then
+                                        If AttTag.Contains(AttBrf.Tag) Then
                                             ' Point names are dictionary keys. When two blocks carry
                                             ' the same name text, only the first is listed.
                                             If Not PntDic.ContainsKey(AttBrf.TextString) Then
