@@ -329,8 +329,8 @@ Module ComDrawing
       UsePln.SetDatabaseDefaults()
       UsePln.ColorIndex = UseCol
       UsePln.LinetypeId = SupExtDatabase.LtypeAdd(SupExtDatabase.ActDbs, UseLtp)
-      For Each VtxOnj As Point2d In PntLst
-        UsePln.AddVertexAt(UsePln.NumberOfVertices, VtxOnj, 0, 0, 0)
+      For Each VtxObj As Point2d In PntLst
+        UsePln.AddVertexAt(UsePln.NumberOfVertices, VtxObj, 0, 0, 0)
       Next
       CurVpt.AppendEntity(UsePln)
       activeTransaction.AddNewlyCreatedDBObject(UsePln, True)
