@@ -290,8 +290,8 @@ Partial Public Class AppCommand
 
  <CommandMethod("AliStaCen")> Public Shared Sub AliStaCen()
   If AppLicense.SysLicValidate(2 ^ 4) = True Then
-   Dim SatCen As New AliStation
-   Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(SatCen)
+   Dim StaCen As New AliStation
+   Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(StaCen)
   End If
  End Sub
 
