@@ -89,8 +89,8 @@ Public Class FigLinkOffsets
             IsInit = True
             WrkGrd.Rows.Clear()
             FigOid = PrpEnt.ObjectId
-            Dim AcrDbs As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
-            Using FigTrn As Transaction = AcrDbs.TransactionManager.StartTransaction()
+            Dim CurDbs As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+            Using FigTrn As Transaction = CurDbs.TransactionManager.StartTransaction()
                 Dim CurFig As Curve = FigOid.GetObject(OpenMode.ForRead)
                 Dim DirAzm As Double
                 Dim DirPnt As Point3d
@@ -268,10 +268,10 @@ Public Class FigLinkOffsets
             ' Rows become "h,v" pairs joined by "|"; rows (1.5, -0.5) and (3, 1) give
             ' "1.5,-0.5|3,1", which GetLst_Click splits back apart.
             LstOfs = ""
-            For RweIdx As Integer = 0 To WrkGrd.RowCount - 2
+            For RowIdx As Integer = 0 To WrkGrd.RowCount - 2
                 LstOfs &= IIf(LstOfs.Length > 0, "|", "")
-                LstOfs &= CDbl(WrkGrd(0, RweIdx).Value).ToString(CultureInfo.InvariantCulture) & "," & _
-                          CDbl(WrkGrd(1, RweIdx).Value).ToString(CultureInfo.InvariantCulture)
+                LstOfs &= CDbl(WrkGrd(0, RowIdx).Value).ToString(CultureInfo.InvariantCulture) & "," & _
+                          CDbl(WrkGrd(1, RowIdx).Value).ToString(CultureInfo.InvariantCulture)
             Next
         End If
 
