@@ -945,11 +945,11 @@ SkipMod:
                 tLS.open_reader(SrcPth, True)
 
                 '--- Get Lidar Corners
-                Dim PntCrdFirCne As Point3d = New Point3d(tLS.header.min_x, tLS.header.min_y, tLS.header.min_z)
+                Dim PntCrdFirCrnr As Point3d = New Point3d(tLS.header.min_x, tLS.header.min_y, tLS.header.min_z)
                 ' Header extents are used, so no point has to be read to draw the footprint.
                 Dim PntCrdSecCrnr As Point3d = New Point3d(tLS.header.max_x, tLS.header.max_y, tLS.header.max_z)
                 Dim ExtFound As New Extents3d()
-                ExtFound.AddPoint(PntCrdFirCne)
+                ExtFound.AddPoint(PntCrdFirCrnr)
                 ExtFound.AddPoint(PntCrdSecCrnr)
                 Dim tPNTS As List(Of Point3d) = SupExtExtents3d.Points2D(ExtFound)
 
@@ -965,7 +965,7 @@ SkipMod:
                     ' only when both codes are known and differ; otherwise the footprint stays in
                     ' the file's own coordinates.
                     If ProjSysCod.ToUpper.Equals(SrcProjSysCod.ToUpper) = False Then
-                        PntCrdFirCne = Project.TransformPoint(SrcProjSysCod, ProjSysCod, PntCrdFirCne)
+                        PntCrdFirCrnr = Project.TransformPoint(SrcProjSysCod, ProjSysCod, PntCrdFirCrnr)
                         PntCrdSecCrnr = Project.TransformPoint(SrcProjSysCod, ProjSysCod, PntCrdSecCrnr)
 
                         'Translate from Other to Current
@@ -985,7 +985,7 @@ SkipMod:
                 ' Example: min Z 100 and max Z 130 give Elevation 130 and Thickness -30, so the
                 ' frame spans 100 to 130.
                 tPLN.Elevation = PntCrdSecCrnr.Z
-                tPLN.Thickness = -(PntCrdSecCrnr.Z - PntCrdFirCne.Z)
+                tPLN.Thickness = -(PntCrdSecCrnr.Z - PntCrdFirCrnr.Z)
                 tPLN.Closed = True
                 tBTR.AppendEntity(tPLN)
                 tTR.AddNewlyCreatedDBObject(tPLN, True)
@@ -999,12 +999,12 @@ SkipMod:
                     tMSG &= vbCrLf & "PROJ: " & SrcProjSysCod
                 ' Width, height and depth come from the corners after any transformation, so they
                 ' are in drawing units.
-                Dim strW As String = Format((PntCrdSecCrnr.X - PntCrdFirCne.X), "0.00")
-                Dim strH As String = Format((PntCrdSecCrnr.Y - PntCrdFirCne.Y), "0.00")
-                Dim strD As String = Format((PntCrdSecCrnr.Z - PntCrdFirCne.Z), "0.00")
+                Dim strW As String = Format((PntCrdSecCrnr.X - PntCrdFirCrnr.X), "0.00")
+                Dim strH As String = Format((PntCrdSecCrnr.Y - PntCrdFirCrnr.Y), "0.00")
+                Dim strD As String = Format((PntCrdSecCrnr.Z - PntCrdFirCrnr.Z), "0.00")
                 tMSG &= vbCrLf & "(" & strW & "w " & strH & "h " & strD & "d)"
-                If PntCrdSecCrnr.Z - PntCrdFirCne.Z > 0.0# Then _
-                    tMSG &= vbCrLf & Format(PntCrdFirCne.Z, "0.00") & " to " & Format(PntCrdSecCrnr.Z, "0.00")
+                If PntCrdSecCrnr.Z - PntCrdFirCrnr.Z > 0.0# Then _
+                    tMSG &= vbCrLf & Format(PntCrdFirCrnr.Z, "0.00") & " to " & Format(PntCrdSecCrnr.Z, "0.00")
 
                 If PntCnt > 0 Then
                     tMSG &= vbCrLf & Format(PntCnt, "0") & " Total Points"
@@ -1064,9 +1064,9 @@ SkipMod:
                 tMTX.Attachment = AttachmentPoint.MiddleCenter
                 ' The label is centred on the midpoint of the two corners, including the vertical
                 ' midpoint.
-                tMTX.Location = New Point3d(PntCrdFirCne.X + ((PntCrdSecCrnr.X - PntCrdFirCne.X) * 0.5), _
-                                            PntCrdFirCne.Y + ((PntCrdSecCrnr.Y - PntCrdFirCne.Y) * 0.5), _
-                                            PntCrdFirCne.Z + ((PntCrdSecCrnr.Z - PntCrdFirCne.Z) * 0.5))
+                tMTX.Location = New Point3d(PntCrdFirCrnr.X + ((PntCrdSecCrnr.X - PntCrdFirCrnr.X) * 0.5), _
+                                            PntCrdFirCrnr.Y + ((PntCrdSecCrnr.Y - PntCrdFirCrnr.Y) * 0.5), _
+                                            PntCrdFirCrnr.Z + ((PntCrdSecCrnr.Z - PntCrdFirCrnr.Z) * 0.5))
                 ' "\P" is the MText paragraph break, so each header line becomes its own line in
                 ' the label.
                 tMTX.Contents = tMSG.Replace(vbCrLf, "\P")
@@ -1074,7 +1074,7 @@ SkipMod:
                 tTR.AddNewlyCreatedDBObject(tMTX, True)
 
                 '--- Scale Larger
-                Dim ActScl As Double = (PntCrdSecCrnr.X - PntCrdFirCne.X) / tMTX.ActualWidth * 0.75
+                Dim ActScl As Double = (PntCrdSecCrnr.X - PntCrdFirCrnr.X) / tMTX.ActualWidth * 0.75
                 tMTX.TransformBy(Matrix3d.Scaling(ActScl, tMTX.Location))
                 ' The smallest resulting text height among all tiles is kept. Setting every label
                 ' to it never makes a label larger than its own scaling made it.
