@@ -53,7 +53,7 @@ Module ParCmdUtils
 
         Dim dtcSta As DateTime = Now
 
-        Dim ewnLis As New List(Of ObjectId)
+        Dim newLis As New List(Of ObjectId)
         Dim rmvLis As New List(Of ObjectId)
         Dim selIds As New List(Of ObjectId)(selResult.Value.GetObjectIds)
         Dim actDbs As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
@@ -73,7 +73,7 @@ Module ParCmdUtils
                     ' a hatch with several boundaries are erased instead.
                     If objLis.Count = 1 Then
                         'An invalid boundary is possible!
-                        ewnLis.Add(objLis(0))
+                        newLis.Add(objLis(0))
                     Else
                         'Deletes are only needed for multiple boundaries!
                         Call SupExtDatabase.ObjectErase(actDbs, objLis)
@@ -88,7 +88,7 @@ Module ParCmdUtils
         End Try
 
         'Add new simple loop objects to selected set!
-        For Each objId As ObjectId In ewnLis
+        For Each objId As ObjectId In newLis
             ' The kept hatch loops are appended so the conversion loop below sees them as
             ' polylines.
             selIds.Add(objId)
