@@ -311,7 +311,7 @@ Public Class PlcVolumes
             Next
 
             Dim IntIdx As Integer = 0
-            Dim DblPrv As Double = 0, PvhPrv As Double = 0, VolLst As Double = 0, VolCum As Double = 0
+            Dim DblPrv As Double = 0, PlvPrv As Double = 0, VolLst As Double = 0, VolCum As Double = 0
             ' The signed sums are made positive here, so a level whose subtracted areas outweigh
             ' the added ones still reports a positive area.
             Dim DicAbs As New Dictionary(Of Double, Double)
@@ -328,18 +328,18 @@ Public Class PlcVolumes
                 ' The lowest elevation has no layer below it, so its thickness, average area and
                 ' volumes stay zero, and its depth is zero.
                 If IntIdx > 0 Then
-                    RecCur.CmpThk = KvpCur.Key - PvhPrv
+                    RecCur.CmpThk = KvpCur.Key - PlvPrv
                     RecCur.AvgAre = (DblPrv + KvpCur.Value) / 2
                     ' Average end area times thickness: areas 100 at elevation 10.0 and 80 at 11.0
                     ' give (100 + 80) / 2 * 1.0 = 90.
-                    VolLst = (KvpCur.Value + DblPrv) / 2 * (KvpCur.Key - PvhPrv)
+                    VolLst = (KvpCur.Value + DblPrv) / 2 * (KvpCur.Key - PlvPrv)
                     RecCur.RecVol = VolLst
                     RecCur.TotVol = VolCum + VolLst
                 End If
                 RecDic.Add(KvpCur.Key, RecCur)
                 VolCum = VolCum + VolLst
                 DblPrv = KvpCur.Value
-                PvhPrv = KvpCur.Key
+                PlvPrv = KvpCur.Key
                 IntIdx = IntIdx + 1
             Next
         End If
