@@ -18,7 +18,7 @@ Public Class PntAddRadial
 
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
 
-        Dim BecDeg As Double
+        Dim BegDeg As Double
         Dim CurDeg As Decimal
         Dim EndDeg As Double
         Dim IncDeg As Double
@@ -26,7 +26,7 @@ Public Class PntAddRadial
         Dim HorDis As Double
 
         Dim TrnElv As Double
-        Dim BecElv As Double
+        Dim BegElv As Double
         Dim EndElv As Double
         Dim IncElv As Double
 
@@ -44,12 +44,12 @@ Public Class PntAddRadial
 
                     HorDis = GenStrings.ToDouble(Me.HorDis.Text)
 
-                    BecDeg = GenStrings.ToDouble(Me.BegAzi.Text)
+                    BegDeg = GenStrings.ToDouble(Me.BegAzi.Text)
                     EndDeg = GenStrings.ToDouble(Me.EndAzi.Text)
                     ' When the end azimuth is below the begin, 360 is added so the sweep runs
                     ' clockwise through north. For example, 350 to 10 becomes 350 to 370, giving a
                     ' 20 degree sweep.
-                    If EndDeg < BecDeg Then EndDeg += 360.0
+                    If EndDeg < BegDeg Then EndDeg += 360.0
                     IncDeg = GenStrings.ToDouble(Me.IncAng.Text)
                     If IncDeg = 0.0 Then
                         MsgBox("No Angle Increment Specified", MsgBoxStyle.Exclamation, Me.Text)
@@ -64,16 +64,16 @@ Public Class PntAddRadial
                         ' The elevation change per angle step. For example, 0 to 90 by 10 is 9
                         ' steps, so 100 to 109 gives 1.0 per point, and the tenth point lands on
                         ' 109.
-                        IncElv = (EndElv - TrnElv) / ((EndDeg - BecDeg) / IncDeg)
+                        IncElv = (EndElv - TrnElv) / ((EndDeg - BegDeg) / IncDeg)
 
-                        BecElv = TrnElv
+                        BegElv = TrnElv
 
                     End If
 
                     PntBeg = New List(Of SurveyPoint)
 
                     ' The end azimuth is included only when the steps reach it exactly.
-                    For CurDeg = CDec(BecDeg) To CDec(EndDeg) Step CDec(IncDeg)
+                    For CurDeg = CDec(BegDeg) To CDec(EndDeg) Step CDec(IncDeg)
 
                         NewPnt = New SurveyPoint
 
@@ -83,8 +83,8 @@ Public Class PntAddRadial
                         If Me.OptTrn.Checked Then
                             ' The value is assigned before stepping, so the first point gets
                             ' TrnBeg exactly.
-                            NewPnt.Elevation = BecElv
-                            BecElv += IncElv
+                            NewPnt.Elevation = BegElv
+                            BegElv += IncElv
                         Else
                             ' An empty entry leaves the point's elevation unset. A number is used
                             ' as a fixed elevation. Any other text is taken as a surface name from
