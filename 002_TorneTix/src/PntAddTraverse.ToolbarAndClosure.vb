@@ -465,7 +465,7 @@ Partial Public Class PntAddTraverse
                 Dim DrwFlg As Boolean = True
 
                 'Check what kind of shot this is
-                Dim LinWeg As String = "0"
+                Dim LayNam As String = "0"
                 Dim ShtCod As String = WrkGrd.Item("ShtCod", I).FormattedValue
                 Dim OccPnt As String = WrkGrd.Item("OccPnt", I).FormattedValue
                 Dim StoPnt As String = WrkGrd.Item("StoPnt", I).FormattedValue
@@ -476,13 +476,13 @@ Partial Public Class PntAddTraverse
                         If Not PltTrl.Checked Then
                             DrwFlg = False
                         Else
-                            LinWeg = PltTl1.Text
+                            LayNam = PltTl1.Text
                         End If
                     Case "SS"
                         If Not PltSsl.Checked Then
                             DrwFlg = False
                         Else
-                            LinWeg = PltSl1.Text
+                            LayNam = PltSl1.Text
                         End If
                 End Select
 
@@ -501,7 +501,7 @@ Partial Public Class PntAddTraverse
                     Using NewLin As New Polyline3d(Poly3dType.SimplePoly, PntCol, False)
                         'Set properties
                         NewLin.SetDatabaseDefaults()
-                        NewLin.LayerId = LayerAdd(ActDbs, LinWeg, -1)
+                        NewLin.LayerId = LayerAdd(ActDbs, LayNam, -1)
 
                         'Add feature
                         AcBlkTblRcd.AppendEntity(NewLin)
