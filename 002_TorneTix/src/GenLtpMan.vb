@@ -39,7 +39,7 @@ Public Class GenLtpMan
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
 
-        Dim ErtMsg As String = String.Empty
+        Dim ErrMsg As String = String.Empty
         ' Text styles and linetypes are added in the same transaction, so a symbol style and the
         ' linetypes that use it are committed together.
         Using AcTrans As Transaction = ActDbs.TransactionManager.StartTransaction
@@ -178,7 +178,7 @@ Public Class GenLtpMan
                 Else
                     ' Nothing is added in this case. The transaction still commits, and the dialog
                     ' stays open.
-                    ErtMsg = "No Linetypes Checked"
+                    ErrMsg = "No Linetypes Checked"
                 End If
 
             Else                                'USING TEXT
@@ -214,10 +214,10 @@ Public Class GenLtpMan
                         ActLtpTbl.Add(NewLnTyp)
                         AcTrans.AddNewlyCreatedDBObject(NewLnTyp, True)
                     Else
-                        ErtMsg = "Text Linetype Exists"
+                        ErrMsg = "Text Linetype Exists"
                     End If
                 Else
-                    ErtMsg = "No Text Specified"
+                    ErrMsg = "No Text Specified"
                 End If
 
             End If
@@ -228,8 +228,8 @@ Public Class GenLtpMan
         End Using
 
         ' A set message keeps the dialog open. Only a run with no message closes it.
-        If GenStrings.IsValid(ErtMsg) = True Then
-            MsgBox(ErtMsg, MsgBoxStyle.Exclamation, Me.Text)
+        If GenStrings.IsValid(ErrMsg) = True Then
+            MsgBox(ErrMsg, MsgBoxStyle.Exclamation, Me.Text)
         Else
             Me.Close()
         End If
