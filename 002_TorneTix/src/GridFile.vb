@@ -1077,16 +1077,16 @@ Public Class GridFile
                 _ValSur = True
             Case ".MSG" 'MapWorks Surface Grid
                 If FileLen(FilNam) > 200 Then
-                    Dim RefNsn As Integer = FreeFile(), MsgHdr As GridSupport.GridHeader
-                    FileOpen(RefNsn, FilNam, OpenMode.Binary)
-                    FileGet(RefNsn, MsgHdr)
+                    Dim MsgNum As Integer = FreeFile(), MsgHdr As GridSupport.GridHeader
+                    FileOpen(MsgNum, FilNam, OpenMode.Binary)
+                    FileGet(MsgNum, MsgHdr)
                     _CelHgt = MsgHdr.CelHgt : _CelWid = MsgHdr.CelWid : _CreNam = MsgHdr.CreNam : _DatTim = MsgHdr.DatTim : _DesStr = MsgHdr.DesStr
                     _MaxEas = MsgHdr.EasMax : _MinEas = MsgHdr.EasMin : _MaxElv = MsgHdr.ElvMax : _MinElv = MsgHdr.ElvMin : _MaxNor = MsgHdr.NorMax : _MinNor = MsgHdr.NorMin
                     _NulVal = MsgHdr.NulVal : _NumCol = MsgHdr.NumCol : _NumRow = MsgHdr.NumRow : _PrjCod = MsgHdr.PrjCod : _RotAng = MsgHdr.Rotate
                     If Not HdrOnl AndAlso MsgHdr.HdrStr = "MapWorks Surface Grid" Then
-                        ReDim _ElvDat(_NumRow - 1, _NumCol - 1) : FileGet(RefNsn, _ElvDat)
+                        ReDim _ElvDat(_NumRow - 1, _NumCol - 1) : FileGet(MsgNum, _ElvDat)
                     End If
-                    FileClose(RefNsn)
+                    FileClose(MsgNum)
                     _ValSur = True
                 End If
             Case ".SDAT"
