@@ -630,11 +630,11 @@ Partial Public Class GridSurface
         ' Draw Bounds
         If MapDefault.SurDrwBnd = True Then
             ' The corner ticks count as one item however many lines are drawn.
-            Dim BnuLay As ObjectId = SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs(), _CurNam & "_BOUNDS", 1)
+            Dim BndLay As ObjectId = SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs(), _CurNam & "_BOUNDS", 1)
             For Each PrvSeg As Segment In SupExtExtents3d.CornerTics(_ExtBox)
                 Dim PrvLin As Line = DirectCast(SupExtBlockRec.AddLine( _
                        Btr, PrvSeg.BegPnt, PrvSeg.EndPnt).GetObject(OpenMode.ForWrite), Line)
-                PrvLin.LayerId = BnuLay
+                PrvLin.LayerId = BndLay
             Next PrvSeg
             ItmCnt += 1
         End If
