@@ -483,9 +483,9 @@ Public Module GenFigures
                 ' As in SetData, fit points are changed only when their count equals the list's.
                 If PrcSpl.NumFitPoints = ElvLst.Count Then
                     For VtxItr As Integer = 0 To PrcSpl.NumFitPoints - 1
-                        Dim PnuVal As Point3d = PrcSpl.GetFitPointAt(VtxItr)
-                        SupExtPoint3d.SetElevAbsolute(PnuVal, ElvLst(VtxItr))
-                        PrcSpl.SetFitPointAt(VtxItr, PnuVal)
+                        Dim PntVal As Point3d = PrcSpl.GetFitPointAt(VtxItr)
+                        SupExtPoint3d.SetElevAbsolute(PntVal, ElvLst(VtxItr))
+                        PrcSpl.SetFitPointAt(VtxItr, PntVal)
                     Next
                 End If
 
