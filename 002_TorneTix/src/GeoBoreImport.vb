@@ -752,11 +752,11 @@ Public Class GeoBoreImport
 
                             'Get the thickness value
                             Dim StrRow As DataRow = StrAry(g)
-                            Dim dBtm As Double = StrRow("GEOL_TOP"), dTop As Double = StrRow("GEOL_BASE")
+                            Dim dTop As Double = StrRow("GEOL_TOP"), dBtm As Double = StrRow("GEOL_BASE")
                             ' Abs makes the thickness independent of which field holds the top,
                             ' e.g. 1.5 and 4.0 give 2.5. A non-numeric GEOL_TOP or GEOL_BASE
                             ' throws on the conversion above.
-                            Dim dThk As Double = Math.Abs(dBtm - dTop)
+                            Dim dThk As Double = Math.Abs(dTop - dBtm)
 
                             'Add the row to the input table
                             Dim NewRow As DataRow = TmpTbl.NewRow
@@ -986,16 +986,16 @@ Public Class GeoBoreImport
                                         Dim dRef As DataRow = TmpRpt(u)
                                         ' The Depth field holds the unit top and the Bottom field
                                         ' its base.
-                                        Dim ValBtm As String = IIf(Not IsDBNull(dRef(GinDep.Text)), dRef(GinDep.Text), "")
-                                        Dim ValTop As String = IIf(Not IsDBNull(dRef(GinBot.Text)), dRef(GinBot.Text), "")
+                                        Dim ValTop As String = IIf(Not IsDBNull(dRef(GinDep.Text)), dRef(GinDep.Text), "")
+                                        Dim ValBtm As String = IIf(Not IsDBNull(dRef(GinBot.Text)), dRef(GinBot.Text), "")
                                         dDif = 0.0
                                         ' A row missing either value is skipped and does not
                                         ' advance the running depth.
-                                        If ValBtm.Length > 0 AndAlso ValTop.Length > 0 Then
+                                        If ValTop.Length > 0 AndAlso ValBtm.Length > 0 Then
                                             ' Thickness is bottom minus top, e.g. 2.0 and 3.5 give
                                             ' 1.5. Both strings are converted to numbers
                                             ' implicitly.
-                                            dDif = ValTop - ValBtm
+                                            dDif = ValBtm - ValTop
 
                                             'Get the strata
                                             Dim CodOut As String = dRef(GinCod.Text).ToString
