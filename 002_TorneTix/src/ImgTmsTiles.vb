@@ -518,7 +518,7 @@ Partial Public Class ImgTmsTiles
                                     Case = "TLS1.2"
                                         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
                                     Case = "TLS1.3"
-                                        ServicePointManager.SecurityProtocol = 12288
+                                        ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls13
                                 End Select
 
                                 Dim armywebrequest = CType(WebRequest.Create(mySvr), HttpWebRequest)
