@@ -2076,9 +2076,9 @@ End Function
                     For Each AppOid As ObjectId In AppIds
                         Dim AppEnt As Entity = CType(Trans.GetObject(AppOid, OpenMode.ForRead), Entity)
                         If TypeOf AppEnt Is BlockReference Then
-                            Dim BlkTet As BlockReference = CType(AppEnt, BlockReference)
-                            If BlkTet.AttributeCollection.Count > 0 Then
-                                Dim AttCol As AttributeCollection = BlkTet.AttributeCollection
+                            Dim BlkRef As BlockReference = CType(AppEnt, BlockReference)
+                            If BlkRef.AttributeCollection.Count > 0 Then
+                                Dim AttCol As AttributeCollection = BlkRef.AttributeCollection
                                 ' LOOP THROUGH ATTRIBUTES SAVING MATCHED VALUES...
                                 For Each AttOid As ObjectId In AttCol
                                     Dim AttRef As AttributeReference = CType(AttOid.GetObject(OpenMode.ForRead), AttributeReference)
