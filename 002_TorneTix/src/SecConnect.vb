@@ -128,8 +128,8 @@ Public Class SecConnect
                 Next
                 ' Claimed points are removed so no point appears in two sections. Because OffLst
                 ' is sorted, lower stations claim points first.
-                For Each Vas As SurveyPoint In SvpSet
-                  SvyPts.Remove(Vas)
+                For Each Svp As SurveyPoint In SvpSet
+                  SvyPts.Remove(Svp)
                 Next
 
                 ' A line needs at least two vertices. The sorted keys order the vertices from the
