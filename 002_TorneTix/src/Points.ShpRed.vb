@@ -88,13 +88,13 @@ Public Class PntShapeRead
         ActEdt.ShowHelp(ObjKey)
     End Sub
     Private Sub ShpSel_Click(sender As System.Object, e As System.EventArgs) Handles ShpSel.Click
-        Using Dtog As New OpenFileDialog
-            Dtog.Filter = "ESRI Files (*.shp)|*.shp"
-            Dtog.Title = "Select Shape File"
-            If Dtog.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Dim ShpNam As String = System.IO.Path.GetFileNameWithoutExtension(Dtog.FileName)
+        Using ShpDlg As New OpenFileDialog
+            ShpDlg.Filter = "ESRI Files (*.shp)|*.shp"
+            ShpDlg.Title = "Select Shape File"
+            If ShpDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim ShpNam As String = System.IO.Path.GetFileNameWithoutExtension(ShpDlg.FileName)
                 ClsNam.Text = ShpNam
-                ShpFil.Text = Dtog.FileName
+                ShpFil.Text = ShpDlg.FileName
                 ' The attribute table must sit beside the .shp file with the same base name.
                 DbfFil = System.IO.Path.ChangeExtension(ShpFil.Text, ".dbf")
                 If System.IO.File.Exists(DbfFil) Then
