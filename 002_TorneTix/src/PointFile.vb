@@ -798,10 +798,10 @@ Public Class PointFile
                             Dim PntChi As Single = LupRdr.ReadSingle()
                             Dim PntAzm As Single = LupRdr.ReadSingle()
                             Dim PntPit As Single = LupRdr.ReadSingle()
-                            Dim DscAnt As Int16 = LupRdr.ReadInt16()
+                            Dim DesLen As Int16 = LupRdr.ReadInt16()
                             ' The description length is stored just before the description, so
                             ' records vary in size and must be read in order.
-                            Dim PntDes As String = New String(LupRdr.ReadChars(DscAnt))
+                            Dim PntDes As String = New String(LupRdr.ReadChars(DesLen))
                             Dim LupPnt As New SurveyPoint
                             With LupPnt
                                 .Point = PntNam
