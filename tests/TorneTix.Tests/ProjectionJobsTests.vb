@@ -139,7 +139,22 @@ Friend NotInheritable Class PrjKit
         If OwnFld Is Nothing OrElse Not TypeOf OwnFld.GetValue(f) Is FileDialog Then Return False
         Dim Dlg As Object = OwnFld.GetValue(f)
         CType(GetType(FileDialog).GetField("fileNameComboBox", Flg).GetValue(Dlg), ComboBox).Text = fileName
-        CType(GetType(FileDialog).GetField("openSaveButton", Flg).GetValue(Dlg), Button).PerformClick()
+        ' Mono's dialog draws image thumbnails on a thread that holds a lock while it waits for this
+        ' thread, and closing takes that lock: the thread is stopped, and this thread pumps its
+        ' messages until it holds the lock itself (closing takes it again) so that closing can't
+        ' deadlock.
+        Dim View As Object = GetType(FileDialog).GetField("mwfFileView", Flg).GetValue(Dlg)
+        Dim Thumbs As Object = View.GetType().GetField("thumbCreator", Flg).GetValue(View)
+        Dim Lock As Object = If(Thumbs Is Nothing, New Object, Thumbs.GetType().GetField("lockobject", Flg).GetValue(Thumbs))
+        If Thumbs IsNot Nothing Then Thumbs.GetType().GetField("stopped", Flg).SetValue(Thumbs, True)
+        While Not Threading.Monitor.TryEnter(Lock, 10)
+            System.Windows.Forms.Application.DoEvents()
+        End While
+        Try
+            CType(GetType(FileDialog).GetField("openSaveButton", Flg).GetValue(Dlg), Button).PerformClick()
+        Finally
+            Threading.Monitor.Exit(Lock)
+        End Try
         Return True
     End Function
 
