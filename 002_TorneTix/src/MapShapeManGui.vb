@@ -396,7 +396,6 @@ Partial Public Class MapShapeMan
         Dim GrpCod As String = "(" & GrpVal & ")"
         ' Every occurrence of the bracketed code is removed and the result is trimmed, so
         ' "LineSymbol (11)" becomes "LineSymbol".
-        Dim StrRul As String = ChkStr.Replace(GrpCod,"").Trim
         Return ChkStr.Replace(GrpCod,"").Trim
     End Function
 
