@@ -99,23 +99,24 @@ Partial Public Class PrjGnisQuery
         '--------------------------------------------------------------------------------------
         StrBld = New Text.StringBuilder(100)
         ' Every parameter is always sent, left empty when its control is blank, and filled values
-        ' are wrapped in single quotes. Feature "Bear" and state "Utah" alone give
+        ' are wrapped in single quotes, with a quote inside doubled (county O'Brien as 'O''Brien')
+        ' and the text URL-encoded. Feature "Bear" and state "Utah" alone give
         ' x?fname='Bear'&state='Utah'&cnty=&cell=&ftype=
         StrBld.Append(SrvUrl & "x?")
         StrBld.Append("fname=")
-        If FeaNam.Text.Length > 0 Then StrBld.Append("'" & FeaNam.Text & "'")
+        If FeaNam.Text.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(FeaNam.Text.Replace("'", "''")) & "'")
         StrBld.Append("&state=")
-        If StaNam.Text.Length > 0 Then StrBld.Append("'" & StaNam.Text & "'")
+        If StaNam.Text.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(StaNam.Text.Replace("'", "''")) & "'")
         StrBld.Append("&cnty=")
-        If CtyNam.Text.Length > 0 Then StrBld.Append("'" & CtyNam.Text & "'")
+        If CtyNam.Text.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(CtyNam.Text.Replace("'", "''")) & "'")
         StrBld.Append("&cell=")
-        If CelNam.Text.Length > 0 Then StrBld.Append("'" & CelNam.Text & "'")
+        If CelNam.Text.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(CelNam.Text.Replace("'", "''")) & "'")
         StrBld.Append("&ftype=")
         If FeaCls.SelectedItems.Count > 0 Then
             ' Selected classes come back in list order, not click order, joined by commas into one
             ' quoted value.
             StrTyp = ListBoxSelected(FeaCls)
-            If StrTyp.Length > 0 Then StrBld.Append("'" & ListBoxSelected(FeaCls) & "'")
+            If StrTyp.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(ListBoxSelected(FeaCls)) & "'")
         End If
         ' Holds the response body, not a URL. It stays empty when the request fails, which skips
         ' parsing and leaves the previous rows in the grid.
@@ -411,7 +412,7 @@ Partial Public Class PrjGnisQuery
     End Function
     ''' <summary>
     ''' Keys are the state names shown in StaNam and sent as the state parameter. Values are that
-    ''' state's counties, sent verbatim as cnty, so their spelling must match the service.
+    ''' state's counties, sent as cnty, so their spelling must match the service.
     ''' </summary>
     Private CtyDic As New Dictionary(Of String, List(Of String))
     ''' <summary>

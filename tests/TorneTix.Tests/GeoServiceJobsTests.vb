@@ -90,6 +90,22 @@ Public Class GeoServiceJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGnsQueSendsANameWithAnAmpersandWhole()
+        Dim Nam As String = ""
+        Served("PrjGnsQue", "SrvUrl", "http://geonames.usgs.gov/pls/gnis/",
+            Sub()
+                Using Frm As New PrjGnisQuery
+                    Frm.Show()
+                    Find(Of TextBox)(Frm, "FeaNam").Text = "Lewis & Clark"
+                    Find(Of ComboBox)(Frm, "StaNam").Text = "Utah"
+                    Find(Of Button)(Frm, "Process").PerformClick()
+                    Nam = CStr(Find(Of DataGridView)(Frm, "ResGrd").Rows(0).Cells(5).Value)
+                End Using
+            End Sub)
+        Assert.Equal("Lewis & Clark Summit", Nam)
+    End Sub
+
+    <Fact>
     Public Sub PrjOsmImpDrawsTheWaysOfThePickedWindow()
         PrjKit.KeepSettings("PrjOsmImp", {"LicAcc"}, {"False"},
             Sub()
