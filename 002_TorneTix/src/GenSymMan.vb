@@ -148,7 +148,7 @@ Public Class GenSymMan
                         MsgBoxStyle.OkCancel, "MapWorks Symbols")
         If AnsVal <> MsgBoxResult.Ok Then Exit Sub
 
-        SymUrl = "http://symbols.example/patches/symbols.zip"
+        SymUrl = "https://symbols.example/patches/symbols.zip"
         SymZip = Path.GetTempPath & "symbols.zip"
         File.Delete(SymZip)
 
