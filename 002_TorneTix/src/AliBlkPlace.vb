@@ -414,7 +414,8 @@ Public Class AliBlkPlace
     '***************************************************************************************************************************************
     Private Sub SelBlk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelBlk.Click
         '*** Add Data ***
-        If WrkGrd.CurrentCell Is Nothing Then WrkGrd.Rows.Add()
+        ' With no current cell a row is added, with the defaults a new row gets, and made current.
+        If WrkGrd.CurrentCell Is Nothing Then WrkGrd.CurrentCell = WrkGrd.Item(0, WrkGrd.Rows.Add("", "", "", "1.0", "0.0", "", ""))
         ' The block name always goes into the first column of the current row.
         WrkGrd.Item(0, WrkGrd.CurrentCell.RowIndex).Value = BlkLst.Text
         WrkGrd.EndEdit()

@@ -367,6 +367,30 @@ Public Class AlignmentJobsTests
     End Sub
 
     <Fact>
+    Public Sub AliBlkPlcInsertBlockNameAfterLoadingAFileAddsARowToPlace()
+        EastLine()
+        CivTrans(Function()
+                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
+                     Tbl.Add(Def)
+                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                     Return 0
+                 End Function)
+        Dim Fil As String = Path.Combine(CivFolder(), "trees.cbp")
+        File.WriteAllText(Fil, "AlreMex CBP 1.0" & vbCrLf & "1" & vbCrLf & "Block¦Station¦Offset¦Scale¦Rotation¦Layer¦Attributes" & vbCrLf & "TREE¦1050¦5¦1.0¦0.0¦TREES¦" & vbCrLf, System.Text.Encoding.Default)
+        CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AliBlkPlace),
+                   Sub(f)
+                       If CivAnswerFile(f, Fil) Then Return
+                       CivItem(f, "DatLod").PerformClick()
+                       CivItem(f, "SelBlk").PerformClick()
+                       Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                       Grd(1, 1).Value = "1100" : Grd(2, 1).Value = "3"
+                       Find(Of Button)(f, "Accept").PerformClick()
+                   End Sub)
+        Assert.Equal({"(50,-5,0) 1", "(100,-3,0) 1"}, CivEntities().OfType(Of BlockReference)().Select(Function(b) b.Position.ToString() & " " & b.ScaleFactors.X))
+    End Sub
+
+    <Fact>
     Public Sub AliPntAddPlacesPointsAtStationsAlongAnOffset()
         PointDrawing.NewWithPoints()
         CivAlign("CL", 1000, 0, 0, 200, 0)
