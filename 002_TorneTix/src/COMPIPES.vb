@@ -202,7 +202,7 @@ Friend Module ComPipes
         ExtDat.Add("TYPNAM", PipDat.TypNam)
         SupExtEntity.SetExtended(PipoMl, ExtDat, "DSMW_XDATA")
         'Adds pipe to the network group
-        Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForRead)
+        Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForWrite)
         NetGrp.Append(PipoMl.ObjectId)
         'Returns the pipe object id
         Return PipoMl.ObjectId
