@@ -381,7 +381,7 @@ Friend Module ComPipes
         SupExtEntity.SetExtended(StrBlkRef, ExtDat, "DSMW_XDATA")
 
         'Add structure to the network group
-        Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForRead)
+        Dim NetGrp As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForWrite)
         NetGrp.Append(StrBlkRef.ObjectId)
         Return StrBlkRef.ObjectId
     End Function
