@@ -238,10 +238,10 @@ Module ComSections
                     If CenNam.ToUpper = TypVal.Value.ToString.ToUpper Then
                         'check if sample belongs to selected Series
                         If SerNam.ToUpper = CType(XtdInf(3), TypedValue).Value.ToString.ToUpper Then
-                            ' Index 4 holds the station as text. Removing the plus sign turns
-                            ' "1+025.50" into 1025.5.
-                            Dim CurSta As String = CType(XtdInf(4), TypedValue).Value.ToString
-                            Dim SngSta As Double = GenStrings.ToDouble(CurSta.Replace("+", ""))
+                            ' The station is the one stored as text at index 4, where one is
+                            ' stored ("1+025.50" gives 1025.5); SetSectionInfo stores none, so it
+                            ' is then measured where the section crosses the alignment.
+                            Dim SngSta As Double = GetSectionInfo(CurEnt, True).StaVal
                             GenDouble.CheckAdd(RtnLst, SngSta)
                         End If
                     End If

@@ -324,6 +324,19 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecSmpSurSectionsGiveTheStationsOfTheirSeries()
+        SdPlaneTin("Ground")
+        Dim Ali As String = Samples(10, 30)
+        PtDialog(New SecSampleSurface,
+                 Sub(f)
+                     Find(Of NumericUpDown)(f, "SmpDis").Value = 10
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        Dim Sta As List(Of Double) = CivTrans(Function() CivJob("ComSections", "GetSeriesStations", Ali, "CL-Ground"))
+        Assert.Equal({1010.0, 1030.0}, Sta.Select(Function(s) Math.Round(s, 3)))
+    End Sub
+
+    <Fact>
     Public Sub SecSmpSurDeletePreviousReplacesTheSectionsOfTheEarlierRun()
         SdPlaneTin("Ground")
         Samples(10)
