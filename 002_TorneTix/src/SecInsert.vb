@@ -19,6 +19,8 @@ Public Class SecInsert
     ' MaxY is an absolute Y, not a height. For example, Begin Y 100 and Max Dist 500 wrap a column
     ' once a section's top passes 600.
     Dim MaxY As Double = InsY + ToDouble(MaxDis.Text)
+    ' Widest section of the current column, so the next column clears all of it.
+    Dim ColWid As Double = 0.0
 
     'Begin coordinates if not picked
     If InsY = 0.0 And InsX = 0.0 Then
@@ -71,10 +73,12 @@ Public Class SecInsert
           End Using
 
           'Next insertion point based on method
+          ColWid = Math.Max(ColWid, SecExt.Width)
           If DrwMth.SelectedIndex = 0 AndAlso SecPnt.Y + SecExt.Height > MaxY Then
-            ' The new column is offset by this section's width plus the gap. For example, width 80
-            ' and gap 10 move X by 90.
-            InsX += SecExt.Width + ToDouble(GapDis.Text)
+            ' The new column is offset by the widest section of this column plus the gap. For
+            ' example, widths 80 and 50 with gap 10 move X by 90.
+            InsX += ColWid + ToDouble(GapDis.Text)
+            ColWid = 0.0
             ' Each new column starts again at the Begin Y value in the text box.
             InsY = ToDouble(InsVer.Text)
           Else

@@ -395,6 +395,27 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecInsMulSheetArrayStartsTheNextColumnPastItsWidestView()
+        NewDrawing()
+        CivAlign("CL", 1000, 0, 20, 200, 20)
+        Views("CL 11+00.00", "CL 11+50.00")
+        ' The first view is 80 wide, the others 50.
+        CivTrans(Function()
+                     CivJob("ComDrawing", "DrawInit", "CL 10+50.00", 1.0)
+                     CivJob("ComDrawing", "DrawView", "CL 10+50.00", New List(Of Point2d) From {New Point2d(-50, 101), New Point2d(0, 99), New Point2d(30, 102)}, 7L, ObjectId.Null, "Continuous")
+                     Return 0
+                 End Function)
+        PtDialog(New SecInsert,
+                 Sub(f)
+                     Find(Of ComboBox)(f, "DrwMth").SelectedIndex = 0
+                     Fill(f, "InsHor=100", "InsVer=200", "GapDis=10", "MaxDis=5")
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        Assert.Equal({"100,200", "100,213", "190,200"},
+                     CivEntities().OfType(Of BlockReference)().Select(Function(r) r.Position.X & "," & r.Position.Y))
+    End Sub
+
+    <Fact>
     Public Sub SecQuiRevDrawsTheChosenViewOfTheAlignment()
         NewDrawing()
         CivAlign("CL", 1000, 0, 20, 200, 20)
