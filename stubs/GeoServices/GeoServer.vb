@@ -78,9 +78,9 @@ Public Module GeoServer
         Return Osm
     End Function
 
-    ''' <summary>GNIS places: one feature per class asked for (Summit and Lake when none), named after the query.</summary>
+    ''' <summary>GNIS places: one feature per class asked for (Summit and Lake when none), named after the query (a value quoted, with a quote inside doubled).</summary>
     Private Function Places(query As String) As XElement
-        Dim Val As Func(Of String, String) = Function(k) Arg(query, k).Trim("'"c)
+        Dim Val As Func(Of String, String) = Function(k) Arg(query, k).Trim("'"c).Replace("''", "'")
         Dim Cls As String() = If(Val("ftype") = "", "Summit,Lake", Val("ftype")).Split(","c)
         Dim Res As XElement = <USGS></USGS>
         For Idx As Integer = 0 To Cls.Length - 1
