@@ -214,9 +214,11 @@ Public Class TinFile
                             TmpTri.Id2 = DotNetSupp.GenConvert.EndianInt32(.ReadInt32) - 1
                             TmpTri.Id3 = DotNetSupp.GenConvert.EndianInt32(.ReadInt32) - 1
                             If ErrPnt.Contains(TmpTri.Id1) = False AndAlso ErrPnt.Contains(TmpTri.Id2) = False AndAlso ErrPnt.Contains(TmpTri.Id3) = False Then
-                                TmpTri.Id1 = TmpTri.Id1 - LvlOff
-                                TmpTri.Id2 = TmpTri.Id2 - LvlOff
-                                TmpTri.Id3 = TmpTri.Id3 - LvlOff
+                                'Each index drops by the skipped nodes before it (LvlOff when only the leading ones are),
+                                'the complement BinarySearch returns for an index not in the list
+                                TmpTri.Id1 = TmpTri.Id1 - (Not ErrPnt.BinarySearch(TmpTri.Id1))
+                                TmpTri.Id2 = TmpTri.Id2 - (Not ErrPnt.BinarySearch(TmpTri.Id2))
+                                TmpTri.Id3 = TmpTri.Id3 - (Not ErrPnt.BinarySearch(TmpTri.Id3))
                                 DotNetSupp.GenSystem.SwapWith(TmpTri.Id1, TmpTri.Id3)
                                 _TriLst.Add(TmpTri)
                             End If

@@ -694,6 +694,51 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurFilCvt_ConvertsArcInfoTinWhoseNodeLiesOutsideElevationRange()
+        NewDrawing()
+        Dim Dir As String = SdScratch()
+        ' The plane's nodes as ArcInfo TIN files (big-endian, numbered from 1), with a node at z 0,
+        ' below the envelope's 100..106, as the 14th; two triangles per 10-unit cell.
+        Dim Pts As List(Of Point3d) = SdPlanePoints()
+        Pts.Insert(13, New Point3d(45, 45, 0))
+        Dim Big As Func(Of Byte(), Byte()) = Function(b) b.Reverse().ToArray()
+        Dim Num As Func(Of Integer, Integer, Byte()) = Function(x, y) Big(BitConverter.GetBytes(x * 5 + y + If(x * 5 + y >= 13, 2, 1)))
+        Using Xy As New BinaryWriter(File.Create(Path.Combine(Dir, "tnxy.adf"))), Z As New BinaryWriter(File.Create(Path.Combine(Dir, "tnz.adf"))),
+              Nod As New BinaryWriter(File.Create(Path.Combine(Dir, "tnod.adf"))), Env As New BinaryWriter(File.Create(Path.Combine(Dir, "tdenv.adf")))
+            For Each P As Point3d In Pts
+                Xy.Write(Big(BitConverter.GetBytes(P.X))) : Xy.Write(Big(BitConverter.GetBytes(P.Y))) : Z.Write(Big(BitConverter.GetBytes(CSng(P.Z))))
+            Next
+            For X As Integer = 0 To 3
+                For Y As Integer = 0 To 3
+                    For Each T As Byte()() In {({Num(X + 1, Y + 1), Num(X + 1, Y), Num(X, Y)}), ({Num(X, Y + 1), Num(X + 1, Y + 1), Num(X, Y)})}
+                        For Each B As Byte() In T : Nod.Write(B) : Next
+                    Next
+                Next
+            Next
+            For Each I As Integer In {26, 32, 0, 0, 0, 0, 0} : Env.Write(Big(BitConverter.GetBytes(I))) : Next
+            Env.Write(Big(BitConverter.GetBytes(100.0F))) : Env.Write(Big(BitConverter.GetBytes(106.0F))) : Env.Write(0)
+            For Each D As Double In {0, 0, 40, 40} : Env.Write(Big(BitConverter.GetBytes(D))) : Next
+            Env.Write(New Byte(31) {})
+        End Using
+        Dim Tar As String = Path.Combine(Dir, "arc.xml")
+        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("CnvSng")
+                    Find(Of RadioButton)(f, "SrcTin").PerformClick()
+                    Find(Of RadioButton)(f, "TarTin").PerformClick()
+                    Find(Of TextBox)(f, "SrcFil").Text = Path.Combine(Dir, "tdenv.adf")
+                    Find(Of TextBox)(f, "TarFil").Text = Tar
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Dim Back As New TinSurface
+        Behind(Sub() Back.LoadFile(Tar))
+        Assert.Equal(32, Back.GetTriangleIds.Count)
+        Assert.Equal(SdPlane(26, 14), Back.ElevationAt(New Point3d(26, 14, 0)), 4)
+        Assert.Equal(SdPlane(33, 37), Back.ElevationAt(New Point3d(33, 37, 0)), 4)
+    End Sub
+
+    <Fact>
     Public Sub SurFilCvt_MultipleWritesChosenFormatIntoOutputFolder()
         NewDrawing()
         Dim Dir As String = SdScratch(), OutDir As String = SdScratch()
