@@ -124,9 +124,12 @@ Public Class LidarReader : Implements IDisposable
         _LazObj.read_point() : _LazObj.get_coordinates(_CrdArr)
         GetRecord.X = _CrdArr(0) : GetRecord.Y = _CrdArr(1) : GetRecord.Z = _CrdArr(2)
         GetRecord.C = _LazObj.point.classification
-        ' Intensity is not scaled here, and raw values above 32767 do not fit Int16, so CShort
-        ' throws.
-        GetRecord.I = CShort(_LazObj.point.intensity)
+        ' Intensity is scaled as in GetPoint, so 16-bit values fit Int16.
+        If _LazObj.point.intensity > 1024 Then
+            GetRecord.I = CShort(_LazObj.point.intensity / 1024)
+        Else
+            GetRecord.I = CShort(_LazObj.point.intensity)
+        End If
         RGB = _LazObj.point.rgb
         If RGB(0) > 256 OrElse RGB(1) > 256 OrElse RGB(2) > 256 Then
             RGB(0) /= 256 : RGB(1) /= 256 : RGB(2) /= 256

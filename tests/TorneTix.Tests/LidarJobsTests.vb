@@ -174,6 +174,22 @@ Public Class LidarJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurLidSpl_TilesFileWithSixteenBitIntensities()
+        NewDrawing()
+        Dim Src As String = Las("til16.las")
+        ' Intensity stretched to 16 bits, as LAS asks: 40000 in each of the 25 records.
+        Dim Byt As Byte() = File.ReadAllBytes(Src)
+        For I As Integer = 0 To 24
+            BitConverter.GetBytes(40000US).CopyTo(Byt, CInt(BitConverter.ToUInt32(Byt, 96)) + I * BitConverter.ToUInt16(Byt, 105) + 12)
+        Next
+        File.WriteAllBytes(Src, Byt)
+        SdShown(Sub() SurLidarUtils.SplitFile(), SdFiles(Src), {"Tiles", "20", "20"})
+        Dim Got As List(Of CloudSupport.CloudPoint) = Recs(Path.Combine(Path.GetDirectoryName(Src), "til16 R001 C001.laz"))
+        Assert.Equal(4, Got.Count)
+        Assert.All(Got, Sub(r) Assert.Equal(39, CInt(r.I)))
+    End Sub
+
+    <Fact>
     Public Sub LidarJobsWriteNothingWhenNothingWouldChange()
         NewDrawing()
         Dim Src As String = Las("same.las")
