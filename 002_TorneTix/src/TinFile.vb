@@ -1211,7 +1211,7 @@ Public Class TinFile
                                        "date='2020-06-29' time='18:14:22' version='1.2' language='English' readOnly='false'>")
                 'Only Handles English For Now
                 'Unit Specific
-                ExpXml.WriteLine("  <Project name='" & System.IO.Path.GetFileNameWithoutExtension(FilNam) & "'/>")
+                ExpXml.WriteLine("  <Project name='" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FilNam)) & "'/>")
                 If _InsUni > 0 Then
                     ExpXml.WriteLine("  <Units>")
                     Select Case _InsUni
@@ -1227,8 +1227,8 @@ Public Class TinFile
                 ExpXml.WriteLine("  <Application name='MapWorks' version='" & My.Application.Info.Version.ToString & "' manufacturer='AlreMex LLC'" & _
                                        " manufacturerURL='www.alremex.com'/>")
                 ExpXml.WriteLine("  <Surfaces>")
-                ExpXml.WriteLine("    <Surface name=" & System.IO.Path.GetFileNameWithoutExtension(FilNam).InQuotes("""") & " desc=" & _
-                                     _DesStr.InQuotes("""") & ">")
+                ExpXml.WriteLine("    <Surface name=" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FilNam)).InQuotes("""") & " desc=" & _
+                                     System.Security.SecurityElement.Escape(_DesStr).InQuotes("""") & ">")
                 ExpXml.WriteLine("      <Definition surfType=" & "TIN".InQuotes("""") & ">")
                 ExpXml.WriteLine("        <Pnts>")
                 For AddNod As Long = 0 To _PntLst.Count - 1

@@ -676,7 +676,7 @@ Public Class SurfaceJobsTests
         NewDrawing()
         Dim Dir As String = SdScratch()
         Dim Src As String = SdTinFile(Path.Combine(Dir, "hill.mst"))
-        Dim Tar As String = Path.Combine(Dir, "hill.xml")
+        Dim Tar As String = Path.Combine(Dir, "Lee's hill.xml")
         SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
                 Sub(f)
                     Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
