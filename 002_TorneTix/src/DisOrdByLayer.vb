@@ -4,7 +4,7 @@ Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
 ''' <summary>
 ''' Dialog that edits named layer orders. Each order is held in WrkDic as a comma-joined list of
 ''' layer names. OK moves every model-space object on a checked layer to the bottom of the draw
-''' order.
+''' order and writes the orders back to the drawing.
 ''' </summary>
 Public Class DisOrdByLayer
 
@@ -291,7 +291,7 @@ Public Class DisOrdByLayer
     Private Sub OrdSav_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OrdSav.Click
         Dim WrkStr  as String = ""
         ' Only checked layers are kept, in their current list order. The result goes into WrkDic
-        ' only; the drawing record is not written here.
+        ' only; the drawing record is written by OK.
         For Each ChkStr as String in LayLst.CheckedItems
             WrkStr &= IIf(DotNetSupp.GenStrings.IsValid(WrkStr), ",", "")
             WrkStr &= ChkStr
@@ -354,7 +354,7 @@ Public Class DisOrdByLayer
     End Sub
 
     Private Sub OrdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OrdDel.Click
-            ' Only the in-memory entry is removed; the drawing record is not touched here.
+            ' Only the in-memory entry is removed; OK removes the drawing record.
             WrkDic.Remove(OrdLst.Text)
             ListRefresh()
     End Sub
@@ -468,6 +468,14 @@ Public Class DisOrdByLayer
 
         End Using
 
+        'Save Orders
+        For Each ObjNam as String in SupExtDatabase.XRecordKeys(WrkDwg, DicNam)
+            If WrkDic.ContainsKey(ObjNam) = False Then SupExtDatabase.XRecordDelete(WrkDwg, DicNam, ObjNam)
+        Next
+        For Each Kvp as KeyValuePair(Of String, String) In WrkDic
+            OrdWrite(Kvp.Key, Kvp.Value)
+        Next
+
         'Close Form
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Close()
@@ -505,6 +513,11 @@ Public Class DisOrdByLayer
         Next
         ' The selection is cleared so no order appears loaded; LayLst keeps what it showed.
         OrdLst.SelectedIndex = -1
+    End Sub
+
+    Private Sub OrdWrite(ByVal ObjNam as String, ByVal ObjStr as String)
+        ' One text value per layer, which the load joins again with commas.
+        SupExtDatabase.XRecordSet(SupExtDatabase.ActDbs, DicNam, ObjNam, New ResultBuffer(Array.ConvertAll(ObjStr.Split(","), Function(OrdLay) New TypedValue(DxfCode.Text, OrdLay))))
     End Sub
 
 #End Region

@@ -242,6 +242,39 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub OrderByLayerKeepsTheEditedOrdersInTheDrawing()
+        NewDrawing()
+        SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "B", 1)
+        SupExtDatabase.XRecordSet(SupExtDatabase.ActDbs, "DSDOBYLAYER", "Old", New ResultBuffer(New TypedValue(1, "B")))
+        ' A new order saved with layer B and the old one deleted, then OK.
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("DisOrdByLayer")),
+                    Sub(f)
+                        Dim Bar As ToolStrip = Find(Of ToolStrip)(f, "OrdBar")
+                        Bar.Items("AddNam").Text = "Mine"
+                        Bar.Items("OrdAdd").PerformClick()
+                        Find(Of ListBox)(f, "OrdLst").SelectedItem = "Old"
+                        Bar.Items("OrdDel").PerformClick()
+                        Find(Of ListBox)(f, "OrdLst").SelectedItem = "Mine"
+                        Dim Lays As CheckedListBox = Find(Of CheckedListBox)(f, "LayLst")
+                        Lays.SetItemChecked(Lays.Items.IndexOf("B"), True)
+                        Find(Of ToolStrip)(f, "PrcBar").Items("OrdSav").PerformClick()
+                        Find(Of Button)(f, "Accept").PerformClick()
+                    End Sub)
+        ' Opened again, the dialog shows the new order alone, with layer B checked.
+        Dim Orders As String() = Nothing, Checked As String() = Nothing
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("DisOrdByLayer")),
+                    Sub(f)
+                        Dim Ords As ListBox = Find(Of ListBox)(f, "OrdLst")
+                        Orders = Ords.Items.Cast(Of String)().ToArray()
+                        Ords.SelectedItem = "Mine"
+                        Checked = Find(Of CheckedListBox)(f, "LayLst").CheckedItems.Cast(Of String)().ToArray()
+                        Find(Of Button)(f, "Cancel").PerformClick()
+                    End Sub)
+        Assert.Equal({"Mine"}, Orders)
+        Assert.Equal({"B"}, Checked)
+    End Sub
+
+    <Fact>
     Public Sub FollowSendsTheFigureVerticesBetweenTheTwoPicksToTheCommandLine()
         NewDrawing()
         Dim H As String = Pline3d(False, 0, 0, 1, 10, 0, 2, 20, 0, 3, 30, 0, 4)
