@@ -360,6 +360,7 @@ Public Class DisOrdByLayer
     End Sub
 
     Private Sub CnvOld_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CnvOld.Click
+        Dim CnvLst  as New List(Of String)
         Dim WrkDwg  as Database = AcApp.DocumentManager.MdiActiveDocument.Database
         Using WrkTrn as Transaction = WrkDwg.TransactionManager.StartTransaction
             Dim ObjDic  as DBDictionary = wrkTrn.GetObject(WrkDwg.NamedObjectsDictionaryId, OpenMode.ForWrite)
@@ -389,6 +390,7 @@ Public Class DisOrdByLayer
                                 Else
                                     WrkDic(TypStr) = ObjStr
                                 End If
+                                CnvLst.Add(TypStr)
                         End Select
                     Next
                 End If
@@ -416,6 +418,7 @@ Public Class DisOrdByLayer
                                     ObjStr &= TviArr(i).Value
                                 Next
                                 WrkDic(WrkStr) = ObjStr
+                                CnvLst.Add(WrkStr)
                             End If
                         End If
                     Next
@@ -429,6 +432,10 @@ Public Class DisOrdByLayer
             End If
             WrkTrn.Commit
         End Using
+        ' The converted orders are written in the current format, as the old records are gone.
+        For Each ObjNam as String in CnvLst
+            OrdWrite(ObjNam, WrkDic(ObjNam))
+        Next
     End Sub
 
 #End Region

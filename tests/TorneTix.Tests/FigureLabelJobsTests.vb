@@ -242,6 +242,19 @@ Public Class FigureLabelJobsTests
     End Sub
 
     <Fact>
+    Public Sub OrderByLayerConversionKeepsTheOldOrdersInTheDrawing()
+        NewDrawing()
+        SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "B", 1)
+        SupExtDatabase.XRecordSet(SupExtDatabase.ActDbs, "DSDOBYLAY", "Old", New ResultBuffer(New TypedValue(1, "2.0"), New TypedValue(1, "B")))
+        ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("DisOrdByLayer")),
+                    Sub(f)
+                        Find(Of ToolStrip)(f, "OrdBar").Items("CnvOld").PerformClick()
+                        Find(Of Button)(f, "Cancel").PerformClick()
+                    End Sub)
+        Assert.Equal({"B"}, SupExtDatabase.XRecordGet(SupExtDatabase.ActDbs, "DSDOBYLAYER", "Old").AsArray().Select(Function(t) t.Value).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub OrderByLayerKeepsTheEditedOrdersInTheDrawing()
         NewDrawing()
         SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "B", 1)
