@@ -150,6 +150,7 @@ Public Module EntDataCmds
             Dim OLstF As List(Of String) = DotNetSupp.GenDataTable.Names(OLstC)
             OLstF.Sort()
             Dim OIntR As PromptIntegerResult = ListSelect(ActEdt, OLstF, "Enter Choice")
+            If OIntR.Status <> PromptStatus.OK Then Exit Sub
             ' ListSelect numbers its choices from 1, so choice 1 maps to OLstF(0).
             Dim ORFld As String = OLstF(OIntR.Value - 1)
             For Each OEntId As ObjectId In OSelR.Value.GetObjectIds

@@ -65,6 +65,14 @@ Public Class EntityDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub EntDatElvLeavesTheObjectsWhenTheFieldChoiceIsCancelled()
+        NewDrawing()
+        Dim Hnd As String = WithData("ELEV=105.5;TYPE=EP", 0, 0, 100, 0)
+        Behind(Sub() EntDataCmds.Elevate(), Hnd, "*cancel*")
+        CivNear(0, CType(CivByHandle(Hnd), Polyline).Elevation)
+    End Sub
+
+    <Fact>
     Public Sub EntDatExpExplodesAndKeepsTheDataOnEachPiece()
         NewDrawing()
         Dim Src As String = WithData("TYPE=EP", 0, 0, 100, 0, 100, 50)
