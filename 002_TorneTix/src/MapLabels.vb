@@ -732,6 +732,7 @@ Public Module MapLabels
                                     TagNum += 1
                                 End If
                             Next
+                            Tr.Commit()
                         End Using
                     End If
                 End If

@@ -147,6 +147,15 @@ Public Class SupportDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub LabLinTblRenumbersTheChosenTags()
+        NewDrawing()
+        CivAdd(New Line(New Point3d(0, 0, 0), New Point3d(0, 10, 0)))
+        Behind(Sub() MapLabels.LineCurveTable("L"), "Add", "0,5", "")
+        Behind(Sub() MapLabels.LineCurveTable("L"), "Renumber", "all", "7")
+        Assert.Equal({"TAGATT=L7"}, Inserts("LabTagBlk").SelectMany(Function(b) CivAttributes(b)))
+    End Sub
+
+    <Fact>
     Public Sub LabCrvTblTabulatesTheTaggedCurves()
         NewDrawing()
         CivAdd(New Arc(Point3d.Origin, 10, 0, Math.PI / 2))
