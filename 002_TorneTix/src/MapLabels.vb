@@ -656,20 +656,23 @@ Public Module MapLabels
                 PrmTag.AddAllowedClass(GetType(BlockReference), True)
                 Dim TagRes As PromptEntityResult = ActEdt.GetEntity(PrmTag)
                 If TagRes.Status = PromptStatus.OK Then
-                    Dim TagOid As ObjectId = TagRes.ObjectId
-                    Dim TagBrf As BlockReference = TagOid.GetObject(OpenMode.ForRead)
-                    Dim AttDic As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(TagBrf)
-                    If AttDic.ContainsKey("TAGATT") Then
-                        'QUERY NEW VALUE
-                        Dim OldTag As String = AttDic("TAGATT")
-                        Dim NewTag As String = InputBox("Enter the desired tag value:", "MapWorks", OldTag, -1, -1)
-                        ' The tag is rewritten only when the new text is valid and differs from
-                        ' the old one. A cancelled or unchanged input leaves the block as it was.
-                        If DotNetSupp.GenStrings.IsValid(NewTag) And NewTag <> OldTag Then
-                            AttDic("TAGATT") = NewTag
-                            SupExtBlockRef.SetAttributes(TagBrf, AttDic)
+                    Using Tr As Transaction = ActDbs.TransactionManager.StartTransaction
+                        Dim TagOid As ObjectId = TagRes.ObjectId
+                        Dim TagBrf As BlockReference = TagOid.GetObject(OpenMode.ForRead)
+                        Dim AttDic As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(TagBrf)
+                        If AttDic.ContainsKey("TAGATT") Then
+                            'QUERY NEW VALUE
+                            Dim OldTag As String = AttDic("TAGATT")
+                            Dim NewTag As String = InputBox("Enter the desired tag value:", "MapWorks", OldTag, -1, -1)
+                            ' The tag is rewritten only when the new text is valid and differs from
+                            ' the old one. A cancelled or unchanged input leaves the block as it was.
+                            If DotNetSupp.GenStrings.IsValid(NewTag) And NewTag <> OldTag Then
+                                AttDic("TAGATT") = NewTag
+                                SupExtBlockRef.SetAttributes(TagBrf, AttDic)
+                            End If
                         End If
-                    End If
+                        Tr.Commit()
+                    End Using
                 End If
 
             Case "FIND"
