@@ -240,8 +240,8 @@ Partial Module FigCmdUtils
                                             ' without a valid name are left out entirely, points
                                             ' included.
                                             OutGrd.Rows.Add(FigNam, "", "", "", "", "", "", "", "", "")
-                                            ' The selection filter limits figures to the curve
-                                            ' types listed at the prompt.
+                                            ' Multilines, which the selection filter lets
+                                            ' through, are not curves and were passed over above.
                                             Dim FigCur As Curve = FigEnt
                                             For Each PntPnt As SurveyPoint In PntLst
                                                 ' The box test runs before the closest-point search,
