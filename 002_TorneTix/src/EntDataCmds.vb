@@ -146,6 +146,7 @@ Public Module EntDataCmds
             ' Only the first table name is used, both for the field list and for the lookup on
             ' each object.
             Dim OLstT As List(Of String) = TableList(ObjectId.Null)
+            If OLstT.Count = 0 Then Exit Sub
             Dim OLstC As List(Of DataColumn) = EntityData.FieldList(OLstT(0))
             Dim OLstF As List(Of String) = DotNetSupp.GenDataTable.Names(OLstC)
             OLstF.Sort()

@@ -73,6 +73,13 @@ Public Class EntityDataJobsTests
     End Sub
 
     <Fact>
+    Public Sub EntDatElvEndsQuietlyInADrawingWithoutData()
+        NewDrawing()
+        Dim Hnd As String = CivPline(False, 0, 0, 100, 0)
+        Assert.DoesNotContain("Elevated", Behind(Sub() EntDataCmds.Elevate(), Hnd))
+    End Sub
+
+    <Fact>
     Public Sub EntDatExpExplodesAndKeepsTheDataOnEachPiece()
         NewDrawing()
         Dim Src As String = WithData("TYPE=EP", 0, 0, 100, 0, 100, 50)
