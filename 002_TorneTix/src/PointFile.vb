@@ -144,9 +144,10 @@ Public Class PointFile
                     While FilRdr.Peek() >= 0
                         ImpLin = FilRdr.ReadLine.Trim
                         ImpLst = New List(Of String)(ImpLin.Split(","))
-                        ' Lines whose northing or easting field fails IsValid are skipped, which
-                        ' also drops blank and header-like lines.
-                        If GenStrings.IsValid(ImpLst(FmtLst.IndexOf("N")).Trim) AndAlso GenStrings.IsValid(ImpLst(FmtLst.IndexOf("E")).Trim) Then
+                        ' Lines too short to hold the northing and easting fields, or whose
+                        ' northing or easting field fails IsValid, are skipped, which also drops
+                        ' blank and header-like lines.
+                        If ImpLst.Count > Math.Max(FmtLst.IndexOf("N"), FmtLst.IndexOf("E")) AndAlso GenStrings.IsValid(ImpLst(FmtLst.IndexOf("N")).Trim) AndAlso GenStrings.IsValid(ImpLst(FmtLst.IndexOf("E")).Trim) Then
                             ImpPnt = New SurveyPoint
                             With ImpPnt
                                 .Point = ImpLst(FmtLst.IndexOf("P")).Trim

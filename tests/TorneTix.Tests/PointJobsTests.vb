@@ -353,6 +353,13 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntFilImpSkipsABlankLineOfATextFile()
+        NewWithPoints()
+        ImportFile(PtFile("blank.txt", "1,200,100,10,IP", "", "2,240,130,14,CP", ""))
+        Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntFilImpMovesTheSelectedFileToTheBottom()
         NewWithPoints()
         Dim Order As String() = Nothing
