@@ -328,12 +328,16 @@ Public Class PntInqReport
                     "|Extensible Markup Language (*.xml)|*.xml"
             mySfd.Title = "Specify Output File"
             If mySfd.ShowDialog = DialogResult.OK Then
-                Select Case mySfd.FilterIndex
-                    Case 1
-                        GenDataTable.SaveCSV(RepTbl, mySfd.FileName)
+                ' FilterIndex counts from 1 and entry 1 is "All Supported Formats", which takes the
+                ' format from the extension given (CSV for any other).
+                Dim myIdx As Integer = mySfd.FilterIndex
+                If myIdx = 1 Then myIdx = Array.IndexOf({".dbf", ".xml"}, IO.Path.GetExtension(mySfd.FileName).ToLower) + 3
+                Select Case myIdx
                     Case 2
-                        GenDataTable.SaveDBF(RepTbl, mySfd.FileName)
+                        GenDataTable.SaveCSV(RepTbl, mySfd.FileName)
                     Case 3
+                        GenDataTable.SaveDBF(RepTbl, mySfd.FileName)
+                    Case 4
                         GenDataTable.SaveXML(RepTbl, mySfd.FileName)
                 End Select
             End If

@@ -103,10 +103,11 @@ Friend Module PointDrawing
     ''' <summary>
     ''' Shows the dialog as the command shows it (Application.ShowModalDialog) and, once it is
     ''' loaded and shown, drives it as a user would; a dialog still open after that is closed, as
-    ''' is any message box it raises. Driving after the form's Shown event, not from a timer, keeps
-    ''' the drive out of the DoEvents calls that the dialogs make while they load.
+    ''' is any message box it raises (a file dialog goes to answerFile when one is given). Driving
+    ''' after the form's Shown event, not from a timer, keeps the drive out of the DoEvents calls
+    ''' that the dialogs make while they load.
     ''' </summary>
-    Public Sub PtDialog(Of T As Form)(form As T, drive As Action(Of T), Optional answers As String() = Nothing)
+    Public Sub PtDialog(Of T As Form)(form As T, drive As Action(Of T), Optional answers As String() = Nothing, Optional answerFile As Func(Of Form, Boolean) = Nothing)
         Dim Failed As Exception = Nothing
         Dim Driven As Boolean = False
         AddHandler form.Shown, Sub()
@@ -124,7 +125,7 @@ Friend Module PointDrawing
         Using Closer As New Timer With {.Interval = 100}
             AddHandler Closer.Tick, Sub()
                                         For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                            If Frm IsNot form AndAlso Frm.Modal AndAlso Frm.Visible Then Frm.Close()
+                                            If Frm IsNot form AndAlso Frm.Modal AndAlso Frm.Visible AndAlso (answerFile Is Nothing OrElse Not answerFile(Frm)) Then Frm.Close()
                                         Next
                                     End Sub
             Closer.Start()
@@ -629,6 +630,31 @@ Public Class PointJobsTests
         Dim Html As String = File.ReadAllText(Rep)
         Assert.Contains("<td>1</td>", Html)
         Assert.Matches("<td>2</td>.*240\.0+.*130\.0+.*14\.0+", Html)
+    End Sub
+
+    <Fact>
+    Public Sub PntInqRepExportsTheTableInTheChosenFormat()
+        NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
+        ' The save dialog's file types: 0 all supported (by extension), 1 CSV, 2 dBase, 3 XML.
+        Dim Export = Function(Typ As Integer, Nam As String) As String
+                         Dim Fil As String = PtFile(Nam)
+                         PtDialog(New PntInqReport(),
+                                  Sub(F)
+                                      PtPart(Of ToolStripButton)(F, "GenRep").PerformClick()
+                                      PtPart(Of ToolStripButton)(F, "TbrExp").PerformClick()
+                                  End Sub,
+                                  answerFile:=Function(D)
+                                                  Dim Flg As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                                                  Dim Own As Object = D.GetType().GetField("owner", Flg)?.GetValue(D)
+                                                  If TypeOf Own Is FileDialog Then CType(GetType(FileDialog).GetField("fileTypeComboBox", Flg).GetValue(Own), ComboBox).SelectedIndex = Typ
+                                                  Return PrjKit.AnswerFile(D, Fil)
+                                              End Function)
+                         Return If(File.Exists(Fil), File.ReadAllText(Fil), "")
+                     End Function
+        Assert.Matches("(?s)^[^\n]*,.*\n2,", Export(1, "exp.csv"))
+        Assert.Equal(ChrW(3), Export(2, "exp.dbf")(0))
+        Assert.StartsWith("<", Export(3, "exp.xml"))
+        Assert.StartsWith("<", Export(0, "all.xml"))
     End Sub
 
     <Fact>
