@@ -281,8 +281,8 @@ Public Module ExtCircularArc
         For CirArcInd As Integer = 0 To CirArcLst.Count - 1
             With CirArcLst(CirArcInd)
                 ' Weights pair with interior points in order, so WgtLst needs at least
-                ' PntLst.Count - 2 entries. The sums are divided by the arc count, not by the
-                ' weight total.
+                ' PntLst.Count - 2 entries. The sums are divided by the total of those
+                ' weights.
                 XSum += .Center.X * WgtLst(CirArcInd)
                 YSum += .Center.Y * WgtLst(CirArcInd)
                 ZSum += .Center.Z * WgtLst(CirArcInd)
@@ -290,7 +290,7 @@ Public Module ExtCircularArc
             End With
         Next
 
-        Dim CirFacSum As Double = CirArcLst.Count.ToDouble
+        Dim CirFacSum As Double = WgtLst.Take(CirArcLst.Count).Sum
 
         Dim CenPntYOff As Double = YSum / CirFacSum
         Dim CenPntXOff As Double = XSum / CirFacSum

@@ -116,6 +116,19 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub CurveWeightedFitKeepsTheCenterWhenTheWeightsAreNotOne()
+        ' QuickFit weighs each pick 1; the weighted center must not move with equal weights of 2.
+        Dim Pts As New List(Of Point3d)
+        For Each Deg As Double In {30.0, 70, 110, 150}
+            Pts.Add(New Point3d(100 + 10 * Math.Cos(Deg * Math.PI / 180), 100 + 10 * Math.Sin(Deg * Math.PI / 180), 0))
+        Next
+        Dim Fit As New CircularArc3d
+        Assert.True(TorneTix.ExtCircularArc.SetWeighted(Fit, Pts, New List(Of Double) From {2, 2, 2, 2}))
+        Near(100, Fit.Center.X, 0.0001)
+        Near(100, Fit.Center.Y, 0.0001)
+    End Sub
+
+    <Fact>
     Public Sub ScaleXyzScalesEachAxisFromTheBasePoint()
         NewDrawing()
         Dim H As String = Add(New Line(New Point3d(1, 1, 1), New Point3d(11, 11, 2)))
