@@ -125,8 +125,11 @@ Partial Public Class MapFile
               End If
               OutStr.AppendLine(StrDup(2, vbTab) & "},'properties': {")
               '-----
+              Dim ProCnt As Integer = 0
               For Each DicPar As KeyValuePair(Of String, String) In DicDat
-                OutStr.AppendLine(StrDup(3, vbTab) & "'" & DicPar.Key & "': '" & DicPar.Value & "'")
+                ProCnt += 1
+                ' A comma goes between pairs only, as between the coordinates above.
+                OutStr.AppendLine(StrDup(3, vbTab) & "'" & DicPar.Key & "': '" & DicPar.Value & "'" & CType(IIf(ProCnt < DicDat.Count, ",", ""), String))
               Next
               '-----
               OutStr.AppendLine(StrDup(2, vbTab) & "}")

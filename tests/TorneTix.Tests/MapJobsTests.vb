@@ -136,6 +136,23 @@ Public Class MapJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilExpWritesGeoJsonPropertiesOfATextWithItsData()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Txt As New DBText With {.Position = New Point3d(500000, 4982950.4, 0), .TextString = "Well 7", .Height = 2}
+        SupExtEntity.SetExtended(Txt, New Dictionary(Of String, String) From {{"OWNER", "Smith"}}, "DSMW_XDATA")
+        PrjKit.Add(Txt)
+        Dim OutFil As String = PrjKit.TempPath("text.geojson")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptOth").Checked = True
+                Find(Of TextBox)(f, "TarFil").Text = OutFil
+                Find(Of Button)(f, "ObjSel").PerformClick()
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub, {"all"})
+        Assert.Matches("""OWNER"": ""Smith"",\s*""text"": ""Well 7""\s*}", File.ReadAllText(OutFil))
+    End Sub
+
+    <Fact>
     Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
         PrjKit.Drawing("UTM84-15N")
         Dim BlnFil As String = PrjKit.TempPath("trail.bln")
