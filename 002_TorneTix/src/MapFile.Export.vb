@@ -129,7 +129,7 @@ Partial Public Class MapFile
               For Each DicPar As KeyValuePair(Of String, String) In DicDat
                 ProCnt += 1
                 ' A comma goes between pairs only, as between the coordinates above.
-                OutStr.AppendLine(StrDup(3, vbTab) & "'" & DicPar.Key & "': '" & DicPar.Value & "'" & CType(IIf(ProCnt < DicDat.Count, ",", ""), String))
+                OutStr.AppendLine(StrDup(3, vbTab) & "'" & System.Web.HttpUtility.JavaScriptStringEncode(DicPar.Key) & "': '" & System.Web.HttpUtility.JavaScriptStringEncode(DicPar.Value) & "'" & CType(IIf(ProCnt < DicDat.Count, ",", ""), String))
               Next
               '-----
               OutStr.AppendLine(StrDup(2, vbTab) & "}")
@@ -145,8 +145,8 @@ Partial Public Class MapFile
           OutStr.AppendLine("]}")
           Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
             ' Every literal in this buffer uses single quotes and is turned into double quotes
-            ' here, all in one pass. Any single quote inside a text or attribute value is also
-            ' written as a double quote.
+            ' here, all in one pass. Text and attribute values were escaped as they were added, so
+            ' a quote inside one is written as \u0027 or \" and keeps its string whole.
             OutFil.Write(OutStr.ToString.Replace("'", """"))
             OutFil.Close()
             Export = True

@@ -138,7 +138,7 @@ Public Class MapJobsTests
     <Fact>
     Public Sub MapFilExpWritesGeoJsonPropertiesOfATextWithItsData()
         PrjKit.Drawing("UTM84-15N")
-        Dim Txt As New DBText With {.Position = New Point3d(500000, 4982950.4, 0), .TextString = "Well 7", .Height = 2}
+        Dim Txt As New DBText With {.Position = New Point3d(500000, 4982950.4, 0), .TextString = "Joe's well", .Height = 2}
         SupExtEntity.SetExtended(Txt, New Dictionary(Of String, String) From {{"OWNER", "Smith"}}, "DSMW_XDATA")
         PrjKit.Add(Txt)
         Dim OutFil As String = PrjKit.TempPath("text.geojson")
@@ -149,7 +149,8 @@ Public Class MapJobsTests
                 Find(Of Button)(f, "ObjSel").PerformClick()
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub, {"all"})
-        Assert.Matches("""OWNER"": ""Smith"",\s*""text"": ""Well 7""\s*}", File.ReadAllText(OutFil))
+        ' The apostrophe stays inside its string, as \u0027.
+        Assert.Matches("""OWNER"": ""Smith"",\s*""text"": ""Joe\\u0027s well""\s*}", File.ReadAllText(OutFil))
     End Sub
 
     <Fact>
