@@ -426,7 +426,7 @@ Partial Public Class MapFile
                 Next
                 If CurDic.Count > 0 Then
                   For Each CurPar As KeyValuePair(Of String, String) In CurDic
-                    OutStr.AppendLine("  <tag k='" & CurPar.Key & "' v='" & CurPar.Value & "'/>")
+                    OutStr.AppendLine("  <tag k='" & System.Security.SecurityElement.Escape(CurPar.Key) & "' v='" & System.Security.SecurityElement.Escape(CurPar.Value) & "'/>")
                   Next
                 End If
                 OutStr.AppendLine(" </way>")

@@ -154,6 +154,26 @@ Public Class MapJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilExpWritesOsmTagsOfAValueWithAnApostrophe()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Pln As Polyline = PrjKit.Pline(False, 500000, 4982950.4, 510000, 4990000)
+        SupExtEntity.SetExtended(Pln, New Dictionary(Of String, String) From {{"NAME", "Joe's lane"}}, "DSMW_XDATA")
+        PrjKit.Add(Pln)
+        Dim OutFil As String = PrjKit.TempPath("lane.osm")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptOth").Checked = True
+                Find(Of TextBox)(f, "TarFil").Text = OutFil
+                Find(Of Button)(f, "ObjSel").PerformClick()
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub, {"all"})
+        Dim Osm As New System.Xml.XmlDocument()
+        Osm.Load(OutFil)
+        Dim Tag As System.Xml.XmlElement = CType(Osm.SelectSingleNode("//tag"), System.Xml.XmlElement)
+        Assert.Equal({"NAME", "Joe's lane"}, {Tag.GetAttribute("k"), Tag.GetAttribute("v")})
+    End Sub
+
+    <Fact>
     Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
         PrjKit.Drawing("UTM84-15N")
         Dim BlnFil As String = PrjKit.TempPath("trail.bln")
