@@ -243,7 +243,7 @@ Partial Public Class MapFile
                     For Each DicPar As KeyValuePair(Of String, String) In DicDat
                       ' Extended data keys are used directly as element names.
                       OutFil.Write("    <" & DicPar.Key & ">")
-                      OutFil.Write(DicPar.Value)
+                      OutFil.Write(System.Security.SecurityElement.Escape(DicPar.Value))
                       OutFil.WriteLine("</" & DicPar.Key & ">")
                     Next
                     OutFil.WriteLine("      </extensions>")

@@ -174,6 +174,25 @@ Public Class MapJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilExpWritesGpxExtensionsOfAValueWithAnAmpersand()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Pln As Polyline = PrjKit.Pline(False, 500000, 4982950.4, 510000, 4990000)
+        SupExtEntity.SetExtended(Pln, New Dictionary(Of String, String) From {{"OWNER", "Smith & Sons"}}, "DSMW_XDATA")
+        PrjKit.Add(Pln)
+        Dim OutFil As String = PrjKit.TempPath("track.gpx")
+        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
+            Sub(f)
+                Find(Of RadioButton)(f, "OptOth").Checked = True
+                Find(Of TextBox)(f, "TarFil").Text = OutFil
+                Find(Of Button)(f, "ObjSel").PerformClick()
+                Find(Of Button)(f, "Accept").PerformClick()
+            End Sub, {"all"})
+        Dim Gpx As New System.Xml.XmlDocument()
+        Gpx.Load(OutFil)
+        Assert.Equal("Smith & Sons", Gpx.SelectSingleNode("//extensions/OWNER").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
         PrjKit.Drawing("UTM84-15N")
         Dim BlnFil As String = PrjKit.TempPath("trail.bln")
