@@ -201,8 +201,11 @@ Partial Public Class MapPublish
                                         ' that row is the blank new-entry row.
                                         For RcdNdx As Integer = 0 To Me.KmlGrd.RowCount - 2
                                             ' Block names are compared without regard to case, and
-                                            ' the first matching row wins.
-                                            If System.Convert.ToString(Me.KmlGrd.Item("BlkNam", RcdNdx).Value).ToUpper = BlkNam Then
+                                            ' the first matching row wins. The symbol rows, set on
+                                            ' the KML page, are written as KML placemarks, so they
+                                            ' match only for KML output; inside this page's script
+                                            ' they would stop the map.
+                                            If Me.OutKml.Checked AndAlso System.Convert.ToString(Me.KmlGrd.Item("BlkNam", RcdNdx).Value).ToUpper = BlkNam Then
                                                 Dim BlkPos As Point3d = ProLat.ToLatLon(BlkRef.Position)
                                                 Dim IcoSrc As String = Me.KmlGrd.Item("ImgFil", RcdNdx).Value
                                                 Dim IcoScl As Single = Me.KmlGrd.Item("ImgScl", RcdNdx).Value

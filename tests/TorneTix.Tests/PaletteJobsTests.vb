@@ -226,6 +226,46 @@ Public Class PaletteJobsTests
         Assert.Matches("<name>ROADS</name>\s*<Placemark>[\s\S]*<coordinates>\s*-93,44\.99999\d*\s+-92\.99873\d*,45\.00089", Txt)
     End Sub
 
+    ' A TREE block and a line on layer SITE, published as a web page with TREE in the symbol grid.
+    Private Shared Function PublishTreePage(output As String) As String
+        PrjKit.Drawing("UTM84-15N")
+        CivTrans(Function() SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "SITE", -1))
+        Dim Tree As ObjectId = CivTrans(Function()
+                                            Dim Bt As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                                            Dim Def As New BlockTableRecord With {.Name = "TREE"}
+                                            Dim DefId As ObjectId = Bt.Add(Def)
+                                            SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                                            Return DefId
+                                        End Function)
+        PrjKit.Add(New BlockReference(New Point3d(500050, 4983000, 0), Tree) With {.Layer = "SITE"})
+        Dim Pln As Polyline = PrjKit.Pline(False, 500000, 4982950, 500100, 4983050)
+        Pln.Layer = "SITE"
+        PrjKit.Add(Pln)
+        Dim Htm As String = PrjKit.TempPath("publish.htm")
+        PrjKit.KeepSettings("MapFilPub", {"OutKml", "OutLea", "OutGmp", "GeoUsd", "GeoUsl", "GmpKey", "ShoNow"}, {"False", "True", "False", "False", "True", "", "True"},
+            Sub() PtDialog(New MapPublish,
+                           Sub(f)
+                               Find(Of RadioButton)(f, output).Checked = True
+                               Find(Of TextBox)(f, "GmpKey").Text = "key"
+                               Find(Of DataGridView)(f, "KmlGrd").Rows.Add("TREE", "tree.png", "1", False)
+                               Find(Of RadioButton)(f, "GeoUsl").Checked = True
+                               Find(Of ListBox)(f, "GeoLay").SelectedItems.Add("SITE")
+                               Find(Of TextBox)(f, "FilNam").Text = Htm
+                               Find(Of CheckBox)(f, "ShoNow").Checked = False
+                               While f.Visible
+                                   Find(Of Button)(f, "PrgFor").PerformClick()
+                               End While
+                           End Sub))
+        Return File.ReadAllText(Htm)
+    End Function
+
+    <Fact>
+    Public Sub MapFilPubWritesALeafletPageWhoseScriptHoldsNoKml()
+        Dim Txt As String = PublishTreePage("OutLea")
+        Assert.Contains("L.polyline(", Txt)
+        Assert.DoesNotContain("<Placemark>", Txt)
+    End Sub
+
     <Fact>
     Public Sub ImgSymPlcPlacesACameraLinkedToEachImageOfAFolder()
         PrjKit.Drawing("UTM84-15N")
