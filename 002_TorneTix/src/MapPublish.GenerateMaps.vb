@@ -130,9 +130,11 @@ Partial Public Class MapPublish
 								Dim KmlFnd As Boolean = False, BrnNam As String = brEnt.Name.ToUpper
 								' The loop stops before the last grid row, so an empty grid or one
 								' with a single row writes no symbol. Names are compared
-								' upper-cased, so the match ignores case.
+								' upper-cased, so the match ignores case. The symbol rows, set on
+								' the KML page, are written as KML placemarks, so they match only
+								' for KML output; inside this page's script they would stop the map.
 								For KmlIdx As Integer = 0 To KmlGrd.RowCount - 2
-									If System.Convert.ToString(KmlGrd.Item("BlkNam", KmlIdx).Value).ToUpper = BrnNam Then
+									If OutKml.Checked AndAlso System.Convert.ToString(KmlGrd.Item("BlkNam", KmlIdx).Value).ToUpper = BrnNam Then
 										Dim Ptc As Point3d = prj.ToLatLon(brEnt.Position)
 										Dim Img As String = KmlGrd.Item("ImgFil", KmlIdx).Value
 										Dim Scl As Single = KmlGrd.Item("ImgScl", KmlIdx).Value
@@ -184,7 +186,7 @@ Partial Public Class MapPublish
 										Exit For
 									End If
 								Next
-								' A block with no row in the symbol grid is turned into polylines
+								' A block that matches no symbol row is turned into polylines
 								' instead of an icon.
 								If KmlFnd = False Then
 									For Each pLn As Polyline In SupExtBlockRef.ToPolylines(brEnt, True)

@@ -267,6 +267,13 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilPubWritesAGoogleMapsPageWhoseScriptHoldsNoKml()
+        Dim Txt As String = PublishTreePage("OutGmp")
+        Assert.Contains("new google.maps.Polyline(", Txt)
+        Assert.DoesNotContain("<Placemark>", Txt)
+    End Sub
+
+    <Fact>
     Public Sub ImgSymPlcPlacesACameraLinkedToEachImageOfAFolder()
         PrjKit.Drawing("UTM84-15N")
         Dim Dir As String = Path.Combine(PrjKit.Folder, "photos")
