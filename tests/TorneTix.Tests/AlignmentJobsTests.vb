@@ -182,6 +182,18 @@ Public Class AlignmentJobsTests
         Return CivAlign("CL", 1000, 0, 0, 200, 0)
     End Function
 
+    ' EastLine's drawing with an empty TREE block defined.
+    Private Sub EastLineWithTree()
+        EastLine()
+        CivTrans(Function()
+                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
+                     Tbl.Add(Def)
+                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
+                     Return 0
+                 End Function)
+    End Sub
+
     <Fact>
     Public Sub AliCnvEntTurnsAPolylineIntoANamedAlignment()
         NewDrawing()
@@ -348,14 +360,7 @@ Public Class AlignmentJobsTests
 
     <Fact>
     Public Sub AliBlkPlcPlacesTheRowsThatHaveAStationAndOffset()
-        EastLine()
-        CivTrans(Function()
-                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
-                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
-                     Tbl.Add(Def)
-                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
-                     Return 0
-                 End Function)
+        EastLineWithTree()
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AliBlkPlace),
                    Sub(f)
                        Find(Of DataGridView)(f, "WrkGrd").Rows.Add("TREE", 1050.0, "", "1.0", "0.0", "TREES", "")
@@ -368,14 +373,7 @@ Public Class AlignmentJobsTests
 
     <Fact>
     Public Sub AliBlkPlcInsertBlockNameAfterLoadingAFileAddsARowToPlace()
-        EastLine()
-        CivTrans(Function()
-                     Dim Tbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
-                     Dim Def As New BlockTableRecord() With {.Name = "TREE"}
-                     Tbl.Add(Def)
-                     SupExtDatabase.ActDbs.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Def, True)
-                     Return 0
-                 End Function)
+        EastLineWithTree()
         Dim Fil As String = Path.Combine(CivFolder(), "trees.cbp")
         File.WriteAllText(Fil, "AlreMex CBP 1.0" & vbCrLf & "1" & vbCrLf & "Block¦Station¦Offset¦Scale¦Rotation¦Layer¦Attributes" & vbCrLf & "TREE¦1050¦5¦1.0¦0.0¦TREES¦" & vbCrLf, System.Text.Encoding.Default)
         CivDialogs(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New AliBlkPlace),

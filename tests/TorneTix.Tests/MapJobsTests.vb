@@ -118,11 +118,9 @@ Public Class MapJobsTests
         Assert.Contains("UTM", File.ReadAllText(Path.Combine(Dir, "exp_L2.prj")))
     End Sub
 
-    <Fact>
-    Public Sub MapFilExpWritesGeoJsonInLatLon()
-        PrjKit.Drawing("UTM84-15N")
-        PrjKit.Add(PrjKit.Pline(False, 500000, 4982950.4, 510000, 4990000))
-        Dim OutFil As String = PrjKit.TempPath("exp.geojson")
+    ' Exports every object of the drawing through MapExport's other-formats page; the format
+    ' follows the file's extension.
+    Private Shared Sub ExportOther(OutFil As String)
         ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
             Sub(f)
                 Find(Of RadioButton)(f, "OptOth").Checked = True
@@ -130,6 +128,14 @@ Public Class MapJobsTests
                 Find(Of Button)(f, "ObjSel").PerformClick()
                 Find(Of Button)(f, "Accept").PerformClick()
             End Sub, {"all"})
+    End Sub
+
+    <Fact>
+    Public Sub MapFilExpWritesGeoJsonInLatLon()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.Add(PrjKit.Pline(False, 500000, 4982950.4, 510000, 4990000))
+        Dim OutFil As String = PrjKit.TempPath("exp.geojson")
+        ExportOther(OutFil)
         Dim Txt As String = File.ReadAllText(OutFil)
         Assert.Contains("""type"": ""LineString""", Txt)
         Assert.Matches("\[-93(\.0+)?, (44\.9999|45\.0000)", Txt)
@@ -142,13 +148,7 @@ Public Class MapJobsTests
         SupExtEntity.SetExtended(Txt, New Dictionary(Of String, String) From {{"OWNER", "Smith"}}, "DSMW_XDATA")
         PrjKit.Add(Txt)
         Dim OutFil As String = PrjKit.TempPath("text.geojson")
-        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
-            Sub(f)
-                Find(Of RadioButton)(f, "OptOth").Checked = True
-                Find(Of TextBox)(f, "TarFil").Text = OutFil
-                Find(Of Button)(f, "ObjSel").PerformClick()
-                Find(Of Button)(f, "Accept").PerformClick()
-            End Sub, {"all"})
+        ExportOther(OutFil)
         ' The apostrophe stays inside its string, as \u0027.
         Assert.Matches("""OWNER"": ""Smith"",\s*""text"": ""Joe\\u0027s well""\s*}", File.ReadAllText(OutFil))
     End Sub
@@ -160,13 +160,7 @@ Public Class MapJobsTests
         SupExtEntity.SetExtended(Pln, New Dictionary(Of String, String) From {{"NAME", "Joe's lane"}}, "DSMW_XDATA")
         PrjKit.Add(Pln)
         Dim OutFil As String = PrjKit.TempPath("lane.osm")
-        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
-            Sub(f)
-                Find(Of RadioButton)(f, "OptOth").Checked = True
-                Find(Of TextBox)(f, "TarFil").Text = OutFil
-                Find(Of Button)(f, "ObjSel").PerformClick()
-                Find(Of Button)(f, "Accept").PerformClick()
-            End Sub, {"all"})
+        ExportOther(OutFil)
         Dim Osm As New System.Xml.XmlDocument()
         Osm.Load(OutFil)
         Dim Tag As System.Xml.XmlElement = CType(Osm.SelectSingleNode("//tag"), System.Xml.XmlElement)
@@ -180,13 +174,7 @@ Public Class MapJobsTests
         SupExtEntity.SetExtended(Pln, New Dictionary(Of String, String) From {{"OWNER", "Smith & Sons"}}, "DSMW_XDATA")
         PrjKit.Add(Pln)
         Dim OutFil As String = PrjKit.TempPath("track.gpx")
-        ShownDialog(Sub() Application.ShowModalDialog(New MapExport),
-            Sub(f)
-                Find(Of RadioButton)(f, "OptOth").Checked = True
-                Find(Of TextBox)(f, "TarFil").Text = OutFil
-                Find(Of Button)(f, "ObjSel").PerformClick()
-                Find(Of Button)(f, "Accept").PerformClick()
-            End Sub, {"all"})
+        ExportOther(OutFil)
         Dim Gpx As New System.Xml.XmlDocument()
         Gpx.Load(OutFil)
         Assert.Equal("Smith & Sons", Gpx.SelectSingleNode("//extensions/OWNER").InnerText)

@@ -671,12 +671,8 @@ Public Class SurfaceJobsTests
         Assert.Equal(SdPlane(15, 25), Grd.ElevationAt(New Point3d(15, 25, 0)), 4)
     End Sub
 
-    <Fact>
-    Public Sub SurFilCvt_ConvertsTinFileToLandXml()
-        NewDrawing()
-        Dim Dir As String = SdScratch()
-        Dim Src As String = SdTinFile(Path.Combine(Dir, "hill.mst"))
-        Dim Tar As String = Path.Combine(Dir, "Lee's hill.xml")
+    ' Converts one TIN surface file into another through SurConvert's single-file page.
+    Private Shared Sub ConvertTin(Src As String, Tar As String)
         SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
                 Sub(f)
                     Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
@@ -687,6 +683,15 @@ Public Class SurfaceJobsTests
                     Find(Of TextBox)(f, "TarFil").Text = Tar
                     Find(Of Button)(f, "Accept").PerformClick()
                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SurFilCvt_ConvertsTinFileToLandXml()
+        NewDrawing()
+        Dim Dir As String = SdScratch()
+        Dim Src As String = SdTinFile(Path.Combine(Dir, "hill.mst"))
+        Dim Tar As String = Path.Combine(Dir, "Lee's hill.xml")
+        ConvertTin(Src, Tar)
         Dim Back As New TinSurface
         Behind(Sub() Back.LoadFile(Tar))
         Assert.Equal(32, Back.GetTriangleIds.Count)
@@ -721,16 +726,7 @@ Public Class SurfaceJobsTests
             Env.Write(New Byte(31) {})
         End Using
         Dim Tar As String = Path.Combine(Dir, "arc.xml")
-        SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
-                Sub(f)
-                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
-                    Tab.SelectedTab = Tab.TabPages("CnvSng")
-                    Find(Of RadioButton)(f, "SrcTin").PerformClick()
-                    Find(Of RadioButton)(f, "TarTin").PerformClick()
-                    Find(Of TextBox)(f, "SrcFil").Text = Path.Combine(Dir, "tdenv.adf")
-                    Find(Of TextBox)(f, "TarFil").Text = Tar
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub)
+        ConvertTin(Path.Combine(Dir, "tdenv.adf"), Tar)
         Dim Back As New TinSurface
         Behind(Sub() Back.LoadFile(Tar))
         Assert.Equal(32, Back.GetTriangleIds.Count)
