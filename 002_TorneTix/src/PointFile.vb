@@ -155,8 +155,9 @@ Public Class PointFile
                                 .Easting = ToDouble(ImpLst(FmtLst.IndexOf("E")).Trim)
                                 .Elevation = ToDouble(ImpLst(FmtLst.IndexOf("Z")).Trim)
                                 ' A description is read only when the format lists exactly five
-                                ' fields.
-                                If FmtLst.Count = 5 Then
+                                ' fields and the line reaches the description field; otherwise it
+                                ' stays empty.
+                                If FmtLst.Count = 5 AndAlso ImpLst.Count > FmtLst.IndexOf("D") Then
                                     .RawDescription = ImpLst(FmtLst.IndexOf("D")).Trim
                                 End If
                             End With

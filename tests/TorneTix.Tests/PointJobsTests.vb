@@ -361,6 +361,13 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntFilImpReadsATextLineWithoutADescription()
+        NewWithPoints()
+        ImportFile(PtFile("nodes.txt", "1,200,100,10", "2,240,130,14,CP"))
+        Assert.Equal({"1 100,200,10 ", "2 130,240,14 CP"}, PtAll())
+    End Sub
+
+    <Fact>
     Public Sub PntFilImpMovesTheSelectedFileToTheBottom()
         NewWithPoints()
         Dim Order As String() = Nothing
