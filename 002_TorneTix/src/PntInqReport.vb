@@ -76,7 +76,6 @@ Public Class PntInqReport
                         End If
                     End If
                 Next
-                Dim myS As Integer = 0
                 ' Rows come out in the key order of the sorted name index, which can differ from
                 ' the order of PntLst.
                 For Each myK As KeyValuePair(Of String, Integer) In myNam
@@ -125,11 +124,11 @@ Public Class PntInqReport
                                     myRow.Item(FldGrd(2, J).Value) = myPnt.FullDescription
                                 Case "PntLat:"                  '  Point Latitude
                                     If CnvPts.Count > 0 Then
-                                        myRow.Item(FldGrd(2, J).Value) = FmtLatitude(CnvPts(myS).Y, 2)
+                                        myRow.Item(FldGrd(2, J).Value) = FmtLatitude(CnvPts(myK.Value).Y, 2)
                                     End If
                                 Case "PntLon:"                  '  Point Longitude
                                     If CnvPts.Count > 0 Then
-                                        myRow.Item(FldGrd(2, J).Value) = FmtLongitude(CnvPts(myS).X, 2)
+                                        myRow.Item(FldGrd(2, J).Value) = FmtLongitude(CnvPts(myK.Value).X, 2)
                                     End If
                                 Case "PntLay:"                  '  Point Layer
                                     myRow.Item(FldGrd(2, J).Value) = myPnt.Layer
@@ -147,7 +146,6 @@ Public Class PntInqReport
                             End Select
                         End If
                     Next
-                    myS += 1
                 Next
                 ' RepFtr is never assigned in this class and is passed along as it stands.
                 ReportGenerate(WebWin, RepTit, RepHdr, RepTbl, RepFtr)
@@ -181,8 +179,10 @@ Public Class PntInqReport
                 End If
                 If Project.SystemAssigned Then
                     ' CnvPts is filled only when Project.SystemAssigned is set; while it is empty,
-                    ' the latitude and longitude cells are left blank.
-                    CnvPts = Project.ToLatLon(PointList.Locations(PntLst), False)
+                    ' the latitude and longitude cells are left blank. It holds one entry for each
+                    ' point of PntLst, in the same order, so a row finds its point's entry by the
+                    ' point's index.
+                    CnvPts = Project.ToLatLon(PntLst.ConvertAll(Function(myP) myP.Location), False)
                 End If
                 myT.Commit()
             End Using

@@ -640,6 +640,29 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntInqRepGivesEachPointItsOwnLatitudeAndLongitude()
+        PrjKit.Drawing("UTM84-15N")
+        PtAddPoints("", "2,510000,4990000,0,B", "1,500000,4983000,0,A", "3,500000,4983000,0,C")
+        Dim Rep As String = PtFile("latlon.htm")
+        Dim Tick = Sub(F As Form, Chk As Boolean)
+                       For Each Row As DataGridViewRow In Find(Of DataGridView)(F, "FldGrd").Rows
+                           If {"PntLat:", "PntLon:"}.Contains(Row.Cells(0).Value) Then Row.Cells(1).Value = Chk
+                       Next
+                   End Sub
+        PtDialog(New PntInqReport(),
+                    Sub(F)
+                        Tick(F, True)
+                        PtPart(Of ToolStripButton)(F, "GenRep").PerformClick()
+                        SupExtWebBrowser.SaveAsFile(Find(Of WebBrowser)(F, "WebWin"), Rep)
+                        Tick(F, False)
+                    End Sub)
+        Dim Geo As Point3d = Project.ToLatLon(New Point3d(500000, 4983000, 0))
+        Dim LatLon As String = Net.WebUtility.HtmlEncode(DotNetSupp.GenFormat.FmtLatitude(Geo.Y, 2) & "|" & DotNetSupp.GenFormat.FmtLongitude(Geo.X, 2)).Replace("|", "</td><td>")
+        Assert.Matches("<td>1</td>[^\n]*" & System.Text.RegularExpressions.Regex.Escape(LatLon), File.ReadAllText(Rep))
+        Assert.Matches("<td>3</td>[^\n]*" & System.Text.RegularExpressions.Regex.Escape(LatLon), File.ReadAllText(Rep))
+    End Sub
+
+    <Fact>
     Public Sub PntInqRepExportsTheTableInTheChosenFormat()
         NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
         ' The save dialog's file types: 0 all supported (by extension), 1 CSV, 2 dBase, 3 XML.
