@@ -66,13 +66,16 @@ Public Class PntInqReport
                 For I As Integer = 0 To FldGrd.RowCount - 1
                     If FldGrd(1, I).Value = True Then
                         Dim myFld As String = FldGrd(0, I).Value
+                        ' The column shows the Header cell text. DataTable column names must be
+                        ' unique, so a header that an earlier checked row already uses gets the
+                        ' column number added to its name, and the rows below fill the cells by
+                        ' column position.
+                        Dim myHdr As String = FldGrd(2, I).Value
+                        If RepTbl.Columns.Contains(myHdr) Then myHdr &= " (" & (RepTbl.Columns.Count + 1) & ")"
                         If myLst.Contains(myFld) Or myFld.StartsWith("X:") Then
-                            ' The column name is the Header cell text, and the rows below look up
-                            ' cells by that same text. Two checked rows with the same header would
-                            ' collide, because DataTable column names must be unique.
-                            RepTbl.Columns.Add(FldGrd(2, I).Value, GetType(String))
+                            RepTbl.Columns.Add(myHdr, GetType(String)).Caption = FldGrd(2, I).Value
                         Else
-                            RepTbl.Columns.Add(FldGrd(2, I).Value, GetType(Double))
+                            RepTbl.Columns.Add(myHdr, GetType(Double)).Caption = FldGrd(2, I).Value
                         End If
                     End If
                 Next
@@ -91,8 +94,11 @@ Public Class PntInqReport
                         myOK = True
                     End If
                     myRow = RepTbl.Rows.Add()
+                    ' The columns were added in the order of the checked rows.
+                    Dim myCol As Integer = -1
                     For J As Integer = 0 To FldGrd.RowCount - 1
                         If FldGrd(1, J).Value = True Then
+                            myCol += 1
                             Dim myFld As String = FldGrd(0, J).Value
                             Select Case myFld
                                 Case "AliSta:"                  '  Active Alignment Station
@@ -100,38 +106,38 @@ Public Class PntInqReport
                                         ' The "+" is a literal in the format, so 1234.5 with two
                                         ' decimals shows as "12+34.50". The decimal count is fixed
                                         ' here when the table is built.
-                                        myRow.Item(FldGrd(2, J).Value) = mySta.ToString("0+00." & StrDup(ToInteger(NumDec.Text), "0"))
+                                        myRow.Item(myCol) = mySta.ToString("0+00." & StrDup(ToInteger(NumDec.Text), "0"))
                                     End If
                                 Case "AliOfs:"                  '  Active Alignment Offset
                                     If myOK Then
-                                        myRow.Item(FldGrd(2, J).Value) = myOfs
+                                        myRow.Item(myCol) = myOfs
                                     End If
                                 Case "AliNam:"                  '  Active Alignment Name
                                     If myOK Then
-                                        myRow.Item(FldGrd(2, J).Value) = AliLst.Text.Replace("<none> | ", "")
+                                        myRow.Item(myCol) = AliLst.Text.Replace("<none> | ", "")
                                     End If
                                 Case "PntNum:"                  '  Point Number
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.Point
+                                    myRow.Item(myCol) = myPnt.Point
                                 Case "PntNor:"                  '  Point Northing
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.Northing
+                                    myRow.Item(myCol) = myPnt.Northing
                                 Case "PntEas:"                  '  Point Easting
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.Easting
+                                    myRow.Item(myCol) = myPnt.Easting
                                 Case "PntElv:"                  '  Point Elevation
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.Elevation
+                                    myRow.Item(myCol) = myPnt.Elevation
                                 Case "PntRaw:"                  '  Point Raw Description
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.RawDescription
+                                    myRow.Item(myCol) = myPnt.RawDescription
                                 Case "PntDes:"                  '  Point Full Description
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.FullDescription
+                                    myRow.Item(myCol) = myPnt.FullDescription
                                 Case "PntLat:"                  '  Point Latitude
                                     If CnvPts.Count > 0 Then
-                                        myRow.Item(FldGrd(2, J).Value) = FmtLatitude(CnvPts(myK.Value).Y, 2)
+                                        myRow.Item(myCol) = FmtLatitude(CnvPts(myK.Value).Y, 2)
                                     End If
                                 Case "PntLon:"                  '  Point Longitude
                                     If CnvPts.Count > 0 Then
-                                        myRow.Item(FldGrd(2, J).Value) = FmtLongitude(CnvPts(myK.Value).X, 2)
+                                        myRow.Item(myCol) = FmtLongitude(CnvPts(myK.Value).X, 2)
                                     End If
                                 Case "PntLay:"                  '  Point Layer
-                                    myRow.Item(FldGrd(2, J).Value) = myPnt.Layer
+                                    myRow.Item(myCol) = myPnt.Layer
                                 Case Else
                                     If myFld.StartsWith("X:") Then
                                         If myPnt.Extended.Count > 0 Then
@@ -139,7 +145,7 @@ Public Class PntInqReport
                                             ' The extended value is looked up by the Header cell
                                             ' text, which starts out as the extended field name.
                                             If myPnt.Extended.ContainsKey(myFtr) Then
-                                                myRow.Item(FldGrd(2, J).Value) = myPnt.Extended.Item(myFtr)
+                                                myRow.Item(myCol) = myPnt.Extended.Item(myFtr)
                                             End If
                                         End If
                                     End If

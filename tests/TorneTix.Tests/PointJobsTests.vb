@@ -663,6 +663,22 @@ Public Class PointJobsTests
     End Sub
 
     <Fact>
+    Public Sub PntInqRepShowsTwoCheckedFieldsThatShareAHeader()
+        NewDrawing()
+        PtTrans(Sub() Points.Add(New List(Of SurveyPoint) From {New SurveyPoint(New Point3d(100, 200, 10)) With {.Point = "1", .RawDescription = "IP", .Layer = "0", .Extended = New Dictionary(Of String, String) From {{"Description", "Iron pin"}}}}, False, ""))
+        Dim Rep As String = PtFile("samehdr.htm")
+        PtDialog(New PntInqReport(),
+                    Sub(F)
+                        For Each Row As DataGridViewRow In Find(Of DataGridView)(F, "FldGrd").Rows
+                            If "X".Equals(Row.Tag) Then Row.Cells(1).Value = True
+                        Next
+                        PtPart(Of ToolStripButton)(F, "GenRep").PerformClick()
+                        SupExtWebBrowser.SaveAsFile(Find(Of WebBrowser)(F, "WebWin"), Rep)
+                    End Sub)
+        Assert.Matches("<th>Description</th>.*<th>Description</th>[^\n]*\n<tr><td>1</td>.*<td>IP</td>.*<td>Iron pin</td>", File.ReadAllText(Rep))
+    End Sub
+
+    <Fact>
     Public Sub PntInqRepExportsTheTableInTheChosenFormat()
         NewWithPoints("1,100,200,10,IP", "2,130,240,14,CP")
         ' The save dialog's file types: 0 all supported (by extension), 1 CSV, 2 dBase, 3 XML.
