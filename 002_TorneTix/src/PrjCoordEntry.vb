@@ -409,6 +409,12 @@ Public Class PrjCoordEntry
         '-----
         If IsValid(EntOne.Text) And IsValid(EntTwo.Text) Then
             CanPrj = True
+            ' Grid and decimal methods take plain numbers only; other text is reported and kept
+            ' for correction, as with a missing entry method.
+            If UseEnt >= 1 And UseEnt <= 4 And Not (IsNumeric(EntOne.Text) And IsNumeric(EntTwo.Text)) Then
+                MsgBox("Value Must Be Numeric", vbExclamation + vbOKOnly, Me.Text)
+                Exit Sub
+            End If
             '-----
             ' account for different entry orders
             '-----

@@ -339,6 +339,23 @@ Public Class ProjectionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjCrdEntReportsATypedLatitudeThatIsNoNumberAndAddsNoRow()
+        PrjKit.Drawing("")
+        Dim Rows As Integer = -1
+        ShownDialog(Sub() Application.ShowModalDialog(New PrjCoordEntry),
+            Sub(f)
+                Find(Of TextBox)(f, "SrcTxt").Text = "LL84"
+                Find(Of TextBox)(f, "TarTxt").Text = "UTM84-15N"
+                Find(Of RadioButton)(f, "Entry3").PerformClick()
+                Find(Of TextBox)(f, "EntOne").Text = "45 north"
+                Find(Of TextBox)(f, "EntTwo").Text = "-93"
+                Find(Of Button)(f, "PrcEnt").PerformClick()
+                Rows = Find(Of DataGridView)(f, "ResGrd").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)
+            End Sub)
+        Assert.Equal(0, Rows)
+    End Sub
+
+    <Fact>
     Public Sub PrjExlPrcConvertsTheRowsOfTheRunningSpreadsheet()
         PrjKit.Drawing("")
         Dim Xls As Object = CreateObject("Excel.Application")
