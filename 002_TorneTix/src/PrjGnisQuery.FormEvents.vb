@@ -148,9 +148,16 @@ Partial Public Class PrjGnisQuery
             ' Without a resolver, LoadXml does not fetch external DTDs or entities named in the
             ' response.
             XmlDoc.XmlResolver = Nothing
-            ' Malformed XML throws here, and nothing in this handler catches it. In that case
-            ' layout stays suspended and the wait cursor stays on.
-            XmlDoc.LoadXml(StrUrl)
+            ' Text that is not XML, such as an error page, goes to the command line like a failed
+            ' request, and the grid and cursor are given back.
+            Try
+                XmlDoc.LoadXml(StrUrl)
+            Catch ExcAny
+                EchoString(ActEdt, ExcAny.ToString, True)
+                ResGrd.ResumeLayout()
+                Me.Cursor = Cursors.Default
+                Exit Sub
+            End Try
             ' Each child of the root element is one feature. Its child elements are the fields,
             ' matched by name below, and elements with other names are ignored.
             FtrNod = XmlDoc.DocumentElement.ChildNodes

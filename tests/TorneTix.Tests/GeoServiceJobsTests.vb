@@ -105,6 +105,42 @@ Public Class GeoServiceJobsTests
         Assert.Equal("Lewis & Clark Summit", Nam)
     End Sub
 
+    ''' <summary>Queries "Bear" places from a loopback server that answers the body given, and checks the form before it closes.</summary>
+    Private Sub GnisAnswering(body As String, check As Action(Of PrjGnisQuery))
+        Dim Lsn As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Lsn.Start()
+        Lsn.BeginAcceptTcpClient(Sub(ar)
+                                     Using Cli As Net.Sockets.TcpClient = Lsn.EndAcceptTcpClient(ar), Str As IO.Stream = Cli.GetStream()
+                                         Str.Read(New Byte(8191) {}, 0, 8192)
+                                         Dim Buf As Byte() = System.Text.Encoding.UTF8.GetBytes("HTTP/1.0 200 OK" & vbCrLf & vbCrLf & body)
+                                         Str.Write(Buf, 0, Buf.Length)
+                                     End Using
+                                 End Sub, Nothing)
+        Try
+            PrjKit.KeepSettings("PrjGnsQue", {"SrvUrl"}, {"http://geonames.usgs.gov/pls/gnis/"},
+                Sub()
+                    GenRegistry.RegPutValue("MapWorks", "PrjGnsQue", "SrvUrl", "http://127.0.0.1:" & CType(Lsn.LocalEndpoint, Net.IPEndPoint).Port & "/")
+                    Using Frm As New PrjGnisQuery
+                        Frm.Show()
+                        Find(Of TextBox)(Frm, "FeaNam").Text = "Bear"
+                        Find(Of Button)(Frm, "Process").PerformClick()
+                        check(Frm)
+                    End Using
+                End Sub)
+        Finally
+            Lsn.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrjGnsQueGivesTheFormBackWhenTheServiceAnswersAnErrorPage()
+        GnisAnswering("<html><body>Service unavailable<br></body></html>",
+            Sub(f)
+                Assert.Same(Cursors.Default, f.Cursor)
+                Assert.Equal(0, Find(Of DataGridView)(f, "ResGrd").Rows.Count)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub PrjOsmImpDrawsTheWaysOfThePickedWindow()
         PrjKit.KeepSettings("PrjOsmImp", {"LicAcc"}, {"False"},
