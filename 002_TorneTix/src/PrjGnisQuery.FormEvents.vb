@@ -184,7 +184,7 @@ Partial Public Class PrjGnisQuery
                             ' An empty ELEVATION still puts the empty text in the grid but leaves
                             ' the running elevation unchanged.
                             If AttNod.InnerText.Length > 0 Then
-                                DblElv = CDbl(AttNod.InnerText)
+                                DblElv = Val(AttNod.InnerText)
                             End If
                         Case "FEATURE_NAME"
                             ResGrd.Rows.Item(IntExt).Cells(5).Value = AttNod.InnerText
@@ -198,13 +198,12 @@ Partial Public Class PrjGnisQuery
                             ResGrd.Rows.Item(IntExt).Cells(9).Value = AttNod.InnerText
                         Case "FEAT_LATITUDE_NMBR"
                             ResGrd.Rows.Item(IntExt).Cells(10).Value = AttNod.InnerText
-                            ' There is no empty check here, unlike elevation. CDbl throws on empty
-                            ' or non-numeric text and follows the current culture's decimal
-                            ' separator, and this handler does not catch it.
-                            DblLat = CDbl(AttNod.InnerText)
+                            ' The service writes numbers with a point whatever the user's culture,
+                            ' and Val reads them so; empty text gives 0, which leaves the row unticked.
+                            DblLat = Val(AttNod.InnerText)
                         Case "FEAT_LONGITUDE_NMBR"
                             ResGrd.Rows.Item(IntExt).Cells(11).Value = AttNod.InnerText
-                            DblLon = CDbl(AttNod.InnerText)
+                            DblLon = Val(AttNod.InnerText)
                     End Select
                 Next
                 Call ProgressBump(ActEdt)
@@ -218,10 +217,10 @@ Partial Public Class PrjGnisQuery
             ' must keep the same count and order as the grid rows.
             PntTrn = Project.FromLatLon(PntFts, -1)
             For RowIdx = 0 To ResGrd.Rows.Count - 1
-                ' Latitude and longitude cells still hold the service's text, and comparing with 0
-                ' converts it to a number. Rows with zero or missing latitude or longitude stay
-                ' unticked and get no converted coordinates. The plot skips them by the same test.
-                If ResGrd.Rows.Item(RowIdx).Cells(10).Value <> 0 And ResGrd.Rows.Item(RowIdx).Cells(11).Value <> 0 Then
+                ' Latitude and longitude cells still hold the service's text, and Val reads it as a
+                ' number. Rows with zero, empty or missing latitude or longitude stay unticked and
+                ' get no converted coordinates. The plot skips them by the same test.
+                If Val(ResGrd.Rows.Item(RowIdx).Cells(10).Value) <> 0 And Val(ResGrd.Rows.Item(RowIdx).Cells(11).Value) <> 0 Then
                     ResGrd.Rows.Item(RowIdx).Cells(0).Value = True
                     ' X goes to cell 2 and Y to cell 3, and the plot reads cell 2 back as X and
                     ' cell 3 as Y. Both places must change together.
@@ -324,7 +323,7 @@ Partial Public Class PrjGnisQuery
                 If ResGrd.Rows.Item(RowIdx).Cells(0).Value = True Then
                     ' Tested again because a user can tick a row that never received converted
                     ' coordinates.
-                    If ResGrd.Rows.Item(RowIdx).Cells(10).Value <> 0 And ResGrd.Rows.Item(RowIdx).Cells(11).Value <> 0 Then
+                    If Val(ResGrd.Rows.Item(RowIdx).Cells(10).Value) <> 0 And Val(ResGrd.Rows.Item(RowIdx).Cells(11).Value) <> 0 Then
                         ' The feature type names the block. A "summit" row is inserted as block
                         ' "summit" when the drawing defines it, otherwise it is drawn as a point.
                         StrBlk = ResGrd.Rows.Item(RowIdx).Cells(9).Value

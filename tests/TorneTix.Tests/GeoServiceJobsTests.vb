@@ -142,6 +142,28 @@ Public Class GeoServiceJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGnsQueReadsTheServedCoordinatesInAnyNumberFormatAndLeavesAPlaceWithoutThem()
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim Rows As New List(Of Object())
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            GnisAnswering("<USGS><FEATURE><FEATURE_NAME>Bear Summit</FEATURE_NAME><FEAT_LATITUDE_NMBR>45.01</FEAT_LATITUDE_NMBR><FEAT_LONGITUDE_NMBR>-92.99</FEAT_LONGITUDE_NMBR><ELEVATION>307.5</ELEVATION></FEATURE>" &
+                          "<FEATURE><FEATURE_NAME>Bear Lake</FEATURE_NAME><FEAT_LATITUDE_NMBR></FEAT_LATITUDE_NMBR><FEAT_LONGITUDE_NMBR></FEAT_LONGITUDE_NMBR></FEATURE></USGS>",
+                Sub(f)
+                    For Each Row As DataGridViewRow In Find(Of DataGridView)(f, "ResGrd").Rows
+                        Rows.Add(Row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value).ToArray())
+                    Next
+                End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Dim Exp As Point3d = Project.FromLatLon(New Point3d(-92.99, 45.01, 307.5), -1)
+        Assert.Equal(2, Rows.Count)
+        Assert.True(New Point3d(CDbl(Rows(0)(2)), CDbl(Rows(0)(3)), CDbl(Rows(0)(4))).DistanceTo(Exp) < 0.01, Exp.ToString())
+        Assert.NotEqual(True, Rows(1)(0))
+    End Sub
+
+    <Fact>
     Public Sub PrjOsmImpDrawsTheWaysOfThePickedWindow()
         PrjKit.KeepSettings("PrjOsmImp", {"LicAcc"}, {"False"},
             Sub()
