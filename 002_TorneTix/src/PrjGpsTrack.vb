@@ -348,9 +348,12 @@ Public Class PrjGpsTrack
                                             Dim GetPnt As Point3d = CurPnt
                                             Dim GetElv As Double = ElevAtPoint(GetPnt, SurNam)
 
-                                            ' Elevations at or below -32000 are not applied.
+                                            ' Elevations at or below -32000 are not applied. The surface
+                                            ' elevation and the fix's height above it go to the row.
                                             If GetElv > -32000 Then
                                                 SetElevAbsolute(GetPnt, GetElv)
+                                                SurGrd.Item(2, I).Value = GetPnt.Z
+                                                SurGrd.Item(3, I).Value = CurPnt.Z - GetPnt.Z
                                             End If
 
                                         End If

@@ -373,6 +373,36 @@ Public Class PaletteJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGpsTrkShowsTheSurfaceElevationUnderTheFixAndTheHeightAboveIt()
+        PrjKit.Drawing("UTM84-15N")
+        CivTrans(Function() Surfaces.QuickMakeTin(New List(Of Point3d) From {New Point3d(499000, 4982000, 200), New Point3d(501000, 4982000, 200), New Point3d(500000, 4984000, 200)}, "GROUND"))
+        Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(PluginHost).Assembly.Location), "GpsDevice.exe")
+        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 44.999,-93,245 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+        AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
+        Try
+            Assert.Equal("/dev/ttyUSBtornetix", Dev.StandardOutput.ReadLine())
+            Dim Ctl As New PrjGpsTrack
+            AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
+            AppCommand.GpsTrk.Visible = True
+            Dim Com As ComboBox = Find(Of ComboBox)(Ctl, "ComLst")
+            Com.SelectedIndex = Com.Items.IndexOf("/dev/ttyUSBtornetix")
+            CType(FigDrawing.Tool(Ctl, "SurTog"), ToolStripButton).Checked = True
+            Find(Of Button)(Ctl, "GpsAct").PerformClick()
+            Dim Till As Date = Now.AddSeconds(15)
+            Do While Find(Of Control)(Ctl, "AltTxt").Text <> "250.0" AndAlso Now < Till
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+            Loop
+            Find(Of Button)(Ctl, "GpsAct").PerformClick()
+            Dim Sur As DataGridViewRow = Find(Of DataGridView)(Ctl, "SurGrd").Rows(0)
+            Assert.Equal({200.0, 50.0}, {Sur.Cells(2).Value, Sur.Cells(3).Value}.Select(Function(v) Math.Round(CDbl(v), 1)))
+        Finally
+            AppCommand.GpsTrk.Visible = False
+            Dev.StandardInput.Close()
+            Dev.WaitForExit(5000)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ImgThmRevRefreshListsAPhotoAddedToTheFolder()
         NewDrawing()
         Dim Dir As String = Path.Combine(PrjKit.Folder, "thumbs")
