@@ -222,10 +222,10 @@ Partial Public Class PrjGnisQuery
                 ' get no converted coordinates. The plot skips them by the same test.
                 If Val(ResGrd.Rows.Item(RowIdx).Cells(10).Value) <> 0 And Val(ResGrd.Rows.Item(RowIdx).Cells(11).Value) <> 0 Then
                     ResGrd.Rows.Item(RowIdx).Cells(0).Value = True
-                    ' X goes to cell 2 and Y to cell 3, and the plot reads cell 2 back as X and
-                    ' cell 3 as Y. Both places must change together.
-                    ResGrd.Rows.Item(RowIdx).Cells(2).Value = PntTrn(RowIdx).X
-                    ResGrd.Rows.Item(RowIdx).Cells(3).Value = PntTrn(RowIdx).Y
+                    ' Y goes to cell 2 (Northing) and X to cell 3 (Easting), and the plot reads
+                    ' cell 2 back as Y and cell 3 as X. Both places must change together.
+                    ResGrd.Rows.Item(RowIdx).Cells(2).Value = PntTrn(RowIdx).Y
+                    ResGrd.Rows.Item(RowIdx).Cells(3).Value = PntTrn(RowIdx).X
                     ' Overwrites the service's elevation text with the converted Z, which the plot
                     ' then uses as insertion height.
                     ResGrd.Rows.Item(RowIdx).Cells(4).Value = PntTrn(RowIdx).Z
@@ -327,8 +327,8 @@ Partial Public Class PrjGnisQuery
                         ' The feature type names the block. A "summit" row is inserted as block
                         ' "summit" when the drawing defines it, otherwise it is drawn as a point.
                         StrBlk = ResGrd.Rows.Item(RowIdx).Cells(9).Value
-                        DlbEas = ResGrd.Rows.Item(RowIdx).Cells(2).Value
-                        DlbNor = ResGrd.Rows.Item(RowIdx).Cells(3).Value
+                        DlbNor = ResGrd.Rows.Item(RowIdx).Cells(2).Value
+                        DlbEas = ResGrd.Rows.Item(RowIdx).Cells(3).Value
                         ' For rows passing the test above this is the converted Z, not the
                         ' service's elevation text.
                         DlbVal = ResGrd.Rows.Item(RowIdx).Cells(4).Value

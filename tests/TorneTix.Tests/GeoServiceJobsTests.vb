@@ -85,6 +85,7 @@ Public Class GeoServiceJobsTests
             Dim Geo As New Point3d(-93.0 + 0.01 * (Idx + 1), 45.0 + 0.01 * (Idx + 1), 0)
             Dim Exp As Point3d = Project.FromLatLon(New Point3d(Geo.X, Geo.Y, Math.Round(Ground(Geo), 1)), -1)
             Assert.Equal("Utah", Rows(Idx)(6))
+            Assert.True(Math.Abs(CDbl(Rows(Idx)(2)) - Exp.Y) + Math.Abs(CDbl(Rows(Idx)(3)) - Exp.X) < 0.01, "Northing, Easting")
             Assert.True(Pts(Idx).Position.DistanceTo(Exp) < 0.01, Pts(Idx).Position.ToString() & " " & Exp.ToString())
         Next
     End Sub
@@ -159,7 +160,7 @@ Public Class GeoServiceJobsTests
         End Try
         Dim Exp As Point3d = Project.FromLatLon(New Point3d(-92.99, 45.01, 307.5), -1)
         Assert.Equal(2, Rows.Count)
-        Assert.True(New Point3d(CDbl(Rows(0)(2)), CDbl(Rows(0)(3)), CDbl(Rows(0)(4))).DistanceTo(Exp) < 0.01, Exp.ToString())
+        Assert.True(New Point3d(CDbl(Rows(0)(3)), CDbl(Rows(0)(2)), CDbl(Rows(0)(4))).DistanceTo(Exp) < 0.01, Exp.ToString())
         Assert.NotEqual(True, Rows(1)(0))
     End Sub
 
