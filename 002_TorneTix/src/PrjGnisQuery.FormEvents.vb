@@ -161,9 +161,9 @@ Partial Public Class PrjGnisQuery
             ' Each child of the root element is one feature. Its child elements are the fields,
             ' matched by name below, and elements with other names are ignored.
             FtrNod = XmlDoc.DocumentElement.ChildNodes
-            ' These are reset only once, not per feature. A feature missing latitude, longitude or
-            ' elevation, or with an empty elevation, reuses the previous feature's value in its
-            ' point. The converted Z written back to the grid then carries that value too.
+            ' Latitude and longitude are reset only once, not per feature. A feature missing them
+            ' reuses the previous feature's values in its point, but its row stays unticked below.
+            ' The elevation is reset again for each feature.
             DblLon = 0
             DblLat = 0
             DblElv = 0
@@ -175,14 +175,15 @@ Partial Public Class PrjGnisQuery
             For Each ChdNod In FtrNod
                 ' Rows.Add returns the new row's index, used for every cell of this feature.
                 IntExt = ResGrd.Rows.Add 'Create a row
+                DblElv = 0
                 For Each AttNod In ChdNod
                     Select Case AttNod.Name
                         Case "FEATURE_ID_NMBR"
                             ResGrd.Rows.Item(IntExt).Cells(1).Value = AttNod.InnerText
                         Case "ELEVATION"
                             ResGrd.Rows.Item(IntExt).Cells(4).Value = AttNod.InnerText
-                            ' An empty ELEVATION still puts the empty text in the grid but leaves
-                            ' the running elevation unchanged.
+                            ' An empty ELEVATION still puts the empty text in the grid and leaves
+                            ' the feature's elevation at 0.
                             If AttNod.InnerText.Length > 0 Then
                                 DblElv = Val(AttNod.InnerText)
                             End If

@@ -165,6 +165,15 @@ Public Class GeoServiceJobsTests
     End Sub
 
     <Fact>
+    Public Sub PrjGnsQueGivesAPlaceWithoutElevationNotThatOfThePlaceBefore()
+        Dim Elv As New List(Of Object)
+        GnisAnswering("<USGS><FEATURE><FEAT_LATITUDE_NMBR>45.01</FEAT_LATITUDE_NMBR><FEAT_LONGITUDE_NMBR>-92.99</FEAT_LONGITUDE_NMBR><ELEVATION>307.5</ELEVATION></FEATURE>" &
+                      "<FEATURE><FEAT_LATITUDE_NMBR>45.02</FEAT_LATITUDE_NMBR><FEAT_LONGITUDE_NMBR>-92.98</FEAT_LONGITUDE_NMBR><ELEVATION></ELEVATION></FEATURE></USGS>",
+            Sub(f) Elv.AddRange(Find(Of DataGridView)(f, "ResGrd").Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(4).Value)))
+        Assert.Equal(Project.FromLatLon(New Point3d(-92.98, 45.02, 0), -1).Z, CDbl(Elv(1)), 3)
+    End Sub
+
+    <Fact>
     Public Sub PrjOsmImpDrawsTheWaysOfThePickedWindow()
         PrjKit.KeepSettings("PrjOsmImp", {"LicAcc"}, {"False"},
             Sub()
