@@ -270,7 +270,7 @@ Public Class PrjGpsTrack
                         ' throws.
                         Dim LatDg0 As String = CurData(2).Substring(0, LatInt - 2)
                         Dim LatMin As String = CurData(2).Substring(LatInt - 2)
-                        Dim LatDec As Double = CDbl(LatDg0) + (CDbl(LatMin) / 60)
+                        Dim LatDec As Double = GenStrings.ToDouble(LatDg0) + (GenStrings.ToDouble(LatMin) / 60)
                         ' Only "N" keeps the value positive; any other hemisphere letter,
                         ' including an empty one, makes it negative.
                         Dim LatCrt As Double = IIf(CurData(3) = "N", Abs(LatDec), -Abs(LatDec))
@@ -279,7 +279,7 @@ Public Class PrjGpsTrack
                         Dim LonInt As Integer = CurData(4).IndexOf(".")
                         Dim LonDg0 As String = CurData(4).Substring(0, LonInt - 2)
                         Dim LonMin As String = CurData(4).Substring(LonInt - 2)
-                        Dim LonDec As Double = CDbl(LonDg0) + (CDbl(LonMin) / 60)
+                        Dim LonDec As Double = GenStrings.ToDouble(LonDg0) + (GenStrings.ToDouble(LonMin) / 60)
                         ' Only "E" keeps the value positive; anything else is taken as west.
                         Dim LonCrt As Double = IIf(CurData(5) = "E", Abs(LonDec), -Abs(LonDec))
 

@@ -372,34 +372,53 @@ Public Class PaletteJobsTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub PrjGpsTrkShowsTheSurfaceElevationUnderTheFixAndTheHeightAboveIt()
-        PrjKit.Drawing("UTM84-15N")
-        CivTrans(Function() Surfaces.QuickMakeTin(New List(Of Point3d) From {New Point3d(499000, 4982000, 200), New Point3d(501000, 4982000, 200), New Point3d(500000, 4984000, 200)}, "GROUND"))
+    ''' <summary>Shows the palette on the receiver stand-in's port as it sends the fixes, with the panel of the toggle on, until the altitude shows alt; gives the palette's control.</summary>
+    Private Shared Function Tracking(fixes As String, alt As Double, toggle As String) As PrjGpsTrack
         Dim Exe As String = Path.Combine(Path.GetDirectoryName(GetType(PluginHost).Assembly.Location), "GpsDevice.exe")
-        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ 44.999,-93,245 45,-93,250 /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+        Dim Dev As Process = Process.Start(New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, """" & Exe & """ " & fixes & " /dev/ttyUSBtornetix") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
         AppCommand.GpsTrk = New PaletteSet("PrjGpsTrk", Guid.NewGuid())
+        Dim Ctl As New PrjGpsTrack
         Try
             Assert.Equal("/dev/ttyUSBtornetix", Dev.StandardOutput.ReadLine())
-            Dim Ctl As New PrjGpsTrack
             AppCommand.GpsTrk.Add("PrjGpsTrk", Ctl)
             AppCommand.GpsTrk.Visible = True
             Dim Com As ComboBox = Find(Of ComboBox)(Ctl, "ComLst")
             Com.SelectedIndex = Com.Items.IndexOf("/dev/ttyUSBtornetix")
-            CType(FigDrawing.Tool(Ctl, "SurTog"), ToolStripButton).Checked = True
+            CType(FigDrawing.Tool(Ctl, toggle), ToolStripButton).Checked = True
             Find(Of Button)(Ctl, "GpsAct").PerformClick()
             Dim Till As Date = Now.AddSeconds(15)
-            Do While Find(Of Control)(Ctl, "AltTxt").Text <> "250.0" AndAlso Now < Till
+            Do While Find(Of Control)(Ctl, "AltTxt").Text <> alt.ToString("0.0") AndAlso Now < Till
                 Application.DoEvents() : Threading.Thread.Sleep(50)
             Loop
             Find(Of Button)(Ctl, "GpsAct").PerformClick()
-            Dim Sur As DataGridViewRow = Find(Of DataGridView)(Ctl, "SurGrd").Rows(0)
-            Assert.Equal({200.0, 50.0}, {Sur.Cells(2).Value, Sur.Cells(3).Value}.Select(Function(v) Math.Round(CDbl(v), 1)))
         Finally
             AppCommand.GpsTrk.Visible = False
             Dev.StandardInput.Close()
             Dev.WaitForExit(5000)
         End Try
+        Return Ctl
+    End Function
+
+    <Fact>
+    Public Sub PrjGpsTrkShowsTheSurfaceElevationUnderTheFixAndTheHeightAboveIt()
+        PrjKit.Drawing("UTM84-15N")
+        CivTrans(Function() Surfaces.QuickMakeTin(New List(Of Point3d) From {New Point3d(499000, 4982000, 200), New Point3d(501000, 4982000, 200), New Point3d(500000, 4984000, 200)}, "GROUND"))
+        Dim Sur As DataGridViewRow = Find(Of DataGridView)(Tracking("44.999,-93,245 45,-93,250", 250, "SurTog"), "SurGrd").Rows(0)
+        Assert.Equal({200.0, 50.0}, {Sur.Cells(2).Value, Sur.Cells(3).Value}.Select(Function(v) Math.Round(CDbl(v), 1)))
+    End Sub
+
+    <Fact>
+    Public Sub PrjGpsTrkReadsTheReceiversFixInAnyNumberFormat()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Tracking("45,-93,245 45.01,-92.99,250", 250, "TrkTog")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Dim Gps As Point3d = GetType(AppStartup).Assembly.GetType("TorneTix.AppSupport").GetField("AppLstGps").GetValue(Nothing)
+        Assert.True(Gps.DistanceTo(Project.FromLatLon(New Point3d(-92.99, 45.01, 250), -1)) < 0.01, Gps.ToString())
     End Sub
 
     <Fact>
