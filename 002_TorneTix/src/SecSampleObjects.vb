@@ -67,9 +67,9 @@ Public Class SecSampleObjects
                                         Dim AppDat As Array = _
                              Ent.GetXDataForApplication("DSMW_SECSRC").AsArray
                                         ' Xdata item 0 is the application name. Items 2 and 3 are
-                                        ' compared case-insensitively with the alignment and
-                                        ' series names, so only that alignment's series is erased.
-                                        If AliLst.Text.ToUpper = _
+                                        ' compared case-insensitively with the alignment handle and
+                                        ' series name, so only that alignment's series is erased.
+                                        If Ali.HorOid.Handle.ToString.ToUpper = _
                          CType(AppDat(2), AcDb.TypedValue).Value.ToString.ToUpper Then
                                             If SerNam.Text.ToUpper = _
                              CType(AppDat(3), AcDb.TypedValue).Value.ToString.ToUpper Then
@@ -180,7 +180,7 @@ Public Class SecSampleObjects
                 SerNam.Text = AliLst.Text & "-Sections"
                 SmpLst.Items.Clear()
                 SmpLst.Items.AddRange(ComSections.GetSeriesNames(Ali.HorOid).ToArray)
-                SmpLst.SelectedIndex = 0
+                If SmpLst.Items.Count > 0 Then SmpLst.SelectedIndex = 0
                 Trn.Commit()
             End Using
             ' OK stays disabled until this handler has run after initialisation.

@@ -310,6 +310,32 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecIntObjDeletePreviousReplacesTheSectionsOfTheEarlierRun()
+        NewDrawing()
+        Samples(50)
+        Contour(0, 30, 200, 30, 100)
+        Contour(0, 10, 200, 10, 98)
+        For Run As Integer = 1 To 2
+            PtDialog(New SecSampleObjects,
+                     Sub(f)
+                         Find(Of CheckedListBox)(f, "SecLay").SetItemChecked(0, True)
+                         Find(Of CheckBox)(f, "DelOld").Checked = True
+                         Find(Of Button)(f, "Accept").PerformClick()
+                     End Sub)
+        Next
+        Assert.Equal({"CL-Sections: 50,30,100 50,10,98"}, Sections())
+    End Sub
+
+    <Fact>
+    Public Sub SecIntObjLoadsForAnAlignmentWithoutSampleSeries()
+        NewDrawing()
+        CivAlign("CL", 1000, 0, 20, 200, 20)
+        Dim Named As String = Nothing
+        PtDialog(New SecSampleObjects, Sub(f) Named = Find(Of TextBox)(f, "SerNam").Text)
+        Assert.Equal("CL-Sections", Named)
+    End Sub
+
+    <Fact>
     Public Sub SecSmpSurMakesASectionOfTheSurfaceAtEachSample()
         SdPlaneTin("Ground")
         Samples(10, 30)
