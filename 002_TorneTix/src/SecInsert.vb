@@ -110,7 +110,8 @@ Public Class SecInsert
 
       'Init
       SecLst.Items.Clear()
-      Dim SecOrd As New SortedDictionary(Of Double, String)
+      ' Keyed by station, then name, so views of one station are all listed.
+      Dim SecOrd As New SortedDictionary(Of Tuple(Of Double, String), String)
 
       'Filter
       For Each BlkNam As String In BlkLst
@@ -120,17 +121,16 @@ Public Class SecInsert
           Dim Pos As Integer = BlkNam.LastIndexOf(" ")
           Dim Ali As String = BlkNam.Substring(0, Pos)
           Dim Ind As String = BlkNam.Substring(Pos + 1)
-          If Ali.ToUpper = AliLst.Text.ToUpper Then
+          ' A suffix that is not numeric once "+" is removed is no station, so that block is passed over.
+          If Ali.ToUpper = AliLst.Text.ToUpper AndAlso IsNumeric(Ind.Replace("+", "")) Then
             Dim Val As Double = CDbl(Ind.Replace("+", ""))
-            ' Two names whose stations give the same number, such as "1+00" and "10+0" (both 100),
-            ' make Add throw. A suffix that is not numeric once "+" is removed makes CDbl throw.
-            SecOrd.Add(Val, BlkNam)
+            SecOrd.Add(Tuple.Create(Val, BlkNam), BlkNam)
           End If
 
         End If
       Next
       If SecOrd.Count > 0 Then
-        For Each SecRow As KeyValuePair(Of Double, String) In SecOrd
+        For Each SecRow As KeyValuePair(Of Tuple(Of Double, String), String) In SecOrd
           SecLst.Items.Add(SecRow.Value)
         Next
       End If

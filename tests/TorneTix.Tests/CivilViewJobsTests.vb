@@ -421,6 +421,16 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecInsMulListsViewsOfOneStationAndPassesOverNamesWithoutOne()
+        NewDrawing()
+        CivAlign("CL", 1000, 0, 20, 200, 20)
+        Views("CL 10+50.00", "CL 10+50.0", "CL 9+00.00", "CL REV+A")
+        Dim Listed As New List(Of String)
+        PtDialog(New SecInsert, Sub(f) Listed.AddRange(Find(Of CheckedListBox)(f, "SecLst").Items.Cast(Of String)()))
+        Assert.Equal({"CL 9+00.00", "CL 10+50.0", "CL 10+50.00"}, Listed)
+    End Sub
+
+    <Fact>
     Public Sub SecInsMulSheetArrayStartsTheNextColumnPastItsWidestView()
         NewDrawing()
         CivAlign("CL", 1000, 0, 20, 200, 20)
