@@ -74,13 +74,13 @@ Public Class SecSampleSurface
                                     ' two legs, 0 to 1 and 1 to 2. Each leg keeps its own azimuth.
                                     Dim aDeg As Double = SupExtMath.Azimuth(gPts(0), gPts(1))
                                     '
-                                    Dim mLen As Integer = CInt(SupExtMath.Distance(gPts(0), gPts(1), False) / SmpDis.Value)
+                                    Dim mLen As Integer = CInt(Math.Ceiling(Math.Round(SupExtMath.Distance(gPts(0), gPts(1), False) / SmpDis.Value, 9)))
                                     '
                                     For mCnt As Integer = 1 To mLen - 1
-                                        ' CInt rounds to nearest, with halves going to even. A
-                                        ' 35.0 leg at interval 10.0 gives CInt(3.5) = 4, so points
-                                        ' fall at 10, 20 and 30, then the endpoint at 35. A leg
-                                        ' shorter than half an interval adds no points between its
+                                        ' The count is rounded up, once a tiny rounding error in
+                                        ' the length is dropped. A 34.0 leg at interval 10.0 gives 4, so points
+                                        ' fall at 10, 20 and 30, then the endpoint at 34. A leg
+                                        ' no longer than an interval adds no points between its
                                         ' ends.
                                         iPts.Add(SupExtPoint3d.PointPolar(gPts(0), aDeg, SmpDis.Value * mCnt))
                                     Next
@@ -88,7 +88,7 @@ Public Class SecSampleSurface
                                     iPts.Add(gPts(1))
                                     Dim bDeg As Double = SupExtMath.Azimuth(gPts(1), gPts(2))
                                     '
-                                    Dim nLen As Integer = CInt(SupExtMath.Distance(gPts(1), gPts(2), False) / SmpDis.Value)
+                                    Dim nLen As Integer = CInt(Math.Ceiling(Math.Round(SupExtMath.Distance(gPts(1), gPts(2), False) / SmpDis.Value, 9)))
                                     '
                                     For mCnt As Integer = 1 To nLen - 1
                                         iPts.Add(SupExtPoint3d.PointPolar(gPts(1), bDeg, SmpDis.Value * mCnt))

@@ -336,6 +336,19 @@ Public Class CivilViewJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecSmpSurSamplesUpToTheLastIntervalOfALeg()
+        SdPlaneTin("Ground")
+        Samples(10)
+        PtDialog(New SecSampleSurface,
+                 Sub(f)
+                     Find(Of NumericUpDown)(f, "SmpDis").Value = 6
+                     Find(Of Button)(f, "Accept").PerformClick()
+                 End Sub)
+        ' Legs of 20 at interval 6 keep the points at 18.
+        Assert.Equal({"CL-Ground: 10,40,103 10,34,102.7 10,28,102.4 10,22,102.1 10,20,102 10,14,101.7 10,8,101.4 10,2,101.1 10,0,101"}, Sections())
+    End Sub
+
+    <Fact>
     Public Sub SecSmpSurMakesASectionOfTheSurfaceAtEachSample()
         SdPlaneTin("Ground")
         Samples(10, 30)
