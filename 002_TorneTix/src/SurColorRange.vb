@@ -191,10 +191,10 @@ Public Class SurColorRange
     Private Sub RngBld_Click(sender As Object, e As System.EventArgs) Handles RngBld.Click
         ' *** build range using specified values, bounded by min/max colors
 
-        If MinVal.Text.Length > 0 AndAlso MaxVal.Text.Length > 0 Then
-            ' Non-numeric Min or Max text returns silently and leaves the grid unchanged; only
-            ' blank text shows a message.
-            If IsNumeric(MinVal.Text) AndAlso IsNumeric(MaxVal.Text) Then
+        If MinVal.Text.Length > 0 AndAlso MaxVal.Text.Length > 0 AndAlso IntVal.Text.Length > 0 Then
+            ' Non-numeric Min, Max or Interval text, or a zero Interval, returns silently and
+            ' leaves the grid unchanged; only blank text shows a message.
+            If IsNumeric(MinVal.Text) AndAlso IsNumeric(MaxVal.Text) AndAlso IsNumeric(IntVal.Text) AndAlso CDbl(IntVal.Text) <> 0 Then
 
                 ' *** clear range data
 
@@ -236,7 +236,7 @@ Public Class SurColorRange
 
             End If
         Else
-            MsgBox("Min/Max Values Cannot Be Blank", MsgBoxStyle.Exclamation, Me.Text)
+            MsgBox("Min/Max/Interval Values Cannot Be Blank", MsgBoxStyle.Exclamation, Me.Text)
         End If
 
     End Sub

@@ -790,6 +790,22 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurColRng_BuildsNoRangeFromANonNumericOrZeroInterval()
+        NewDrawing()
+        SdShown(Sub() AcApp.ShowModalDialog(New SurColorRange),
+                Sub(f)
+                    SdItem(f, "MinVal").Text = "100"
+                    SdItem(f, "MaxVal").Text = "103"
+                    For Each Txt As String In {"x", "0"}
+                        SdItem(f, "IntVal").Text = Txt
+                        SdItem(f, "RngBld").PerformClick()
+                    Next
+                    Assert.Equal(1, Find(Of DataGridView)(f, "WrkGrd").RowCount)
+                    f.Close()
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SurGrdEdt_AddsToSelectedCellsAndSavesGrid()
         SdPlaneTin("Ground")
         Dim Dir As String = SdScratch()
