@@ -157,7 +157,7 @@ Public Class SurConvert
                                     Case Is = "CSV"
                                         Me.StaLbl.Text = "Writing the data to the export file."
                                         GenSystem.DoEvents()
-                                        OldTin.SaveFile(Me.TarFil.Text, Me.TinOpt)
+                                        SupExtPoint3d.Save(OldTin.Points, Me.TarFil.Text)
 
                                     Case Else
 

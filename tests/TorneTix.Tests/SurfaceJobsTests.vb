@@ -671,14 +671,14 @@ Public Class SurfaceJobsTests
         Assert.Equal(SdPlane(15, 25), Grd.ElevationAt(New Point3d(15, 25, 0)), 4)
     End Sub
 
-    ' Converts one TIN surface file into another through SurConvert's single-file page.
-    Private Shared Sub ConvertTin(Src As String, Tar As String)
+    ' Converts one TIN surface file into another (or the target type TarBtn) through SurConvert's single-file page.
+    Private Shared Sub ConvertTin(Src As String, Tar As String, Optional TarBtn As String = "TarTin")
         SdShown(Sub() AcApp.ShowModalDialog(New SurConvert),
                 Sub(f)
                     Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
                     Tab.SelectedTab = Tab.TabPages("CnvSng")
                     Find(Of RadioButton)(f, "SrcTin").PerformClick()
-                    Find(Of RadioButton)(f, "TarTin").PerformClick()
+                    Find(Of RadioButton)(f, TarBtn).PerformClick()
                     Find(Of TextBox)(f, "SrcFil").Text = Src
                     Find(Of TextBox)(f, "TarFil").Text = Tar
                     Find(Of Button)(f, "Accept").PerformClick()
@@ -696,6 +696,17 @@ Public Class SurfaceJobsTests
         Behind(Sub() Back.LoadFile(Tar))
         Assert.Equal(32, Back.GetTriangleIds.Count)
         Assert.Equal(SdPlane(26, 14), Back.ElevationAt(New Point3d(26, 14, 0)), 4)
+    End Sub
+
+    <Fact>
+    Public Sub SurFilCvt_WritesTinPointsForCsvTarget()
+        NewDrawing()
+        Dim Dir As String = SdScratch()
+        Dim Tar As String = Path.Combine(Dir, "hill.txt")
+        ConvertTin(SdTinFile(Path.Combine(Dir, "hill.mst")), Tar, "TarCsv")
+        Dim Pts As String()() = File.ReadAllLines(Tar).Select(Function(l) l.Split(","c)).ToArray()
+        Assert.Equal(25, Pts.Length)
+        Assert.All(Pts, Sub(p) Assert.Equal(SdPlane(Val(p(0)), Val(p(1))), Val(p(2)), 6))
     End Sub
 
     <Fact>
