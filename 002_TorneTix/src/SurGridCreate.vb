@@ -52,8 +52,8 @@ Public Class SurGridCreate
             Using AcTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim SurNam As String = DateTimeKey(Nothing)
 
-                ' The bounds are the extents from the last object pick, not from the source data,
-                ' and the cell size is parsed from CelSiz.
+                ' The bounds are the extents from the last object pick (a TIN file source gets its
+                ' own extents below), and the cell size is parsed from CelSiz.
                 Dim AcGrd As New GridSurface(SurNam, New Extents3d(MinPnt, MaxPnt), ToDouble(CelSiz.Text))
 
                 If SngObj.Checked = True Then
@@ -114,6 +114,7 @@ Public Class SurGridCreate
                     Dim AcTin As New TinSurface
 
                     AcTin.LoadFile(SrcInf.Text)
+                    AcGrd = New GridSurface(SurNam, AcTin.Extents, ToDouble(CelSiz.Text))
 
                     AcGrd.ApplyTriangulation(AcTin)
 

@@ -578,6 +578,26 @@ Public Class SurfaceJobsTests
         Assert.InRange(Grd.ElevationAt(New Point3d(5, 5, 0)), -100.0, -94.0)
     End Sub
 
+    <Fact>
+    Public Sub SurGrdMak_GridsTinFileOverItsExtents()
+        NewDrawing()
+        Dim Src As String = SdTinFile(Path.Combine(SdScratch(), "hill.mst"))
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGridCreate),
+                Sub(f)
+                    Dim Tab As TabControl = Find(Of TabControl)(f, "TabCon")
+                    Tab.SelectedTab = Tab.TabPages("SngPag")
+                    Find(Of RadioButton)(f, "SngTin").Checked = True
+                    Find(Of TextBox)(f, "SrcInf").Text = Src
+                    Find(Of TextBox)(f, "CelSiz").Text = "5"
+                    Find(Of RadioButton)(f, "SngDwg").Checked = True
+                    Find(Of ComboBox)(f, "SngNam").Text = "TinGrid"
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub)
+        Dim Elev As Double
+        Behind(Sub() Elev = Surfaces.ElevAtPoint(New Point3d(15, 25, 0), "TinGrid"))
+        Assert.Equal(SdPlane(15, 25), Elev, 4)
+    End Sub
+
     ''' <summary>Rebuilds the drawing's objects (all chosen) into a TIN stored under name, in the TIN rebuild dialog.</summary>
     Private Sub RebuildTin(name As String)
         SdShown(Sub() AcApp.ShowModalDialog(New SurTinRecon),
