@@ -462,11 +462,15 @@ Public Module SupExtTransform
                 SetPoints = True
             Case "AcDbSubDMesh"
                 Using ChkObj As SubDMesh = ChkOid.GetObject(OpenMode.ForWrite)
-                    ChkObj.Vertices.Clear()
+                    ' Vertices is a copy, so the new vertices are set back with the mesh's faces.
+                    Dim VtxCol As Point3dCollection = ChkObj.Vertices
+                    VtxCol.Clear()
                     For i As Integer = 0 To PntLst.Count - 1
-                        ChkObj.Vertices(i) = PntLst(i)
+                        VtxCol.Add(PntLst(i))
                     Next
+                    ChkObj.SetSubDMesh(VtxCol, ChkObj.FaceArray, ChkObj.SmoothLevel)
                 End Using
+                SetPoints = True
             Case "AcDbText"
                 Using ChkObj As DBText = ChkOid.GetObject(OpenMode.ForWrite)
                     ChkObj.Position = PntLst(0)

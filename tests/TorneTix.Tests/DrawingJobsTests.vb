@@ -139,6 +139,16 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub ScaleXyzScalesTheVerticesOfAMesh()
+        NewDrawing()
+        Dim Msh As New SubDMesh
+        Msh.SetSubDMesh(New Point3dCollection({New Point3d(1, 1, 1), New Point3d(11, 1, 1), New Point3d(1, 11, 2)}), New Int32Collection({3, 0, 1, 2}), 0)
+        Dim H As String = Add(Msh)
+        Behind(Job("GenCmdUtils.ScaleXYZ"), "all", "1,1,0", "2", "3", "4")
+        Assert.Equal(New Point3d(21, 1, 4), Rounded3(CType(ByHandle(H), SubDMesh).Vertices(1)))
+    End Sub
+
+    <Fact>
     Public Sub UnitConvertPrintsTheFactorFromTheAlternateUnits()
         ' A drawing in a metric system (units 6, metres); feet (2) are the alternate.
         PrjKit.Drawing("UTM84-15N")
