@@ -193,9 +193,8 @@ Partial Public Class MapFile
               PntStr &= IIf(LinInd > 0, " ", "")
               PntStr &= String.Format("{0} {1} {2}", EntPts(LinInd).X, EntPts(LinInd).Y, EntPts(LinInd).Z)
             Next
-            OutStr.AppendLine(StrDup(2, vbTab) & "<gml:id='" & CStr(CurEnt.ObjectId.Handle.Value) & "'>")
             OutStr.AppendLine(StrDup(2, vbTab) & "<gml:curveProperty>")
-            OutStr.AppendLine(StrDup(3, vbTab) & "<gml:LineString srsName='EPSG:" & EpsCod & "' srsDimension='3'>")
+            OutStr.AppendLine(StrDup(3, vbTab) & "<gml:LineString gml:id='" & CStr(CurEnt.ObjectId.Handle.Value) & "' srsName='EPSG:" & EpsCod & "' srsDimension='3'>")
             OutStr.AppendLine(StrDup(4, vbTab) & "<gml:posList>" & PntStr.Trim & "</gml:posList>")
             OutStr.AppendLine(StrDup(3, vbTab) & "</gml:LineString>")
             OutStr.AppendLine(StrDup(2, vbTab) & "</gml:curveProperty>")

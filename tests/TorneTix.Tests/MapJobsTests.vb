@@ -181,6 +181,17 @@ Public Class MapJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilExpWritesGmlOfALineThatLoadsAsXml()
+        PrjKit.Drawing("UTM84-15N")
+        PrjKit.Add(PrjKit.Pline(False, 500000, 4982950, 510000, 4990000))
+        Dim OutFil As String = PrjKit.TempPath("road.gml")
+        ExportOther(OutFil)
+        Dim Gml As New System.Xml.XmlDocument()
+        Gml.Load(OutFil)
+        Assert.Equal("500000 4982950 0 510000 4990000 0", Gml.GetElementsByTagName("gml:posList")(0).InnerText)
+    End Sub
+
+    <Fact>
     Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
         PrjKit.Drawing("UTM84-15N")
         Dim BlnFil As String = PrjKit.TempPath("trail.bln")
