@@ -1491,8 +1491,10 @@ Public Module MapLabels
                 If Not AttDic.ContainsKey("TAGATT") Then Continue For
                 Dim TagStr As String = AttDic("TAGATT")
                 ' The number is read from the second character onward, so this expects a
-                ' one-letter prefix such as L or C. For example, "L12" gives 12.
+                ' one-letter prefix such as L or C. For example, "L12" gives 12; a tag whose
+                ' remainder is not a number, such as "LA", is skipped.
                 If Not TagStr.StartsWith(TblTyp) Then Continue For
+                If Not IsNumeric(TagStr.Substring(1)) Then Continue For
 
                 'EVALUATE VALUE
                 LasVal = Math.Max(LasVal, CInt(TagStr.Substring(1)))

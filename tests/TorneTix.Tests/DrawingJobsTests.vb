@@ -401,6 +401,21 @@ Public Class DrawingJobsTests
     End Sub
 
     <Fact>
+    Public Sub LineTableNumbersOnPastATagEditedToText()
+        NewDrawing()
+        Add(New Line(New Point3d(0, 0, 0), New Point3d(0, 10, 0)))
+        Add(New Line(New Point3d(20, 0, 0), New Point3d(20, 10, 0)))
+        Behind(Job("MapLabels.LineCurveTable", "L"), "Add", "0,5", "")
+        Dim Tag As BlockReference = OfType(Of BlockReference)().Single()
+        Using Tr As Transaction = Tag.Database.TransactionManager.StartTransaction()
+            CType(Tr.GetObject(Tag.AttributeCollection(0), OpenMode.ForWrite), AttributeReference).TextString = "LA"
+            Tr.Commit()
+        End Using
+        Behind(Job("MapLabels.LineCurveTable", "L"), "Add", "20,5", "")
+        Assert.Equal({"LA", "L1"}, OfType(Of BlockReference)().Select(Function(b) CivAttributes(b).Single().Split("="c)(1)))
+    End Sub
+
+    <Fact>
     Public Sub CurveThroughAPointTangentToTwoSegments()
         NewDrawing()
         Add(New Line(New Point3d(-50, 0, 0), New Point3d(100, 0, 0)))
