@@ -78,8 +78,11 @@ Public Class DrwMapGrid
 
                     ' In tics mode only a short vertical stroke is drawn at each crossing. The
                     ' matching horizontal stroke comes from the second loop, so together they form
-                    ' a cross.
+                    ' a cross. A stroke across the bottom or top edge is that side's tic mark and is
+                    ' drawn only when the side is checked.
                     For iy As Double = lb To lt Step lr
+
+                        If (iy = lb And Not TicBot.Checked) Or (iy = lt And Not TicTop.Checked) Then Continue For
 
                         yl = iy - lb - ts
                         yb = iy - lb + ts
@@ -150,7 +153,10 @@ Public Class DrwMapGrid
 
                 Else
 
+                    ' A stroke across the left or right edge is that side's tic mark.
                     For ix As Double = ls To ll Step iv
+
+                        If (ix = ls And Not TicLft.Checked) Or (ix = ll And Not TicRgt.Checked) Then Continue For
 
                         xb = ix - ls - ts
                         xl = ix - ls + ts

@@ -184,8 +184,9 @@ Public Class FigureLabelJobsTests
         Assert.Equal({"A=2", "B=1"}, Rows)
     End Sub
 
-    <Fact>
-    Public Sub MapGridDrawsTicsAndLabelsAtEachInterval()
+    ' Draws the grid of 1000-1200 E by 5000-5100 N at 100 in tics mode, labelled on every side,
+    ' with tic marks on the sides given.
+    Private Shared Function MapGrid(ParamArray ticSides As String()) As BlockReference
         NewDrawing()
         ShownDialog(Sub() AcApp.ShowModalDialog(NewForm("DrwMapGrid")),
                     Sub(f)
@@ -194,12 +195,17 @@ Public Class FigureLabelJobsTests
                             Find(Of Control)(f, Box(0)).Text = Box(1)
                         Next
                         Find(Of RadioButton)(f, "IntTic").Checked = True
-                        For Each Side As String In {"LabTop", "LabBot", "LabLft", "LabRgt"}
-                            Find(Of CheckBox)(f, Side).Checked = True
+                        For Each Side As String In {"LabTop", "LabBot", "LabLft", "LabRgt", "TicTop", "TicBot", "TicLft", "TicRgt"}
+                            Find(Of CheckBox)(f, Side).Checked = Side.StartsWith("Lab") OrElse ticSides.Contains(Side)
                         Next
                         Find(Of Button)(f, "Accept").PerformClick()
                     End Sub)
-        Dim Grd As BlockReference = OfType(Of BlockReference)().Single()
+        Return OfType(Of BlockReference)().Single()
+    End Function
+
+    <Fact>
+    Public Sub MapGridDrawsTicsAndLabelsAtEachInterval()
+        Dim Grd As BlockReference = MapGrid("TicTop", "TicBot", "TicLft", "TicRgt")
         Assert.Equal(New Point3d(1000, 5000, 0), Grd.Position)
         Dim Labels As New List(Of String)
         Dim Lines As Integer = 0
@@ -213,6 +219,14 @@ Public Class FigureLabelJobsTests
         ' Three eastings top and bottom, two northings left and right; a cross at each of the 6 crossings and the frame.
         Assert.Equal({"1000 E", "1000 E", "1100 E", "1100 E", "1200 E", "1200 E", "5000 N", "5000 N", "5100 N", "5100 N"}, Labels.OrderBy(Function(s) s).ToArray())
         Assert.Equal(6 * 2 + 4, Lines)
+    End Sub
+
+    <Fact>
+    Public Sub MapGridLeavesOutTheTicMarksOfUncheckedSides()
+        Dim Grd As BlockReference = MapGrid("TicBot", "TicRgt")
+        Dim Lines As Integer = CivTrans(Function() CType(Grd.BlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Count(Function(i) TypeOf i.GetObject(OpenMode.ForRead) Is Line))
+        ' No strokes across the top at the 3 eastings, nor across the left at the 2 northings.
+        Assert.Equal(6 * 2 + 4 - 3 - 2, Lines)
     End Sub
 
     <Fact>
