@@ -56,11 +56,13 @@ Partial Public Class ParLegWriter
             Blg = PrcPln.GetBulgeAt(Brk - 1)
 
             If Blg <> 0 Then
-                PntCur = PrcPln.GetPoint3dAt(Brk - 2)
-                PntNxt = PrcPln.GetPoint3dAt(Brk - 1)
+                PntCur = PrcPln.GetPoint3dAt(Brk - 1)
+                PntNxt = PrcPln.GetPoint3dAt(0)
                 Dim bulge = (1 / Blg - Blg) * 0.5
                 Dim CenX As Double = (PntCur.X + PntNxt.X - (PntNxt.Y - PntCur.Y) * bulge) / 2
                 Dim CenY As Double = (PntCur.Y + PntNxt.Y + (PntNxt.X - PntCur.X) * bulge) / 2
+                TotCen = New Point3d(CenX, CenY, 0)
+                Blgprv = Blg
                 ' A closing course that is an arc marks the course before the first one as a
                 ' curve. The first curve is then tested as compound or reverse, not against a
                 ' straight line.

@@ -204,6 +204,24 @@ Public Class CivilMoreJobsTests
         Assert.Contains("containing 6000.00 square feet or 0.138 acres", Written)
     End Sub
 
+    <Fact>
+    Public Sub ParWrtDesCallsTheFirstCurveCompoundWithTheClosingArc()
+        NewDrawing()
+        ' Clockwise round the circle about (200,100): two quarter arcs, then the half arc back to the start.
+        Dim Pl As New Polyline With {.Closed = True}
+        Pl.AddVertexAt(0, New Point2d(250, 100), -Math.Tan(Math.PI / 8), 0, 0)
+        Pl.AddVertexAt(1, New Point2d(200, 50), -Math.Tan(Math.PI / 8), 0, 0)
+        Pl.AddVertexAt(2, New Point2d(150, 100), -1, 0, 0)
+        Dim Outline As String = CivAdd(Pl)
+        CivTrans(Function() Parcels.AddPolyline("LOT2", CivByHandle(Outline).ObjectId, "Round lot"))
+        Dim Written As String = Nothing
+        PtDialog(New ParLegWriter, Sub(f)
+                                       Find(Of ListBox)(f, "ParLst").SelectedItem = "LOT2"
+                                       Written = Find(Of RichTextBox)(f, "RtfBox").Text
+                                   End Sub)
+        Assert.Equal(3, Written.Split({"with a compound tangent curve turning to the right"}, StringSplitOptions.None).Length - 1)
+    End Sub
+
     ' A closed 100 x 60 lot from x0 carrying the entity-data fields given ("NAME=value;..."); its handle.
     Private Function DataLot(x0 As Double, data As String) As String
         Dim Hnd As String = CivPline(True, x0, 0, x0 + 100, 0, x0 + 100, 60, x0, 60)
