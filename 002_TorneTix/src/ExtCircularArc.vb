@@ -392,7 +392,7 @@ Public Module ExtCircularArc
         Select Case TrnDir
             Case "R", "Right"
                 TurnFromString = TurnDirection.Right
-            Case "Left"
+            Case "L", "Left"
                 TurnFromString = TurnDirection.Left
         End Select
 

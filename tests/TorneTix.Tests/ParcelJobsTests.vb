@@ -195,6 +195,11 @@ Public Class ParcelJobsTests
         File.Delete(CStr(Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("DWGPREFIX")) & "LOT8.scr")
     End Sub
 
+    <Fact>
+    Public Sub ParDedInpTurnTakesTheOneLetterLeftCodeAsItTakesTheRight()
+        Assert.Equal({ExtCircularArc.TurnDirection.Right, ExtCircularArc.TurnDirection.Left}, {ExtCircularArc.TurnFromString("R"), ExtCircularArc.TurnFromString("L")})
+    End Sub
+
 End Class
 
 ''' <summary>The rules the parcel jobs rest on: area and perimeter with arcs, outlines built from pieces.</summary>
