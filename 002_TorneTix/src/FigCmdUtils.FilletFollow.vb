@@ -86,13 +86,15 @@ Partial Module FigCmdUtils
                     If True Then
                         Dim oArcsLst As New List(Of Arc)
                         Dim oLinsLst As New List(Of Line)
+                        Dim bClosed As Boolean = False
 
                         Using oDbTrans As Transaction = ActDbs.TransactionManager.StartTransaction
                             Dim oEntity As Entity = CType(oItem.Key.GetObject(OpenMode.ForRead), Entity)
                             Dim oPntsLst As List(Of Point3d) = SupExtEntity.Points(oEntity, 0.0)
                             ' For a closed figure, the first point is appended so the closing
-                            ' segment also becomes a line and its corner is filleted.
-                            If SupExtEntity.IsClosed(oEntity) Then oPntsLst.Add(oPntsLst(0))
+                            ' segment also becomes a line and its corners are filleted.
+                            bClosed = SupExtEntity.IsClosed(oEntity)
+                            If bClosed Then oPntsLst.Add(oPntsLst(0))
                             ' N points give N-1 temporary lines, one per segment.
                             For nIdx As Integer = 0 To oPntsLst.Count - 2
                                 Dim oLine3d As Line
@@ -104,11 +106,12 @@ Partial Module FigCmdUtils
 
                         '--- Apply Fillets ...
 
-                        For nIdx2 As Integer = 0 To oLinsLst.Count - 2
+                        For nIdx2 As Integer = 0 To oLinsLst.Count - If(bClosed, 1, 2)
                             ' Each neighbouring pair of lines is filleted in turn, so a figure
-                            ' with one segment gets no arcs.
+                            ' with one segment gets no arcs. On a closed figure the last pair is
+                            ' the closing line and the first line.
                             Dim oLine31 = oLinsLst(nIdx2 + 0)
-                            Dim oLine32 = oLinsLst(nIdx2 + 1)
+                            Dim oLine32 = oLinsLst((nIdx2 + 1) Mod oLinsLst.Count)
                             Dim nRes As Integer = 0
                             Using oResBuf As New ResultBuffer
                                 oResBuf.Add(New TypedValue(CInt(LispDataType.Text), "_FILLET"))

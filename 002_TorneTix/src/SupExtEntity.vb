@@ -21,8 +21,8 @@ Public NotInheritable Class SupExtEntity
 
     ''' <summary>
     ''' The points of the entity: a curve's vertices (a line's or polyline's segments, arcs and
-    ''' straight ones, divided into pieces no longer than ArcRes when that is above zero), or the
-    ''' position of a point, text or block.
+    ''' straight ones, divided into pieces no longer than ArcRes when that is above zero), a
+    ''' multiline's vertices, or the position of a point, text or block.
     ''' </summary>
     Public Shared Function Points(ByVal EntObj As Entity, ByVal ArcRes As Double) As List(Of Point3d)
         Dim RetLst As New List(Of Point3d)
@@ -47,6 +47,10 @@ Public NotInheritable Class SupExtEntity
                 RetLst.AddRange(ArcPts)
             Next
             If Not CrvObj.Closed Then RetLst.Add(CrvObj.EndPoint)
+        ElseIf TypeOf EntObj Is Mline Then
+            For VtxIdx As Integer = 0 To CType(EntObj, Mline).NumberOfVertices - 1
+                RetLst.Add(CType(EntObj, Mline).VertexAt(VtxIdx))
+            Next
         ElseIf TypeOf EntObj Is DBPoint Then
             RetLst.Add(CType(EntObj, DBPoint).Position)
         ElseIf TypeOf EntObj Is BlockReference Then
@@ -94,8 +98,9 @@ Public NotInheritable Class SupExtEntity
         Return Extents(EntLst)
     End Function
 
-    ''' <summary>True when the entity is closed (a closed curve, a circle, or a curve ending where it starts).</summary>
+    ''' <summary>True when the entity is closed (a closed curve or multiline, a circle, or a curve ending where it starts).</summary>
     Public Shared Function IsClosed(ByVal EntObj As Entity) As Boolean
+        If TypeOf EntObj Is Mline Then Return CType(EntObj, Mline).IsClosed
         Dim CrvObj As Curve = TryCast(EntObj, Curve)
         If CrvObj Is Nothing Then Return False
         If CrvObj.Closed Then Return True

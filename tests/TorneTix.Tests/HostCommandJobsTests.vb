@@ -28,6 +28,26 @@ Public Class HostCommandJobsTests
     End Sub
 
     <Fact>
+    Public Sub VertexFilletRoundsTheClosingCornerOfClosedFigures()
+        NewDrawing()
+        Dim Fig As String = Pline3d(True, 0, 0, 0, 100, 0, 0, 100, 100, 0, 0, 100, 0)
+        Dim Ml As New Mline With {.IsClosed = True}
+        For Each P As Point3d In {New Point3d(200, 0, 0), New Point3d(300, 0, 0), New Point3d(300, 100, 0), New Point3d(200, 100, 0)}
+            Ml.AppendSegment(P)
+        Next
+        Dim Mln As String = Add(Ml)
+        Behind(Job("FigCmdUtils.VertexFillet"), "all", "5", "0.01")
+        Ml = ByHandle(Mln)
+        Dim MlPts As Point3d() = Enumerable.Range(0, Ml.NumberOfVertices).Select(Function(i) New Point3d(Math.Round(Ml.VertexAt(i).X, 6), Math.Round(Ml.VertexAt(i).Y, 6), 0)).ToArray()
+        ' The corner between the closing segment and the first one is rounded too.
+        For Each Fl As Tuple(Of Point3d(), Double) In {Tuple.Create(Rounded(ByHandle(Fig)), 0.0), Tuple.Create(MlPts, 200.0)}
+            Assert.DoesNotContain(New Point3d(Fl.Item2, 0, 0), Fl.Item1)
+            Assert.Contains(New Point3d(Fl.Item2 + 5, 0, 0), Fl.Item1)
+            Assert.Contains(New Point3d(Fl.Item2, 5, 0), Fl.Item1)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ThiessenPolygonsCloseOneCellAroundEachPoint()
         ' Survey points carry elevations; the cells lie in plan.
         NewWithPoints("1,15,12,100,A", "2,22,47,101,A", "3,11,83,102,A", "4,58,30,103,A", "5,49,66,104,A", "6,77,88,105,A", "7,90,18,106,A", "8,85,55,107,A")
