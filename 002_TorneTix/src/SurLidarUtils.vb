@@ -1281,6 +1281,9 @@ SkipMod:
                                         ' Do Nothing... Continue on to next keyword set
                                     Else
                                         Dim tLIN As PromptDoubleOptions = New PromptDoubleOptions(vbCrLf & "DS> Sample Interval:")
+                                        ' The samples step by this interval, so it must be above zero.
+                                        tLIN.AllowZero = False
+                                        tLIN.AllowNegative = False
                                         tLIN.DefaultValue = GenRegistry.RegGetValue("MapWorks", MyKey, "ProInt", 50.0#)
                                         Dim tLDR As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(tLIN)
                                         If tLDR.Status <> PromptStatus.OK Then

@@ -235,6 +235,25 @@ Public Class LidarJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurLidExt_ProfileAsksAgainForAZeroInterval()
+        NewDrawing()
+        Dim Src As String = Las("pro.las")
+        SdShown(Sub() SurLidarUtils.ExtractOpts(), SdFiles(Src), {"Profile", "0,20", "40,20", "0", "10", "15", "0,0"})
+        Dim Blk As BlockReference = SdOfType(Of BlockReference)().Single()
+        Dim Vtx As New List(Of Point2d)
+        PtTrans(Sub()
+                    Dim Btr As BlockTableRecord = Blk.BlockTableRecord.GetObject(OpenMode.ForRead)
+                    Dim Pln As Polyline = Btr.Cast(Of ObjectId)().Select(Function(i) i.GetObject(OpenMode.ForRead)).OfType(Of Polyline)().Single()
+                    For I As Integer = 0 To Pln.NumberOfVertices - 1
+                        Vtx.Add(Pln.GetPoint2dAt(I))
+                    Next
+                End Sub)
+        ' Stations every 10 along y = 20, each at the plane's elevation there.
+        Assert.Equal({0.0, 10, 20, 30, 40}, Vtx.Select(Function(v) Math.Round(v.X, 6)))
+        Assert.All(Vtx, Sub(v) Assert.Equal(SdPlane(v.X, 20), v.Y, 6))
+    End Sub
+
+    <Fact>
     Public Sub SurLidPad_OutlinesAreaOfGroundPoints()
         NewDrawing()
         Dim Src As String = Las("pad.las", Function(p) If(p.X < 20, 2, 6))
