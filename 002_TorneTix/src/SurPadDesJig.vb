@@ -41,8 +41,11 @@ Public Class SurPadDesJig : Inherits DrawJig
     'Add event handler
     AddHandler SupExtEditor.ActEdt().PointMonitor, AddressOf CallBack
 
-    'Request jig action
+    'Request jig action, again after each up or down keyword
     Dim JigRes As PromptResult = SupExtEditor.ActEdt().Drag(Me)
+    Do While JigRes.Status = PromptStatus.Keyword
+      JigRes = SupExtEditor.ActEdt().Drag(Me)
+    Loop
 
     'Remove event handler
     RemoveHandler SupExtEditor.ActEdt().PointMonitor, AddressOf CallBack
@@ -155,14 +158,14 @@ Public Class SurPadDesJig : Inherits DrawJig
     'Set last point
     LstPnt = JigRes.Value
 
-    ' An unchanged point returns NoChange so no redraw happens. Any status other than OK,
-    ' including keywords, falls to Cancel.
+    ' An unchanged point returns NoChange so no redraw happens. A point or an up or down
+    ' keyword returns OK; any other status falls to Cancel.
     If JigRes.Value = JigPnt Then
       Return SamplerStatus.NoChange
     Else
       JigPnt = JigRes.Value
       Select Case JigRes.Status
-        Case PromptStatus.OK
+        Case PromptStatus.OK, PromptStatus.Keyword
           Return SamplerStatus.OK
         Case Else
           Return SamplerStatus.Cancel

@@ -183,6 +183,33 @@ Public Class SurfaceMoreJobsTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub SurPadDes_UpKeywordRaisesPadAndDragGoesOn()
+        SdPlaneTin("Ground")
+        Dim Pad As String = SdPline(True, 105, 15, 15, 25, 16, 24, 26, 14, 25)
+        SdShown(Sub() AcApp.ShowModalDialog(New SurPadDesign),
+                Sub(f)
+                    Find(Of ComboBox)(f, "UseUni").Text = "Percent"
+                    Find(Of Control)(f, "CutSlp").Text = "50"
+                    Find(Of Control)(f, "FilSlp").Text = "50"
+                    Find(Of RadioButton)(f, "DrwLin").Checked = True
+                    Find(Of CheckBox)(f, "IntMod").Checked = True
+                    Find(Of CheckBox)(f, "CalVol").Checked = False
+                    Find(Of CheckBox)(f, "GrpRes").Checked = False
+                    Find(Of Button)(f, "Accept").PerformClick()
+                End Sub, {"15,15", "+", "15,15"})
+        Dim Tops As New List(Of Double)
+        PtTrans(Sub()
+                    For Each Pl As Polyline3d In SdOfType(Of Polyline3d)()
+                        Dim Pts As Point3d() = Pl.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), PolylineVertex3d).Position).ToArray()
+                        If Pts.Length = 2 Then Tops.Add(Pts(0).Z)
+                    Next
+                End Sub)
+        ' The pad, raised one unit by "+", is drawn with its vectors from 106.
+        Assert.NotEmpty(Tops)
+        Assert.All(Tops, Sub(z) Assert.Equal(106, z, 6))
+    End Sub
+
     ''' <summary>
     ''' Defines the template block TPL (a polyline from -5,0 over 0,0 to 5,-1, and the side slopes given)
     ''' and sweeps it, in the template dialog, every 10 along a 3D path from start to finish; gives the
