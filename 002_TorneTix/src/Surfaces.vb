@@ -49,6 +49,7 @@ Public Module Surfaces
         If SurLst.ContainsKey(SurNam) Then
             Dim KeyNam As String = KeyName(SurNam)
             If SurLst.Item(SurNam) = "GRID" Then
+                CurTin = New TinSurface
                 CurGrd.LoadGrid(KeyNam)
             ElseIf SurLst.Item(SurNam) = "TIN" Then
                 CurTin.LoadTin(KeyNam, False)
@@ -190,6 +191,7 @@ Public Module Surfaces
             If SurLst.ContainsKey(SurNam) Then
                 Dim KeyNam As String = KeyName(SurNam)
                 If SurLst.Item(SurNam) = "GRID" Then
+                    CurTin = New TinSurface
                     CurGrd.LoadGrid(KeyNam)
                 ElseIf SurLst.Item(SurNam) = "TIN" Then
                     CurTin.LoadTin(KeyNam, False)
@@ -217,6 +219,7 @@ Public Module Surfaces
                 If SurLst.ContainsKey(SurNam) Then
                     Dim KeyNam As String = KeyName(SurNam)
                     If SurLst.Item(SurNam) = "GRID" Then
+                        CurTin = New TinSurface
                         CurGrd.LoadGrid(KeyNam)
                     ElseIf SurLst.Item(SurNam) = "TIN" Then
                         CurTin.LoadTin(KeyNam, False)
@@ -547,6 +550,7 @@ Public Module Surfaces
             If SurLst.ContainsKey(SurNam) Then
                 Dim KeyNam As String = KeyName(SurNam)
                 If SurLst.Item(SurNam) = "GRID" Then
+                    CurTin = New TinSurface
                     CurGrd.LoadGrid(KeyNam)
                 ElseIf SurLst.Item(SurNam) = "TIN" Then
                     CurTin.LoadTin(KeyNam, False)
@@ -861,6 +865,7 @@ Public Module Surfaces
             If SurLst.ContainsKey(SurNam) Then
                 Dim KeyNam As String = KeyName(SurNam)
                 If SurLst.Item(SurNam) = "GRID" Then
+                    CurTin = New TinSurface
                     CurGrd.LoadGrid(KeyNam)
                 ElseIf SurLst.Item(SurNam) = "TIN" Then
                     CurTin.LoadTin(KeyNam, False)

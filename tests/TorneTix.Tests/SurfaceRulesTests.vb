@@ -111,6 +111,22 @@ Public Class SurfaceRulesTests
     End Sub
 
     <Fact>
+    Public Sub ElevationOnAGridAskedAfterATinComesFromTheGrid()
+        SdPlaneTin("Sloped")
+        Dim OnTin, OnGrid As Double
+        Behind(Sub()
+                   Dim Grd As New GridSurface("Level", New Autodesk.AutoCAD.DatabaseServices.Extents3d(New Point3d(0, 0, 0), New Point3d(40, 40, 0)), 10)
+                   SdPlanePoints().ForEach(Sub(p) Grd.SetValue(New Point3d(p.X, p.Y, 50)))
+                   Grd.IsValid = True
+                   Grd.SaveGrid("Level")
+                   OnTin = Surfaces.ElevAtPoint(New Point3d(15, 25, 0), "Sloped")
+                   OnGrid = Surfaces.ElevAtPoint(New Point3d(15, 25, 0), "Level")
+               End Sub)
+        Assert.Equal(SdPlane(15, 25), OnTin, 6)
+        Assert.Equal(50, OnGrid, 6)
+    End Sub
+
+    <Fact>
     Public Sub VolumeSplitsCutFromFill()
         ' Ground z = 0.1x against a flat design at 1: the design lies above the ground for
         ' x < 10 (fill 40 x 5 = 200) and below it for x > 10 (cut 40 x 45 = 1800).
