@@ -141,7 +141,7 @@ Public Class Triangle
         Dim RetTri As Triangle = Me
 
         ' Check Point Order
-        If Area2D < 0 Then
+        If Clockwise() Then
 
             ' Store Current Points and Indices
             Dim TmpP1 As Point3d = _P1
@@ -191,7 +191,7 @@ Public Class Triangle
     Public Function Clockwise() As Boolean
 
         ' Pass to Determine
-        Return Area2D < 0
+        Return SupExtPoint3d.Clockwise(Points)
 
     End Function
 

@@ -127,6 +127,12 @@ Public Class SurfaceRulesTests
     End Sub
 
     <Fact>
+    Public Sub TriangleRunningClockwiseInPlanIsClockwise()
+        Assert.True(New Triangle(New Point3d(0, 0, 0), New Point3d(0, 10, 0), New Point3d(10, 0, 0)).Clockwise())
+        Assert.False(New Triangle(New Point3d(0, 0, 0), New Point3d(10, 0, 0), New Point3d(0, 10, 0)).Clockwise())
+    End Sub
+
+    <Fact>
     Public Sub VolumeSplitsCutFromFill()
         ' Ground z = 0.1x against a flat design at 1: the design lies above the ground for
         ' x < 10 (fill 40 x 5 = 200) and below it for x > 10 (cut 40 x 45 = 1800).
