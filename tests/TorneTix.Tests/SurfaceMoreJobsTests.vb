@@ -151,8 +151,9 @@ Public Class SurfaceMoreJobsTests
         Assert.Equal(Math.Sqrt(5 ^ 2 + 2.5 ^ 2).ToString("0.000"), Len)
     End Sub
 
-    <Fact>
-    Public Sub SurPadDes_DaylightsPadDownToGroundAtFillSlope()
+    ' Runs the pad design at 50 % slopes, drawing lines, on the plane TIN Ground with a closed pad at
+    ' 105: picked by its handle, or placed interactively with the answers given. Gives the vectors drawn.
+    Private Shared Function PadVectors(Optional Answers As String() = Nothing) As List(Of Point3d())
         SdPlaneTin("Ground")
         Dim Pad As String = SdPline(True, 105, 15, 15, 25, 16, 24, 26, 14, 25)
         SdShown(Sub() AcApp.ShowModalDialog(New SurPadDesign),
@@ -161,19 +162,24 @@ Public Class SurfaceMoreJobsTests
                     Find(Of Control)(f, "CutSlp").Text = "50"
                     Find(Of Control)(f, "FilSlp").Text = "50"
                     Find(Of RadioButton)(f, "DrwLin").Checked = True
-                    Find(Of CheckBox)(f, "IntMod").Checked = False
+                    Find(Of CheckBox)(f, "IntMod").Checked = Answers IsNot Nothing
                     Find(Of CheckBox)(f, "CalVol").Checked = False
                     Find(Of CheckBox)(f, "GrpRes").Checked = False
                     Find(Of Button)(f, "Accept").PerformClick()
-                End Sub, {Pad})
+                End Sub, If(Answers, {Pad}))
         Dim Vecs As New List(Of Point3d())
-        Using Tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
-            For Each Pl As Polyline3d In SdOfType(Of Polyline3d)()
-                Dim Pts As Point3d() = Pl.Cast(Of ObjectId)().Select(Function(i) CType(Tr.GetObject(i, OpenMode.ForRead), PolylineVertex3d).Position).ToArray()
-                If Pts.Length = 2 Then Vecs.Add(Pts)
-            Next
-            Tr.Commit()
-        End Using
+        PtTrans(Sub()
+                    For Each Pl As Polyline3d In SdOfType(Of Polyline3d)()
+                        Dim Pts As Point3d() = Pl.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), PolylineVertex3d).Position).ToArray()
+                        If Pts.Length = 2 Then Vecs.Add(Pts)
+                    Next
+                End Sub)
+        Return Vecs
+    End Function
+
+    <Fact>
+    Public Sub SurPadDes_DaylightsPadDownToGroundAtFillSlope()
+        Dim Vecs As List(Of Point3d()) = PadVectors()
         ' The pad (105) stands above the ground everywhere: each vector falls at 50 % onto the ground.
         Assert.True(Vecs.Count >= 8)
         For Each V As Point3d() In Vecs
@@ -185,29 +191,10 @@ Public Class SurfaceMoreJobsTests
 
     <Fact>
     Public Sub SurPadDes_UpKeywordRaisesPadAndDragGoesOn()
-        SdPlaneTin("Ground")
-        Dim Pad As String = SdPline(True, 105, 15, 15, 25, 16, 24, 26, 14, 25)
-        SdShown(Sub() AcApp.ShowModalDialog(New SurPadDesign),
-                Sub(f)
-                    Find(Of ComboBox)(f, "UseUni").Text = "Percent"
-                    Find(Of Control)(f, "CutSlp").Text = "50"
-                    Find(Of Control)(f, "FilSlp").Text = "50"
-                    Find(Of RadioButton)(f, "DrwLin").Checked = True
-                    Find(Of CheckBox)(f, "IntMod").Checked = True
-                    Find(Of CheckBox)(f, "CalVol").Checked = False
-                    Find(Of CheckBox)(f, "GrpRes").Checked = False
-                    Find(Of Button)(f, "Accept").PerformClick()
-                End Sub, {"15,15", "+", "15,15"})
-        Dim Tops As New List(Of Double)
-        PtTrans(Sub()
-                    For Each Pl As Polyline3d In SdOfType(Of Polyline3d)()
-                        Dim Pts As Point3d() = Pl.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), PolylineVertex3d).Position).ToArray()
-                        If Pts.Length = 2 Then Tops.Add(Pts(0).Z)
-                    Next
-                End Sub)
+        Dim Vecs As List(Of Point3d()) = PadVectors({"15,15", "+", "15,15"})
         ' The pad, raised one unit by "+", is drawn with its vectors from 106.
-        Assert.NotEmpty(Tops)
-        Assert.All(Tops, Sub(z) Assert.Equal(106, z, 6))
+        Assert.NotEmpty(Vecs)
+        Assert.All(Vecs, Sub(v) Assert.Equal(106, v(0).Z, 6))
     End Sub
 
     ''' <summary>
