@@ -417,13 +417,15 @@ Public Class ShapeFile
                         DatPnts = DatPnts.Closed(True, _ErrDis)
                     End If
 
-                    If DatMea.Count < DatPnts.Count Then
-                        DatMea.Add(DatMea.Item(0))
-                    ElseIf DatMea.Count > DatPnts.Count Then
-                        DatMea.RemoveAt(DatMea.Count - 1)
+                    ' Each part takes its own measures, kept in step with the closed points.
+                    Dim PrtMea As List(Of Double) = DatMea.GetRange(PntTot, PntOff)
+                    If PrtMea.Count < DatPnts.Count Then
+                        PrtMea.Add(PrtMea.Item(0))
+                    ElseIf PrtMea.Count > DatPnts.Count Then
+                        PrtMea.RemoveRange(DatPnts.Count, PrtMea.Count - DatPnts.Count)
                     End If
 
-                    _MeaLst.Add(DatMea)
+                    _MeaLst.Add(PrtMea)
                     DatPrt.Add(DatPnts)
                 End If
             Next
@@ -470,9 +472,10 @@ Public Class ShapeFile
         Dim DatRow As String = ""
 
         For Each TmpFld As DataField In _FldLst
+            Dim DatEnd As Integer = DatRow.Length + TmpFld.FldLen
             For Each TmpItm As KeyValuePair(Of String, String) In DatDic
                 ' Keys match field names regardless of case, and the first match wins. A field
-                ' with no matching key adds nothing to the row.
+                ' with no matching key is left blank.
                 If TmpItm.Key.ToUpper = TmpFld.FldNam.ToUpper Then
                     Dim DatVal As String = ""
 
@@ -481,13 +484,13 @@ Public Class ShapeFile
                             DatVal = TmpItm.Value.Trim
 
                         Case "F"
-                            DatVal = TmpItm.Value.Trim.ToDouble.ToString("F" & TmpFld.FldDec)
+                            DatVal = TmpItm.Value.Trim.ToDouble.ToString("F" & TmpFld.FldDec, Globalization.CultureInfo.InvariantCulture)
 
                         Case "L"
                             DatVal = TmpItm.Value.ToString.Substring(0, 1)
 
                         Case "N"
-                            DatVal = TmpItm.Value.Trim.ToInteger.ToString
+                            DatVal = TmpItm.Value.Trim.ToDouble.ToString("F" & TmpFld.FldDec, Globalization.CultureInfo.InvariantCulture)
 
                         Case Else
                             DatVal = TmpItm.Value.Trim
@@ -507,6 +510,7 @@ Public Class ShapeFile
                     Exit For
                 End If
             Next
+            DatRow = DatRow.PadRight(DatEnd)
         Next
 
         WriteString(_DbfWrt, " ")
@@ -588,7 +592,7 @@ Public Class ShapeFile
         End If
         ' The overall extents grow with each shape and are written into both headers on
         ' Dispose.
-        _ExtBox.AddPoint(PntLoc)
+        If _CurInd = 1 Then _ExtBox = New Extents3d(PntLoc, PntLoc) Else _ExtBox.AddPoint(PntLoc)
         ' The measure is used by a single point only and is reset after each write.
         _MeaVal = 0
     End Sub
@@ -605,7 +609,7 @@ Public Class ShapeFile
             DatObs.Add(DatCur)
 
             For Each Pnt As Point3d In Prt
-                DatExt.AddPoint(Pnt)
+                If DatCur = 0 Then DatExt = New Extents3d(Pnt, Pnt) Else DatExt.AddPoint(Pnt)
                 DatPnt.Add(Pnt)
                 DatCur += 1
             Next
@@ -676,7 +680,7 @@ Public Class ShapeFile
 
         End If
         _ConLst.Add(DatCon)
-        _ExtBox.AddExtents(DatExt)
+        If _CurInd = 1 Then _ExtBox = DatExt Else _ExtBox.AddExtents(DatExt)
     End Sub
 
 #End Region

@@ -86,6 +86,59 @@ Public Class MapJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShapeFileWritesEachValueInItsOwnColumn()
+        ' The row lacks OWNER; AREA is numeric with decimals; the system writes decimal commas.
+        Dim TblFil As String = PrjKit.TempPath("plots.shp")
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using Shp As New ShapeFile()
+                Shp.Create(TblFil, ShapeType.Point)
+                Shp.AddField("NAME", "C", 6)
+                Shp.AddField("OWNER", "C", 6)
+                Shp.AddField("AREA", "N", 8, 2)
+                Shp.AddField("RATE", "F", 8, 1)
+                Shp.WritePoint(New Point3d(1, 2, 0))
+                Shp.WriteData(New Dictionary(Of String, String) From {{"NAME", "A"}, {"AREA", "12.75"}, {"RATE", "0.5"}})
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Using Shp As New ShapeFile()
+            Shp.Open(TblFil)
+            Dim Row As Dictionary(Of String, String) = Shp.ReadData(0)
+            Assert.Equal("", Row("OWNER"))
+            Assert.Equal("12.75", Row("AREA"))
+            Assert.Equal("0.5", Row("RATE"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShapeFileGivesEachPartItsOwnMeasures()
+        Dim LinFil As String = PrjKit.TempPath("routes.shp")
+        Using Shp As New ShapeFile()
+            Shp.Create(LinFil, ShapeType.PolylineZ)
+            Shp.WritePoints(New List(Of List(Of Point3d)) From {
+                New List(Of Point3d) From {New Point3d(0, 0, 1), New Point3d(5, 0, 1), New Point3d(5, 5, 1)},
+                New List(Of Point3d) From {New Point3d(10, 0, 2), New Point3d(15, 0, 2), New Point3d(15, 5, 2)}})
+            Shp.WriteData(New Dictionary(Of String, String))
+        End Using
+        ' The measure block closes the record: six measures, as another program writes them.
+        Using Fil As New FileStream(LinFil, FileMode.Open), Wrt As New BinaryWriter(Fil)
+            Fil.Seek(-48, SeekOrigin.End)
+            For Mea As Integer = 1 To 6
+                Wrt.Write(CDbl(Mea))
+            Next
+        End Using
+        Using Shp As New ShapeFile()
+            Shp.Open(LinFil)
+            Assert.Equal(2, Shp.ReadPoints(0).Count)
+            Assert.Equal(New Double() {1, 2, 3}, Shp.Measures(0))
+            Assert.Equal(New Double() {4, 5, 6}, Shp.Measures(1))
+        End Using
+    End Sub
+
     ' ---- map jobs ----
 
     <Fact>
