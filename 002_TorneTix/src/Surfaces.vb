@@ -250,15 +250,15 @@ Public Module Surfaces
         Dim SurLst As Dictionary(Of String, String) = GetNameDict()
         If SurLst.ContainsKey(SurNam) Then
             Dim KeyNam As String = Surfaces.KeyName(SurNam)
-            ' The output format is chosen by the target file's extension, and that loader reads
-            ' the stored key; the surface's own type is not consulted.
-            If FileType(FilNam) = "GRID" Then
+            ' The output format is chosen by the target file's extension; a file of the other
+            ' surface type writes nothing and returns False.
+            If FileType(FilNam) = "GRID" AndAlso SurLst.Item(SurNam) = "GRID" Then
                 Dim Grd As New GridSurface
                 Grd.LoadGrid(KeyNam)
                 Grd.SaveFile(FilNam, OutOpt)
                 Grd = Nothing
                 Export = True
-            ElseIf FileType(FilNam) = "TIN" Then
+            ElseIf FileType(FilNam) = "TIN" AndAlso SurLst.Item(SurNam) = "TIN" Then
                 Dim Tin As New TinSurface
                 Tin.LoadTin(KeyNam, False)
                 Tin.SaveFile(FilNam, OutOpt)
@@ -319,9 +319,10 @@ Public Module Surfaces
         Dim DicObj As DBDictionary = DicOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
         If DicObj.Contains("MapWorks") = True Then
             Dim MapOid As ObjectId = DicObj.GetAt("MapWorks")
-            ' Opened for write because a duplicate name may be renamed while the entries are
+            ' Opened for write because a duplicate name may be renamed once the entries are
             ' listed.
             Dim MapObj As DBDictionary = MapOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+            Dim RenLst As New Dictionary(Of String, String)
             For Each DicEnt As DictionaryEntry In MapObj
                 Dim EntKey As String = DicEnt.Key.ToString
                 If EntKey.Contains("[") AndAlso EntKey.Contains("]") Then
@@ -330,11 +331,11 @@ Public Module Surfaces
                     ' "Pond" and "POND" collide and the second one met gets renamed.
                     If SurLst.ContainsKey(SurNam) Then          ' Is there a duplicate name ?
                         Dim NewNam As String = DateTimeKey(Nothing)   ' Then Get new Unique key
-                        ' DicEnt is a copy of the entry, so a duplicate gets its new name from a
-                        ' key such as DateTimeKey; SurNam then uses that name for the rest of this
-                        ' pass.
-                        EntKey = EntKey.Replace(SurNam, NewNam)
-                        DicEnt.Key = EntKey
+                        ' A duplicate gets its new name from a key such as DateTimeKey, put
+                        ' between the brackets only; the stored key is renamed after the loop, and
+                        ' SurNam uses the new name for the rest of this pass.
+                        EntKey = EntKey.Replace("[" & SurNam & "]", "[" & NewNam & "]")
+                        RenLst.Add(DicEnt.Key.ToString, EntKey)
                         SurNam = NewNam
                         ChgFlg = True
                     End If
@@ -347,6 +348,9 @@ Public Module Surfaces
                         SurLst.Add(SurNam, "TIN")
                     End If
                 End If
+            Next
+            For Each RenKey As KeyValuePair(Of String, String) In RenLst
+                MapObj.SetName(RenKey.Key, RenKey.Value)
             Next
         End If
 
@@ -751,8 +755,8 @@ Public Module Surfaces
                     Dim EntKey As String = DicEnt.Key.ToString
                     Dim EntVal As ObjectId = DicEnt.Value
 
-                    ' Replace Current Name with New Name
-                    Dim NewKey As String = EntKey.Replace(OldNam, NewNam)
+                    ' Replace Current Name with New Name, as stored between the brackets
+                    Dim NewKey As String = EntKey.Replace("[" & Extract(EntKey, "[", "]") & "]", "[" & NewNam & "]")
                     MapObj.SetName(EntKey, NewKey)
 
                     Rename = True

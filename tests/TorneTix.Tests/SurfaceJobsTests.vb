@@ -650,6 +650,47 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurManDia_RenamesTheStoredNameInWhateverCaseItIsGiven()
+        SdPlaneTin("GROUND")
+        Behind(Sub() Surfaces.QuickMakeTin(SdPlanePoints(), "TIN"))
+        Dim Renamed As Boolean, Names As Dictionary(Of String, String) = Nothing
+        Behind(Sub()
+                   Renamed = Surfaces.Rename("ground", "Hill") And Surfaces.Rename("TIN", "Top")
+                   Names = Surfaces.GetNameDict()
+               End Sub)
+        Assert.True(Renamed)
+        Assert.Equal({"Hill", "Top"}, Names.Keys.OrderBy(Function(n) n).ToArray())
+        Assert.All(Names.Values, Sub(t) Assert.Equal("TIN", t))
+    End Sub
+
+    <Fact>
+    Public Sub SurManDia_DuplicateNameIsRenamedInTheDrawingOnce()
+        SdPlaneTin("Pond")
+        Dim First As List(Of String) = Nothing, Second As List(Of String) = Nothing, GrdKey As String = ""
+        Behind(Sub()
+                   Dim Grd As New GridSurface("POND", New Extents3d(New Point3d(0, 0, 0), New Point3d(40, 40, 0)), 10)
+                   SdPlanePoints().ForEach(Sub(p) Grd.SetValue(p))
+                   Grd.IsValid = True
+                   Grd.SaveGrid("POND")
+                   First = Surfaces.GetNameDict().Keys.ToList()
+                   Second = Surfaces.GetNameDict().Keys.ToList()
+                   GrdKey = Surfaces.KeyName(First.Single(Function(n) n <> "Pond"))
+               End Sub)
+        Assert.Equal(First, Second)
+        Assert.StartsWith("GRD[", GrdKey)
+    End Sub
+
+    <Fact>
+    Public Sub SurManDia_ExportsNoTinIntoAGridFile()
+        SdPlaneTin("Ground")
+        Dim FilNam As String = Path.Combine(SdScratch(), "Ground.asc")
+        Dim Done As Boolean = True
+        Behind(Sub() Done = Surfaces.Export("Ground", FilNam, 0))
+        Assert.False(Done)
+        Assert.False(File.Exists(FilNam))
+    End Sub
+
+    <Fact>
     Public Sub SurFacCmd_ExplodesFacesIntoSharedEdges()
         NewDrawing()
         SdDrawPlaneFaces()
