@@ -23,8 +23,8 @@ Public Class SurColorRange
             Dim Col1 As DataGridViewRow = CType(x, DataGridViewRow)
             Dim Col2 As DataGridViewRow = CType(y, DataGridViewRow)
 
-            If Col1.Cells(0).Value > Col2.Cells(0).Value Then Return 1
-            If Col1.Cells(0).Value < Col2.Cells(0).Value Then Return -1
+            If CDbl(Col1.Cells(0).Value) > CDbl(Col2.Cells(0).Value) Then Return 1
+            If CDbl(Col1.Cells(0).Value) < CDbl(Col2.Cells(0).Value) Then Return -1
             Return 0
         End Function
 

@@ -878,6 +878,23 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurColRng_SortOrdersBuiltRowsByValue()
+        NewDrawing()
+        Dim Vals As List(Of Double) = Nothing
+        SdShown(Sub() AcApp.ShowModalDialog(New SurColorRange),
+                Sub(f)
+                    SdItem(f, "MinVal").Text = "5"
+                    SdItem(f, "MaxVal").Text = "15"
+                    SdItem(f, "IntVal").Text = "5"
+                    SdItem(f, "RngBld").PerformClick()
+                    SdItem(f, "TbrSrt").PerformClick()
+                    Vals = Find(Of DataGridView)(f, "WrkGrd").Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CDbl(r.Cells(0).Value)).ToList()
+                    f.Close()
+                End Sub)
+        Assert.Equal({5.0, 10.0, 15.0}, Vals)
+    End Sub
+
+    <Fact>
     Public Sub SurGrdEdt_AddsToSelectedCellsAndSavesGrid()
         SdPlaneTin("Ground")
         Dim Dir As String = SdScratch()
