@@ -404,8 +404,9 @@ Public Class Triangle
     End Property
 
     Public Sub Reverse()
-        ' Only the points B and C are swapped; _I2 and _I3 stay as they were.
+        ' The points B and C are swapped, with their indices.
         GenSystem.SwapWith(_P2, _P3)
+        GenSystem.SwapWith(_I2, _I3)
     End Sub
 
 #End Region

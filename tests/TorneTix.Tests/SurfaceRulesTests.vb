@@ -133,6 +133,15 @@ Public Class SurfaceRulesTests
     End Sub
 
     <Fact>
+    Public Sub ReversedTriangleKeepsEachIndexWithItsPoint()
+        Dim Tri As New Triangle(New Point3d(0, 0, 0), New Point3d(10, 0, 0), New Point3d(0, 10, 0), 7, 8, 9)
+        Tri.Reverse()
+        Dim Seg As Segment = Tri.Segments(0)
+        Assert.Equal(New Point3d(0, 10, 0), Seg.EndPnt)
+        Assert.Equal(9, Seg.EndInd)
+    End Sub
+
+    <Fact>
     Public Sub VolumeSplitsCutFromFill()
         ' Ground z = 0.1x against a flat design at 1: the design lies above the ground for
         ' x < 10 (fill 40 x 5 = 200) and below it for x > 10 (cut 40 x 45 = 1800).
