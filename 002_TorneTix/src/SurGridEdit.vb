@@ -30,9 +30,11 @@ Public Class SurGridEdit
     End Sub
     Private Sub ClpCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClpCut.Click
         GenDataGrid.Cut(WrkGrd)
+        DatSync()
     End Sub
     Private Sub ClpPst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClpPst.Click
         GenDataGrid.Paste(WrkGrd)
+        DatSync()
     End Sub
 
     '************************************
@@ -40,15 +42,35 @@ Public Class SurGridEdit
     '************************************
     Private Sub ColAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ColAdd.Click
         GenDataGrid.ColumnAdd(WrkGrd)
+        DatSync()
     End Sub
     Private Sub ColDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ColDel.Click
         GenDataGrid.ColumnDelete(WrkGrd)
+        DatSync()
     End Sub
     Private Sub RowAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RowAdd.Click
         GenDataGrid.RowAdd(WrkGrd)
+        DatSync()
     End Sub
     Private Sub RowDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RowDel.Click
         GenDataGrid.RowDelete(WrkGrd)
+        DatSync()
+    End Sub
+    ' Reads the table back into SurDat after rows or columns are added or deleted, or cells cut or
+    ' pasted, so the factor and the cell edits index the table's present size and values, mirrored as
+    ' on load. A cell left empty or holding no number is a null elevation, as Save writes it.
+    Private Sub DatSync()
+        Dim R, C As Integer
+        '
+        SurObj.RowCount = WrkGrd.RowCount
+        SurObj.ColumnCount = WrkGrd.ColumnCount
+        ReDim SurDat(SurObj.RowCount - 1, SurObj.ColumnCount - 1)
+        For R = 0 To SurObj.RowCount - 1
+            For C = 0 To SurObj.ColumnCount - 1
+                SurDat(R, C) = SurObj.NullValue
+                If IsNumeric(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value) Then SurDat(R, C) = CDbl(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value)
+            Next
+        Next
     End Sub
 
     ' other events
@@ -70,11 +92,11 @@ Public Class SurGridEdit
         Dim aCel As DataGridViewCell
         '
         If FacOpt.Text <> "Blank" Then
-            If FacVal.Text = "" Then NumChk = False
+            If Not IsNumeric(FacVal.Text) Then NumChk = False
             If NumChk AndAlso FacOpt.Text = "Divide" AndAlso CDbl(FacVal.Text) = 0 Then NumChk = False
         End If
         If NumChk Then
-            ' Fac stays 0 only for Blank, because the check above already required text for every
+            ' Fac stays 0 only for Blank, because the check above already required a number for every
             ' other operation.
             Fac = 0 : If FacVal.Text.Length > 0 Then Fac = CDbl(FacVal.Text)
 
@@ -212,7 +234,7 @@ Public Class SurGridEdit
                         If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value Is Nothing Then
                             Dat(R, C) = SurObj.NullValue
                         Else
-                            If WrkGrd.Item(C, SurObj.RowCount - R - 1).Value.ToString = "" Then
+                            If Not IsNumeric(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value) Then
                                 Dat(R, C) = SurObj.NullValue
                             Else
                                 Dat(R, C) = CDbl(WrkGrd.Item(C, SurObj.RowCount - R - 1).Value)
@@ -264,8 +286,9 @@ Public Class SurGridEdit
     Private Sub WrkGrd_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles WrkGrd.CellEndEdit
         ' Marks the edited cell red, the same way the factor operation marks its cells.
         WrkGrd.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Red      ' ADD MARKER FOR EDITS
-        ' Mirrors the table row into the data row, as the load and factor code do.
-        SurDat(SurObj.RowCount - e.RowIndex - 1, e.ColumnIndex) = CDbl(WrkGrd.Item(e.ColumnIndex, e.RowIndex).Value)
+        ' Mirrors the table row into the data row, as the load and factor code do. A cell left empty or
+        ' holding no number is a null elevation, as Save writes it.
+        SurDat(SurObj.RowCount - e.RowIndex - 1, e.ColumnIndex) = If(IsNumeric(WrkGrd.Item(e.ColumnIndex, e.RowIndex).Value), CDbl(WrkGrd.Item(e.ColumnIndex, e.RowIndex).Value), SurObj.NullValue)
     End Sub
     Private Sub WrkGrd_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles WrkGrd.CellEnter
         Dim Row, Col As String

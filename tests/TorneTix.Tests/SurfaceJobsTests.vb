@@ -918,6 +918,63 @@ Public Class SurfaceJobsTests
     End Sub
 
     <Fact>
+    Public Sub SurGrdEdt_TakesBadNumbersAsNullAndEditsAddedRows()
+        SdPlaneTin("Ground")
+        Dim Dir As String = SdScratch()
+        Dim Src As String = Path.Combine(Dir, "src.grd")
+        Dim Tar As String = Path.Combine(Dir, "edited.grd")
+        SdShown(Sub() SurCmdUtils.TinToGrid(), Sub(f) SdAnswerFile(f, Src), {"10", "0,0", "40,40"})
+        SdShown(Sub() AcApp.ShowModalDialog(New SurGridEdit),
+                Sub(f)
+                    SdNested(Sub() SdItem(f, "FilLod").PerformClick(), Src)
+                    Dim Grd As DataGridView = Find(Of DataGridView)(f, "WrkGrd")
+                    Dim Edit = Sub(col As Integer, row As Integer, txt As String)
+                                   Grd.CurrentCell = Grd(col, row)
+                                   Grd.BeginEdit(True)
+                                   Grd.EditingControl.Text = txt
+                                   Grd.EndEdit()
+                               End Sub
+                    ' A factor that is no number is not applied.
+                    Grd.SelectAll()
+                    CType(SdItem(f, "FacOpt"), ToolStripComboBox).Text = "Add"
+                    SdItem(f, "FacVal").Text = "x"
+                    SdItem(f, "FacPrc").PerformClick()
+                    ' Cells blanked, then cleared or given text, are null elevations.
+                    Grd.ClearSelection()
+                    Grd(0, 0).Selected = True
+                    Grd(1, 0).Selected = True
+                    CType(SdItem(f, "FacOpt"), ToolStripComboBox).Text = "Blank"
+                    SdItem(f, "FacPrc").PerformClick()
+                    Edit(0, 0, "")
+                    Edit(1, 0, "abc")
+                    CType(SdItem(f, "FacOpt"), ToolStripComboBox).Text = "Add"
+                    ' A row added at the bottom takes an edit and a factor; a cell cut is null.
+                    SdItem(f, "RowAdd").PerformClick()
+                    Edit(0, Grd.RowCount - 1, "5")
+                    Grd.ClearSelection()
+                    Grd(2, 0).Selected = True
+                    SdItem(f, "ClpCut").PerformClick()
+                    For Each Cel As DataGridViewCell In {Grd(0, Grd.RowCount - 1), Grd(3, 0)}
+                        Cel.Selected = True
+                    Next
+                    SdItem(f, "FacVal").Text = "2"
+                    SdItem(f, "FacPrc").PerformClick()
+                    SdNested(Sub() SdItem(f, "FilSav").PerformClick(), Tar)
+                    f.Close()
+                End Sub)
+        Dim Old As New GridFile, Back As New GridFile
+        Behind(Sub()
+                   Old.Import(Src)
+                   Back.Import(Tar)
+               End Sub)
+        Dim Top As Integer = Old.RowCount
+        Assert.Equal(Old.RowCount + 1, Back.RowCount)
+        Assert.Equal(7, Back.Elevations(0, 0), 4)
+        Assert.Equal(Enumerable.Repeat(Back.NullValue, 3), Enumerable.Range(0, 3).Select(Function(c) Back.Elevations(Top, c)))
+        Assert.Equal(Old.Elevations(Top - 1, 3) + 2, Back.Elevations(Top, 3), 4)
+    End Sub
+
+    <Fact>
     Public Sub SurDatRep_ReportsFaceSlopesAndAreas()
         NewDrawing()
         Dim Help As String = ""
