@@ -110,14 +110,14 @@ Friend Module ComPipes
     'Returns the extent of a network group in World Coordinates
     
     Public Function NetworkExtents(NetOid As AcDb.ObjectId) As AcDb.Extents3d
-        ' An empty group returns a default Extents3d; otherwise each entity's extents grow the
-        ' total.
+        ' An empty group returns a default Extents3d; otherwise the first entity's extents start
+        ' the total and each later one grows it.
         Dim NetExt As New AcDb.Extents3d
         Dim NetObj As AcDb.Group = NetOid.GetObject(AcDb.OpenMode.ForRead)
         Dim NetLst As New List(Of AcDb.ObjectId)(NetObj.GetAllEntityIds)
         For Each EntOid As AcDb.ObjectId In NetLst
             Dim EntObj As AcDb.Entity = EntOid.GetObject(AcDb.OpenMode.ForRead)
-            NetExt.AddExtents(EntObj.GeometricExtents)
+            If EntOid = NetLst(0) Then NetExt = EntObj.GeometricExtents Else NetExt.AddExtents(EntObj.GeometricExtents)
         Next
         Return NetExt
     End Function
@@ -281,14 +281,21 @@ Friend Module ComPipes
             PipObj.EndPnt = SupExtPoint3d.To2D(MleObj.VertexAt(1))
             PipObj.BegOid = SupExtObjectId.ObjMix2Oid(CType(XtdByt(2), AcDb.TypedValue).Value.ToString)
             PipObj.EndOid = SupExtObjectId.ObjMix2Oid(CType(XtdByt(3), AcDb.TypedValue).Value.ToString)
-            ' Both end handles are expected to lead to structure block references, since they are
-            ' opened and read as inserts.
-            Dim StrBlk As AcDb.BlockReference = PipObj.BegOid.GetObject(AcDb.OpenMode.ForRead)
-            Dim StrAtt As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(StrBlk)
-            If StrAtt.ContainsKey("NAME") Then PipObj.BegStr = StrAtt("NAME")
-            StrBlk = PipObj.EndOid.GetObject(AcDb.OpenMode.ForRead)
-            StrAtt = SupExtBlockRef.GetAttributes(StrBlk)
-            If StrAtt.ContainsKey("NAME") Then PipObj.EndStr = StrAtt("NAME")
+            ' A null end handle (a pipe with no structure there) leaves that structure name empty.
+            ' Other end handles are expected to lead to structure block references, since they
+            ' are opened and read as inserts.
+            Dim StrBlk As AcDb.BlockReference
+            Dim StrAtt As Dictionary(Of String, String)
+            If Not PipObj.BegOid.IsNull Then
+                StrBlk = PipObj.BegOid.GetObject(AcDb.OpenMode.ForRead)
+                StrAtt = SupExtBlockRef.GetAttributes(StrBlk)
+                If StrAtt.ContainsKey("NAME") Then PipObj.BegStr = StrAtt("NAME")
+            End If
+            If Not PipObj.EndOid.IsNull Then
+                StrBlk = PipObj.EndOid.GetObject(AcDb.OpenMode.ForRead)
+                StrAtt = SupExtBlockRef.GetAttributes(StrBlk)
+                If StrAtt.ContainsKey("NAME") Then PipObj.EndStr = StrAtt("NAME")
+            End If
             'Obtains pipe extended data
             Dim ExtDat As Dictionary(Of String, String) = SupExtEntity.GetExtended(MleObj, "DSMW_XDATA")
             If ExtDat.ContainsKey("NAME") Then PipObj.PipNam = ExtDat("NAME")

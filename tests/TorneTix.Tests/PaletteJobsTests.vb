@@ -548,6 +548,10 @@ Public Class PaletteJobsTests
         ' The plane is 100 + 0.1x + 0.05y; each pipe lies 3 ft and half its 4 in size below the start vertex.
         Dim Pip As List(Of Dictionary(Of String, String)) = CivEntities().OfType(Of Mline)().Select(Function(m) SupExtEntity.GetExtended(m)).ToList()
         Assert.Equal({"96.833", "100.833"}, Pip.Select(Function(d) CDbl(d("BEGELV")).ToString("0.000")).ToArray())
+        ' The pipes have no structures at their ends; PipConFea still reads and connects them.
+        PrjKit.KeepSettings("PipConFea", {"PriOpt"}, {"Invert"}, Sub() Behind(AddressOf PipCmdUtils.Connect, "all", "Invert"))
+        Dim Pts As List(Of Point3d) = Vertices(CivEntities().OfType(Of Polyline3d)().Single())
+        Assert.Equal({"96.833", "100.833", "102.833"}, Pts.Select(Function(p) p.Z.ToString("0.000")).OrderBy(Function(z) CDbl(z)).ToArray())
     End Sub
 
     <Fact>
