@@ -167,7 +167,7 @@ Public Class LidarReader : Implements IDisposable
         MinPt = New Point3d(_LazObj.header.min_x, _LazObj.header.min_y, _LazObj.header.min_z)
         MaxPt = New Point3d(_LazObj.header.max_x, _LazObj.header.max_y, _LazObj.header.max_z)
         ' Extents come from the header minimum and maximum, not from scanning the points.
-        _FilExt.AddExtents(New Extents3d(MinPt, MaxPt))
+        _FilExt = New Extents3d(MinPt, MaxPt)
         _FilVer = New Version(CInt(_LazObj.header.version_major), CInt(_LazObj.header.version_minor))
         ' A creation year of zero means no date, and Flight then keeps the default Date.
         If _LazObj.header.file_creation_year > 0 Then

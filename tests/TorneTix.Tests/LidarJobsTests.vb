@@ -190,6 +190,20 @@ Public Class LidarJobsTests
     End Sub
 
     <Fact>
+    Public Sub LidarReaderExtentsAreThoseOfTheFileOpenedLast()
+        NewDrawing()
+        Dim A As String = Las("exta.las"), B As String = Las("extb.las", off:=New Vector3d(1000, 2000, 0))
+        Dim Ext As Extents3d
+        Behind(Sub()
+                   Using Rdr As New LidarReader
+                       Assert.True(Rdr.Open(A)) : Rdr.Close()
+                       Assert.True(Rdr.Open(B)) : Ext = Rdr.Extents : Rdr.Close()
+                   End Using
+               End Sub)
+        Assert.Equal({1000.0, 2000, 1040, 2040}, {Ext.MinPoint.X, Ext.MinPoint.Y, Ext.MaxPoint.X, Ext.MaxPoint.Y}.Select(Function(v) Math.Round(v, 3)))
+    End Sub
+
+    <Fact>
     Public Sub LidarJobsWriteNothingWhenNothingWouldChange()
         NewDrawing()
         Dim Src As String = Las("same.las")
