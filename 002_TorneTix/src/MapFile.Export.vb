@@ -171,8 +171,8 @@ Partial Public Class MapFile
         OutStr.AppendLine(StrDup(0, vbTab) & "<gml:FeatureCollection xmlns:xsi='http://www.w3c.org/2001/XMLSchema-instance' xsi:schemaLocation='" & XsdNamOnly & ".xsd' xmlns:ogr='http://ogr.maptools.org/' xmlns:gml='http://www.opengis.net/gml'>")
         OutStr.AppendLine(StrDup(1, vbTab) & "<gml:boundedBy>")
         OutStr.AppendLine(StrDup(2, vbTab) & "<gml:Envelope srsName='EPSG:" & EpsCod & "' srsDimension='3'>")
-        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:lowerCorner>{0} {1} {2}</gml:lowerCorner>", ExtPnt.MinPoint.Y, ExtPnt.MinPoint.X, ExtPnt.MinPoint.Z))
-        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:upperCorner>{0} {1} {2}</gml:upperCorner>", ExtPnt.MaxPoint.Y, ExtPnt.MaxPoint.X, ExtPnt.MaxPoint.Z))
+        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:lowerCorner>{0} {1} {2}</gml:lowerCorner>", ExtPnt.MinPoint.X, ExtPnt.MinPoint.Y, ExtPnt.MinPoint.Z))
+        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:upperCorner>{0} {1} {2}</gml:upperCorner>", ExtPnt.MaxPoint.X, ExtPnt.MaxPoint.Y, ExtPnt.MaxPoint.Z))
         OutStr.AppendLine(StrDup(2, vbTab) & "</gml:Envelope>")
         OutStr.AppendLine(StrDup(1, vbTab) & "</gml:boundedBy>")
         '-----
@@ -414,7 +414,8 @@ Partial Public Class MapFile
               Dim CurDic As Dictionary(Of String, String) = SupExtEntity.GetExtended(CurEnt, "DSMW_XDATA")
               '-----
               DwgLev = Now.ToString("yyyy-MM-ddTHH:mm:ssZ")
-              DwgExt.AddExtents(SupExtPoint3d.Extents(LatLon))
+              ' The first object's extents start the bounds, so they hold only the objects' own.
+              If RecNbr = -1 Then DwgExt = SupExtPoint3d.Extents(LatLon) Else DwgExt.AddExtents(SupExtPoint3d.Extents(LatLon))
               '-----
               If LatLon.Count > 1 Then
                 OutStr.AppendLine(" <way id='" & RecNbr.ToString & "' visible='true' version='1' changeset='-1' timestamp='" & DwgLev & "' user='" & CurUsr & "' uid='-1'>")

@@ -242,6 +242,9 @@ Public Class MapJobsTests
         Dim Gml As New System.Xml.XmlDocument()
         Gml.Load(OutFil)
         Assert.Equal("500000 4982950 0 510000 4990000 0", Gml.GetElementsByTagName("gml:posList")(0).InnerText)
+        ' The envelope's corners are in the same X Y order as the positions.
+        Assert.Equal("500000 4982950 0", Gml.GetElementsByTagName("gml:lowerCorner")(0).InnerText)
+        Assert.Equal("510000 4990000 0", Gml.GetElementsByTagName("gml:upperCorner")(0).InnerText)
     End Sub
 
     <Fact>
