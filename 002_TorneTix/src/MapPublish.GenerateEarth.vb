@@ -551,9 +551,11 @@ Partial Public Class MapPublish
                     Dim imfRas As RasterImageDef = DirectCast(imgRas.ImageDefId.GetObject(OpenMode.ForRead), RasterImageDef)
                     Dim lstPts As List(Of Point3d) = SupExtRasterRef.Corners(imgRas)
                     Dim lstVtx As List(Of Point3d) = prjLcl.ToLatLon(lstPts)
-                    ' The LatLonBox is the axis-aligned extent of the four projected corners.
-                    Dim entExt As Extents3d = SupExtPoint3d.Extents(lstVtx)
-                    Dim dblRot As Double = -SupExtMath.AngleMath(lstVtx(0), lstVtx(3))
+                    ' KML turns the LatLonBox counterclockwise by its rotation about its centre, so the
+                    ' box is the extent of the projected corners turned back by the angle of the
+                    ' image's bottom side about the image's centre.
+                    Dim dblRot As Double = Math.Atan2(lstVtx(1).Y - lstVtx(0).Y, lstVtx(1).X - lstVtx(0).X)
+                    Dim entExt As Extents3d = SupExtPoint3d.Extents(lstVtx.ConvertAll(Function(p) p.TransformBy(Matrix3d.Rotation(-dblRot, Vector3d.ZAxis, lstVtx(0) + (lstVtx(2) - lstVtx(0)) / 2))))
                     Dim strImf As String = imfRas.ActiveFileName
                     ' When zipping, the image is queued for copying into the archive folder and
                     ' the href keeps only the file name, so it resolves inside the archive.
@@ -573,6 +575,7 @@ Partial Public Class MapPublish
                     sbrEnt.AppendLine(StrDup(5, vbTab) & "<south>" & entExt.MinPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</south>")
                     sbrEnt.AppendLine(StrDup(5, vbTab) & "<east>" & entExt.MaxPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</east>")
                     sbrEnt.AppendLine(StrDup(5, vbTab) & "<west>" & entExt.MinPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</west>")
+                    sbrEnt.AppendLine(StrDup(5, vbTab) & "<rotation>" & GenConvert.Rad2Deg(dblRot).ToString(System.Globalization.CultureInfo.InvariantCulture) & "</rotation>")
                     sbrEnt.AppendLine(StrDup(4, vbTab) & "</LatLonBox>")
                     sbrEnt.AppendLine(StrDup(3, vbTab) & "</GroundOverlay>")
 

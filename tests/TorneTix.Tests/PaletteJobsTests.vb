@@ -206,6 +206,21 @@ Public Class PaletteJobsTests
         CivTrans(Function() SupExtDatabase.LayerAdd(SupExtDatabase.ActDbs, "ROADS", -1))
         Pln.Layer = "ROADS"
         PrjKit.Add(Pln)
+        ' An image of 100 x 50 turned 30 degrees, on the same layer.
+        Dim ImgFil As String = PrjKit.TempPath("turned.png")
+        Using Bmp As New System.Drawing.Bitmap(20, 10)
+            Bmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Dim Img As New RasterImage With {.Layer = "ROADS"}
+        Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
+            Dim Dic As DBDictionary = CType(Trn.GetObject(RasterImageDef.CreateImageDictionary(SupExtDatabase.ActDbs), OpenMode.ForWrite), DBDictionary)
+            Dim Def As New RasterImageDef With {.SourceFileName = ImgFil}
+            Img.ImageDefId = Dic.SetAt("turned", Def)
+            Trn.AddNewlyCreatedDBObject(Def, True)
+            Img.Orientation = New CoordinateSystem3d(New Point3d(500000, 4983000, 0), New Vector3d(100 * Math.Cos(Math.PI / 6), 50, 0), New Vector3d(-25, 50 * Math.Cos(Math.PI / 6), 0))
+            Trn.Commit()
+        End Using
+        PrjKit.Add(Img)
         Dim Kml As String = PrjKit.TempPath("publish.kml")
         PrjKit.KeepSettings("MapFilPub", {"OutKml", "OutLea", "OutGmp", "GeoUsd", "GeoUsl"}, {"False", "True", "False", "False", "True"},
             Sub() PtDialog(New MapPublish,
@@ -224,6 +239,11 @@ Public Class PaletteJobsTests
         Dim Txt As String = File.ReadAllText(Kml)
         ' A folder of the layer, its polyline's ends in longitude and latitude.
         Assert.Matches("<name>ROADS</name>\s*<Placemark>[\s\S]*<coordinates>\s*-93,44\.99999\d*\s+-92\.99873\d*,45\.00089", Txt)
+        ' The image's box is the image turned back about its centre by the angle of its bottom
+        ' side in degrees (22.3 at latitude 45), not the taller box around its corners.
+        Dim Box As System.Xml.Linq.XElement = System.Xml.Linq.XElement.Parse(System.Text.RegularExpressions.Regex.Match(Txt, "<LatLonBox>[\s\S]*</LatLonBox>").Value)
+        Assert.InRange(CDbl(Box.Element("rotation")), 22.2, 22.4)
+        Assert.InRange(CDbl(Box.Element("north")) - CDbl(Box.Element("south")), 0.00047, 0.00049)
     End Sub
 
     ' A TREE block and a line on layer SITE, published as a web page with TREE in the symbol grid.
