@@ -379,8 +379,8 @@ Partial Public Class PntAddTraverse
             'Add all traverse points
             For I = 0 To WrkGrd.RowCount - 2
                 'store values
-                ShtCod = WrkGrd.Item("ShtCod", I).Value.ToString
-                StoPnt = WrkGrd.Item("StoPnt", I).Value.ToString
+                ShtCod = WrkGrd.Item("ShtCod", I).FormattedValue
+                StoPnt = WrkGrd.Item("StoPnt", I).FormattedValue
 
                 'Check if traverse shot
                 If ShtCod = "TR" AndAlso StoPnt <> BegNum.Text AndAlso StoPnt <> EndFor.Text Then CloGrd.Rows.Add(StoPnt)
@@ -418,8 +418,8 @@ Partial Public Class PntAddTraverse
 
             'Add new points
             For I = 0 To WrkGrd.RowCount - 2
-                Dim ShtCod As String = WrkGrd.Item("ShtCod", I).Value.ToString
-                Dim StoPnt As String = WrkGrd.Item("StoPnt", I).Value.ToString
+                Dim ShtCod As String = WrkGrd.Item("ShtCod", I).FormattedValue
+                Dim StoPnt As String = WrkGrd.Item("StoPnt", I).FormattedValue
 
                 'Find values index
                 Dim PntNdx As Integer = PtsTmp.IndexOf(StoPnt)
@@ -427,7 +427,7 @@ Partial Public Class PntAddTraverse
                 If PntNdx = -1 Then
                     'Create point
                     Dim NewPnt As New SurveyPoint
-                    NewPnt.Point = WrkGrd.Item("StoPnt", I).Value.ToString
+                    NewPnt.Point = WrkGrd.Item("StoPnt", I).FormattedValue
                     NewPnt.Northing = Val(WrkGrd.Item("RawNor", I).FormattedValue)
                     NewPnt.Easting = Val(WrkGrd.Item("RawEas", I).Value)
                     NewPnt.Elevation = Val(WrkGrd.Item("RawElv", I).Value)

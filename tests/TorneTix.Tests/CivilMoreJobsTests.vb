@@ -16,6 +16,8 @@ Public Class CivilMoreJobsTests
                      ' instrument and rod heights, stored point, N, E, Z, balanced N, E, Z, description.
                      Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "1", "TR", "AZ", "", "90.0000", "", "50", "1.5", "1.5", "2", "", "", "", "", "", "", "IP")
                      Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "2", "TR", "AZ", "", "0.0000", "", "30", "", "", "3", "", "", "", "", "", "", "IP")
+                     ' A row begun but left without a shot code or stored point is passed over.
+                     Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "3")
                      CivItem(f, "CalCrd").PerformClick()
                      ' The plot button answers only on its own page, as a user sees it.
                      Find(Of TabControl)(f, "TabPag").SelectedTab = Find(Of TabPage)(f, "TabPlt")
@@ -33,6 +35,7 @@ Public Class CivilMoreJobsTests
                  Sub(f)
                      Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "1", "TR", "AZ", "", "90.0000", "", "50", "", "", "5", "", "", "", "", "", "", "IP")
                      Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "5", "TR", "AZ", "", "0.0000", "", "30", "", "", "6", "", "", "", "", "", "", "IP")
+                     Find(Of DataGridView)(f, "WrkGrd").Rows.Add(True, "6")
                      CivItem(f, "CalCrd").PerformClick()
                      Find(Of TabControl)(f, "TabPag").SelectedTab = Find(Of TabPage)(f, "TabClo")
                      f.BegNum.Text = "1" : f.EndNum.Text = "6" : f.CmpNum.Text = "5"
