@@ -129,9 +129,11 @@ Public Class PointFile
         ' The extension alone picks the reader, matched case-insensitively; the first matching
         ' Case wins, and an extension not listed here adds nothing and leaves IsValid unchanged.
         ' Every reader appends to the current point list and widens the current extents, so
-        ' importing twice accumulates both files.
+        ' importing twice accumulates both files. A .CSV whose first line names the point,
+        ' northing and easting columns skips this first Case and goes to the header-aware .CSV
+        ' reader below; any other .CSV is read here.
         Select Case Path.GetExtension(FilNam).ToUpper
-            Case ".ASC", ".CSV", ".TXT"
+            Case ".ASC", ".TXT", If(CsvHeader(FilNam), "", ".CSV")
                 ' The column order comes from the registry, defaulting to P,N,E,Z,D. Each letter's
                 ' position in that list is the field index used on every line, while the data
                 ' lines themselves are always split on commas.
@@ -145,9 +147,9 @@ Public Class PointFile
                         ImpLin = FilRdr.ReadLine.Trim
                         ImpLst = New List(Of String)(ImpLin.Split(","))
                         ' Lines too short to hold the northing and easting fields, or whose
-                        ' northing or easting field fails IsValid, are skipped, which also drops
+                        ' northing or easting field is not a number, are skipped, which also drops
                         ' blank and header-like lines.
-                        If ImpLst.Count > Math.Max(FmtLst.IndexOf("N"), FmtLst.IndexOf("E")) AndAlso GenStrings.IsValid(ImpLst(FmtLst.IndexOf("N")).Trim) AndAlso GenStrings.IsValid(ImpLst(FmtLst.IndexOf("E")).Trim) Then
+                        If ImpLst.Count > Math.Max(FmtLst.IndexOf("N"), FmtLst.IndexOf("E")) AndAlso IsNumeric(ImpLst(FmtLst.IndexOf("N")).Trim) AndAlso IsNumeric(ImpLst(FmtLst.IndexOf("E")).Trim) Then
                             ImpPnt = New SurveyPoint
                             With ImpPnt
                                 .Point = ImpLst(FmtLst.IndexOf("P")).Trim
@@ -1170,10 +1172,11 @@ Public Class PointFile
                         Next
                     Else
                         ' When any point has extended fields, a header row of field names is
-                        ' written and each extended value follows in that header's order. Commas
-                        ' are stripped from values so the columns stay aligned.
-                        Dim FldLst As List(Of String) = PointList.FieldList(_PntLst, False)
-                        ExpWrt.WriteLine(Joined(FldLst, ","))
+                        ' written, the five fixed fields then the extended ones, and each extended
+                        ' value follows in that header's order. Commas are stripped from values so
+                        ' the columns stay aligned.
+                        Dim FldLst As List(Of String) = PointList.FieldList(_PntLst, True)
+                        ExpWrt.WriteLine("Point,Northing,Easting,Elevation,Description," & Joined(FldLst, ","))
                         For Each ExtPnt In _PntLst
                             Dim ExtStr As String = ""
                             ExtStr &= ExtPnt.Point & ","
@@ -1487,6 +1490,16 @@ Public Class PointFile
                 Exit Function
             End If
         Next
+    End Function
+
+    ''' <summary>
+    ''' True for a .CSV file whose first line names a point, a northing and an easting column, as
+    ''' the header-aware .CSV reader in Import finds them by the start of their names.
+    ''' </summary>
+    Private Function CsvHeader(FilNam As String) As Boolean
+        If Not Path.GetExtension(FilNam).ToUpper.Equals(".CSV") Then Return False
+        Dim HedLst As New List(Of String)(If(File.ReadLines(FilNam).FirstOrDefault, "").ToUpper.Replace("""", "").Split(","))
+        Return HedLst.Exists(Function(HedNam) HedNam.Trim.StartsWith("P")) AndAlso HedLst.Exists(Function(HedNam) HedNam.Trim.StartsWith("NOR")) AndAlso HedLst.Exists(Function(HedNam) HedNam.Trim.StartsWith("EAS"))
     End Function
 
     ''' <summary>

@@ -20,6 +20,7 @@ Public Class PointRulesTests
     <InlineData("auf")>
     <InlineData("cal")>
     <InlineData("txt")>
+    <InlineData("csv")>
     <InlineData("dat")>
     <InlineData("pro")>
     <InlineData("cr5")>
@@ -42,6 +43,24 @@ Public Class PointRulesTests
         Finally
             DotNetSupp.GenRegistry.RegPutValue("MapWorks", "AppPntSet", "TxtFmt", Saved)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CsvFilesWithAHeaderAreReadByItsColumnsAndKeepTheirExtendedFields()
+        Start()
+        Dim Ext As List(Of SurveyPoint) = Sample()
+        Ext(0).Extended = New Dictionary(Of String, String) From {{"ROAD", "MAIN"}, {"WIDTH", "12"}}
+        Ext(1).Extended = New Dictionary(Of String, String) From {{"ROAD", "SIDE"}, {"WIDTH", "8"}}
+        Dim Csv As String = PtFile("ext.csv"), Txt As String = PtFile("ext.txt")
+        Assert.True(PointSupport.PntFileWrite(Csv, Ext) AndAlso PointSupport.PntFileWrite(Txt, Ext))
+        Dim Back As List(Of SurveyPoint) = PointSupport.PntFileRead(Csv)
+        Assert.Equal(Text(Sample()), Text(Back))
+        Assert.Equal({"MAIN 12", "SIDE 8"}, Back.Select(Function(P) P.Extended("ROAD") & " " & P.Extended("WIDTH")))
+        ' A text file keeps no extended fields, and its header line is no point.
+        Assert.Equal(Text(Sample()), Text(PointSupport.PntFileRead(Txt)))
+        Back = PointSupport.PntFileRead(PtFile("hdr.csv", "PNT,EAST,NORTH,ELEV,DESC,CODE", "7,400,300,5,MH,A1"))
+        Assert.Equal({"7 400,300,5 MH"}, Text(Back))
+        Assert.Equal("A1", Back(0).Extended("CODE"))
     End Sub
 
     <Fact>
