@@ -334,8 +334,9 @@ Public Class PointFile
                 'Point Editor will import from Microsoft Access
                 Dim TmpNam As String = Path.GetTempPath & "tempfile.mdb"
                 ' The table is read from a copy in the temp folder, not from the original file.
-                ' The copy is deleted only after the read finishes.
-                File.Copy(FilNam, TmpNam)
+                ' The copy is deleted only after the read finishes; one left by a failed read is
+                ' overwritten by the next.
+                File.Copy(FilNam, TmpNam, True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ...", False)
                 Dim PntTbl As DataTable = AppSupport.DbGetDataTable(TmpNam, "COORDS")
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ... Done.", True)
@@ -824,7 +825,7 @@ Public Class PointFile
             Case ".MDB"
                 'Point Editor will import from Microsoft Access
                 Dim TmpNam As String = Path.GetTempPath & "tempfile.mdb"
-                File.Copy(FilNam, TmpNam)
+                File.Copy(FilNam, TmpNam, True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ...", False)
                 Dim PntTbl As DataTable = AppSupport.DbGetDataTable(TmpNam, "POINTS")
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ... Done.", True)
@@ -1005,7 +1006,7 @@ Public Class PointFile
             Case ".ZAK"
                 'Point Editor will import from Microsoft Access
                 Dim TmpNam As String = Path.GetTempPath & "tempfile.mdb"
-                File.Copy(FilNam, TmpNam)
+                File.Copy(FilNam, TmpNam, True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ...", False)
                 Dim PntTbl As DataTable = AppSupport.DbGetDataTable(TmpNam, "Coordinates")
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Reading Point Table ... Done.", True)

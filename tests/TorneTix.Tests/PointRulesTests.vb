@@ -64,6 +64,15 @@ Public Class PointRulesTests
     End Sub
 
     <Fact>
+    Public Sub AnAccessFileIsReadOverATempCopyLeftByAFailedRead()
+        Start()
+        Dim Fil As String = PtFile("left.mdb")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestData", "Access.mdb"), Fil)
+        File.WriteAllText(Path.GetTempPath & "tempfile.mdb", "left behind")
+        Assert.NotEmpty(PointSupport.PntFileRead(Fil))
+    End Sub
+
+    <Fact>
     Public Sub UnknownExtensionReadsNothingAndWritesNothing()
         Start()
         Dim Fil As String = PtFile("pnts.xyz", "1,2,3,4,X")
