@@ -483,14 +483,11 @@ Public Class ShapeFile
                         Case "C"
                             DatVal = TmpItm.Value.Trim
 
-                        Case "F"
+                        Case "F", "N"
                             DatVal = TmpItm.Value.Trim.ToDouble.ToString("F" & TmpFld.FldDec, Globalization.CultureInfo.InvariantCulture)
 
                         Case "L"
                             DatVal = TmpItm.Value.ToString.Substring(0, 1)
-
-                        Case "N"
-                            DatVal = TmpItm.Value.Trim.ToDouble.ToString("F" & TmpFld.FldDec, Globalization.CultureInfo.InvariantCulture)
 
                         Case Else
                             DatVal = TmpItm.Value.Trim
