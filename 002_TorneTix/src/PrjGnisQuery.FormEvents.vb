@@ -116,7 +116,7 @@ Partial Public Class PrjGnisQuery
             ' Selected classes come back in list order, not click order, joined by commas into one
             ' quoted value.
             StrTyp = ListBoxSelected(FeaCls)
-            If StrTyp.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(ListBoxSelected(FeaCls)) & "'")
+            If StrTyp.Length > 0 Then StrBld.Append("'" & Uri.EscapeDataString(StrTyp) & "'")
         End If
         ' Holds the response body, not a URL. It stays empty when the request fails, which skips
         ' parsing and leaves the previous rows in the grid.
