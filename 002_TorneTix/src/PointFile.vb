@@ -647,7 +647,7 @@ Public Class PointFile
                                 .Easting = ToDouble(ImpLst.Item(1).Trim())
                                 .Northing = ToDouble(ImpLst.Item(2).Trim())
                                 .Elevation = ToDouble(ImpLst.Item(3).Trim())
-                                .RawDescription = ImpLst.Item(4).Trim
+                                .RawDescription = If(ImpLst.Count > 4, ImpLst.Item(4).Trim, "")
                             End With
                             UpdateExtents(ImpPnt.Location)
                             _PntLst.Add(ImpPnt)

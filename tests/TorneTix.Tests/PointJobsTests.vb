@@ -365,6 +365,10 @@ Public Class PointJobsTests
         NewWithPoints()
         ImportFile(PtFile("nodes.txt", "1,200,100,10", "2,240,130,14,CP"))
         Assert.Equal({"1 100,200,10 ", "2 130,240,14 CP"}, PtAll())
+        ' A .DAT line (easting first) without a description reads alike.
+        NewWithPoints()
+        ImportFile(PtFile("nodes.dat", "1,100,200,10", "2,130,240,14,CP"))
+        Assert.Equal({"1 100,200,10 ", "2 130,240,14 CP"}, PtAll())
     End Sub
 
     <Fact>
