@@ -220,7 +220,7 @@ Public Class PointFile
                 For Ix As Integer = 0 To FilLst.Count - 1
                     Dim DatRcd As String = FilLst(Ix)
                     'No Flagging System to worry about for Prolines
-                    If Not DatRcd.Equals("AC:PR") Then
+                    If Not DatRcd.Equals("AC:PR") AndAlso DatRcd.Contains(":") Then
                         Dim DatFld As New List(Of String)((DatRcd).Split(":"))
                         Dim FldKey As String = DatFld(0)
                         Dim FldVal As String = DatFld(1)

@@ -358,6 +358,10 @@ Public Class PointJobsTests
         NewWithPoints()
         ImportFile(PtFile("blank.txt", "1,200,100,10,IP", "", "2,240,130,14,CP", ""))
         Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
+        ' A .CAL file skips a blank line and a line without a colon alike.
+        NewWithPoints()
+        ImportFile(PtFile("blank.cal", "AC:PD", "PN:1", "XX:100", "YY:200", "ZZ:10", "PD:IP", "", "NOTE", "PN:2", "XX:130", "YY:240", "ZZ:14", "PD:CP"))
+        Assert.Equal({"1 100,200,10 IP", "2 130,240,14 CP"}, PtAll())
     End Sub
 
     <Fact>
