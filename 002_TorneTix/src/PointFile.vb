@@ -1338,7 +1338,7 @@ Public Class PointFile
                 KmlStr.AppendLine(StrDup(2, vbTab) & "</Style>")
                 For Each KmlPnt As SurveyPoint In _PntLst
                     KmlStr.AppendLine(StrDup(3, vbTab) & "<Placemark>")
-                    KmlStr.AppendLine(StrDup(4, vbTab) & "<name>" & KmlPnt.Point & "</name>")
+                    KmlStr.AppendLine(StrDup(4, vbTab) & "<name>" & System.Security.SecurityElement.Escape(KmlPnt.Point) & "</name>")
                     KmlStr.Append(StrDup(4, vbTab) & "<description><![CDATA[<table>")
                     KmlStr.Append("<tr><td align='right'>Point:</td><td><b>" & KmlPnt.Point.Replace("&", "+") & "</b></td></tr>")
                     KmlStr.Append("<tr><td align='right'>Description:</td><td><b>" & KmlPnt.RawDescription.Replace("&", "+") & "</b></td></tr>")
@@ -1434,11 +1434,11 @@ Public Class PointFile
                     XmlWrt.WriteLine("<TableData>")
                     For Each PntDat As SurveyPoint In _PntLst
                         XmlWrt.WriteLine(StrDup(1, vbTab) & "<PointData>")
-                        XmlWrt.WriteLine(StrDup(2, vbTab) & "<Name>" & PntDat.Point & "</Name>")
+                        XmlWrt.WriteLine(StrDup(2, vbTab) & "<Name>" & System.Security.SecurityElement.Escape(PntDat.Point) & "</Name>")
                         XmlWrt.WriteLine(StrDup(2, vbTab) & "<Northing>" & PntDat.Northing & "</Northing>")
                         XmlWrt.WriteLine(StrDup(2, vbTab) & "<Easting>" & PntDat.Easting & "</Easting>")
                         XmlWrt.WriteLine(StrDup(2, vbTab) & "<Elevation>" & PntDat.Elevation & "</Elevation>")
-                        XmlWrt.WriteLine(StrDup(2, vbTab) & "<Description>" & PntDat.RawDescription & "</Description>")
+                        XmlWrt.WriteLine(StrDup(2, vbTab) & "<Description>" & System.Security.SecurityElement.Escape(PntDat.RawDescription) & "</Description>")
                         XmlWrt.WriteLine(StrDup(1, vbTab) & "</PointData>")
                     Next
                     XmlWrt.WriteLine("</TableData>")

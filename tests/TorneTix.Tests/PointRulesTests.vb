@@ -33,6 +33,23 @@ Public Class PointRulesTests
     End Sub
 
     <Fact>
+    Public Sub XmlAndKmlFilesEscapeThePointNamesAndDescriptions()
+        Start()
+        Dim Pnts As List(Of SurveyPoint) = Sample()
+        Pnts(0).Point = "A&1" : Pnts(0).RawDescription = "<IP> & CP"
+        ' Each file parses, and its elements hold the text as given.
+        Dim Texts = Function(Ext As String, Tag As String) As String()
+                        Dim Doc As New Xml.XmlDocument, Fil As String = PtFile("esc." & Ext)
+                        Assert.True(PointSupport.PntFileWrite(Fil, Pnts))
+                        Doc.Load(Fil)
+                        Return Doc.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(N) N.InnerText).ToArray()
+                    End Function
+        Assert.Equal({"A&1", "2"}, Texts("xml", "Name"))
+        Assert.Equal({"<IP> & CP", "CP"}, Texts("xml", "Description"))
+        Assert.Equal({"esc", "A&1", "2"}, Texts("kml", "name"))
+    End Sub
+
+    <Fact>
     Public Sub TextFilesFollowTheColumnOrderSetAndSkipLinesWithoutCoordinates()
         Start()
         Dim Fil As String = PtFile("order.txt", "7,300,400,5,MH", "9,,,0,NOCOORD", "8,310,420,6,TC")
