@@ -633,6 +633,8 @@ Public Class ShapeFile
                 ' PolygonZ records carry only the Z range and Z values, with no measure block,
                 ' matching what is written below.
                 DatCon = (44 + DatObs.Count * 4 + DatPnt.Count * 16 + 16 + DatPnt.Count * 8) / 2
+            Case ShapeType.PolylineM, ShapeType.PolygonM
+                DatCon = (44 + DatObs.Count * 4 + DatPnt.Count * 16 + 16 + DatPnt.Count * 8) / 2
         End Select
         WriteInt32(_ShpWrt, DatCon, -1)
 
@@ -673,6 +675,14 @@ Public Class ShapeFile
             WriteDouble(_ShpWrt, DatExt.MaxPoint.Z, 1)
             For IntZ As Integer = 0 To DatPnt.Count - 1
                 _ShpWrt.Write(DatPnt(IntZ).Z)
+            Next
+
+        ElseIf _ShpTyp = ShapeType.PolylineM OrElse _ShpTyp = ShapeType.PolygonM Then
+            ' As for PolylineZ, the measure range and every measure are written as zero.
+            WriteDouble(_ShpWrt, 0, 1)
+            WriteDouble(_ShpWrt, 0, 1)
+            For IntM As Integer = 0 To DatPnt.Count - 1
+                _ShpWrt.Write(0.0)
             Next
 
         End If

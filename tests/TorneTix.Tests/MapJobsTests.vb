@@ -536,4 +536,27 @@ Public Class MapJobsTests
         Assert.Equal({"0,100", "50,105", "100,102"}, Lines.Skip(1).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ShapeFileWritesPolylineMAndPolygonMRecordsWithTheirMeasures()
+        ' Two records of 3 and 2 points: 8-byte headers plus 136 and 112 bytes of content.
+        For Each Typ As ShapeType In {ShapeType.PolylineM, ShapeType.PolygonM}
+            Dim LinFil As String = PrjKit.TempPath("measured.shp")
+            Using Shp As New ShapeFile()
+                Shp.Create(LinFil, Typ)
+                Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(0, 0, 0), New Point3d(5, 0, 0), New Point3d(5, 5, 0)}})
+                Shp.WriteData(New Dictionary(Of String, String))
+                Shp.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(10, 0, 0), New Point3d(15, 5, 0)}})
+                Shp.WriteData(New Dictionary(Of String, String))
+            End Using
+            Assert.Equal(364L, New FileInfo(LinFil).Length)
+            ' The index keeps the second record's content length, 56 words, big-endian.
+            Assert.Equal(56, File.ReadAllBytes(Path.ChangeExtension(LinFil, ".shx"))(115))
+            Using Shp As New ShapeFile()
+                Shp.Open(LinFil)
+                Assert.Equal(2UI, Shp.Count)
+                Assert.Equal(New Point3d(15, 5, 0), Shp.ReadPoints(1)(0)(1))
+            End Using
+        Next
+    End Sub
+
 End Class
