@@ -143,7 +143,7 @@ Partial Public Class MapFile
             ProgressStop(ActEdt)
           End Using
           OutStr.AppendLine("]}")
-          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
+          Using OutFil As New StreamWriter(FilNam, False, New System.Text.UTF8Encoding(False))
             ' Every literal in this buffer uses single quotes and is turned into double quotes
             ' here, all in one pass. Text and attribute values were escaped as they were added, so
             ' a quote inside one is written as \u0027 or \" and keeps its string whole.
@@ -212,7 +212,7 @@ Partial Public Class MapFile
       Case ".GPX"
         Dim DwgCod As String = Project.DwgCodeGet
         If GenStrings.IsValid(DwgCod) Then
-          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
+          Using OutFil As New StreamWriter(FilNam, False, New System.Text.UTF8Encoding(False))
             Using PrjObj As New ProjectX(DwgCod, "LL84")
               OutFil.WriteLine("<?xml version='1.0' encoding='utf-8'?>")
               OutFil.WriteLine("<gpx version='1.1' creator='AlreMex MapWorks http://www.alremex.example " & My.Application.Info.Version.ToString & "'>")
@@ -460,7 +460,7 @@ Partial Public Class MapFile
           If NodStr.Length >= 2 Then NodStr = NodStr.Substring(0, NodStr.Length - 2)
           OutTxt = OutTxt.Replace("NODELIST", NodStr)
           '-----
-          Using OutFil As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
+          Using OutFil As New StreamWriter(FilNam, False, New System.Text.UTF8Encoding(False))
             OutFil.Write(OutTxt)
             OutFil.Close()
             Export = True
