@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Globalization
 Imports System.Math
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.Runtime
@@ -42,7 +43,7 @@ Partial Public Class MapFile
             ' Each object is a block headed by its point count.
             OutFil.WriteLine(TemPts.Count.ToString & ",1")
             For Each CurPnt As Autodesk.AutoCAD.Geometry.Point3d In TemPts
-              OutFil.WriteLine(String.Format("{0},{1}", CurPnt.X, CurPnt.Y))
+              OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "{0},{1}", CurPnt.X, CurPnt.Y))
             Next
             ProgressBump(ActEdt)
           Next
@@ -61,7 +62,7 @@ Partial Public Class MapFile
               Dim CurPnt As Autodesk.AutoCAD.Geometry.Point3d = TemPts(CurInd)
               ' "S" marks the first point of each breakline. The other points start with a space.
               CurCen = CType(IIf(CurInd = 0, "S", " "), String)
-              OutFil.WriteLine(CurCen & String.Format("{0} {1} {2}", CurPnt.X, CurPnt.Y, CurPnt.Z))
+              OutFil.WriteLine(CurCen & String.Format(CultureInfo.InvariantCulture, "{0} {1} {2}", CurPnt.X, CurPnt.Y, CurPnt.Z))
             Next
             ProgressBump(ActEdt)
           Next
@@ -104,7 +105,7 @@ Partial Public Class MapFile
                 OutStr.AppendLine(StrDup(2, vbTab) & "'type': 'Point', 'coordinates':")
                 ' X, the longitude, is written before Y, the latitude. The GPX and OSM exports
                 ' name lat and lon explicitly instead.
-                OutStr.AppendLine(StrDup(3, vbTab) & "[" & LatLon(0).X.ToString & ", " & LatLon(0).Y.ToString & "]")
+                OutStr.AppendLine(StrDup(3, vbTab) & "[" & LatLon(0).X.ToString(CultureInfo.InvariantCulture) & ", " & LatLon(0).Y.ToString(CultureInfo.InvariantCulture) & "]")
               Else
                 If Not SupExtPoint3d.IsClosed(LatLon) Then
                   OutStr.AppendLine(StrDup(2, vbTab) & "'type': 'LineString', 'coordinates': [")
@@ -112,7 +113,7 @@ Partial Public Class MapFile
                   OutStr.AppendLine(StrDup(2, vbTab) & "'type': 'Polygon', 'coordinates': [[")
                 End If
                 For CurInd As Integer = 0 To LatLon.Count - 1
-                  OutStr.Append(StrDup(3, vbTab) & "[" & LatLon(CurInd).X.ToString & ", " & LatLon(CurInd).Y.ToString & "]")
+                  OutStr.Append(StrDup(3, vbTab) & "[" & LatLon(CurInd).X.ToString(CultureInfo.InvariantCulture) & ", " & LatLon(CurInd).Y.ToString(CultureInfo.InvariantCulture) & "]")
                   OutStr.AppendLine(CType(IIf(CurInd < LatLon.Count - 1, ",", ""), String))
                 Next
                 ' Closure is tested again on the same list, so the closing brackets always match
@@ -171,8 +172,8 @@ Partial Public Class MapFile
         OutStr.AppendLine(StrDup(0, vbTab) & "<gml:FeatureCollection xmlns:xsi='http://www.w3c.org/2001/XMLSchema-instance' xsi:schemaLocation='" & XsdNamOnly & ".xsd' xmlns:ogr='http://ogr.maptools.org/' xmlns:gml='http://www.opengis.net/gml'>")
         OutStr.AppendLine(StrDup(1, vbTab) & "<gml:boundedBy>")
         OutStr.AppendLine(StrDup(2, vbTab) & "<gml:Envelope srsName='EPSG:" & EpsCod & "' srsDimension='3'>")
-        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:lowerCorner>{0} {1} {2}</gml:lowerCorner>", ExtPnt.MinPoint.X, ExtPnt.MinPoint.Y, ExtPnt.MinPoint.Z))
-        OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:upperCorner>{0} {1} {2}</gml:upperCorner>", ExtPnt.MaxPoint.X, ExtPnt.MaxPoint.Y, ExtPnt.MaxPoint.Z))
+        OutStr.AppendLine(StrDup(3, vbTab) & String.Format(CultureInfo.InvariantCulture, "<gml:lowerCorner>{0} {1} {2}</gml:lowerCorner>", ExtPnt.MinPoint.X, ExtPnt.MinPoint.Y, ExtPnt.MinPoint.Z))
+        OutStr.AppendLine(StrDup(3, vbTab) & String.Format(CultureInfo.InvariantCulture, "<gml:upperCorner>{0} {1} {2}</gml:upperCorner>", ExtPnt.MaxPoint.X, ExtPnt.MaxPoint.Y, ExtPnt.MaxPoint.Z))
         OutStr.AppendLine(StrDup(2, vbTab) & "</gml:Envelope>")
         OutStr.AppendLine(StrDup(1, vbTab) & "</gml:boundedBy>")
         '-----
@@ -184,14 +185,14 @@ Partial Public Class MapFile
           If EntPts.Count = 1 Then
             ' The gml:id is the handle value in decimal.
             OutStr.AppendLine(StrDup(2, vbTab) & "<gml:Point gml:id='" & CStr(CurEnt.ObjectId.Handle.Value) & "' srsName='http://www.opengis.net/def/crs/EPSG/0/" & EpsCod & "'>")
-            OutStr.AppendLine(StrDup(3, vbTab) & String.Format("<gml:pos srsDimension='3'>{0} {1} {2}</gml:pos>", EntPts(0).X, EntPts(0).Y, EntPts(0).Z))
+            OutStr.AppendLine(StrDup(3, vbTab) & String.Format(CultureInfo.InvariantCulture, "<gml:pos srsDimension='3'>{0} {1} {2}</gml:pos>", EntPts(0).X, EntPts(0).Y, EntPts(0).Z))
             OutStr.AppendLine(StrDup(2, vbTab) & "</gml:Point>")
           Else
             Dim PntStr As String = ""
             For LinInd As Integer = 0 To EntPts.Count - 1
               ' A space goes before every point except the first.
               PntStr &= IIf(LinInd > 0, " ", "")
-              PntStr &= String.Format("{0} {1} {2}", EntPts(LinInd).X, EntPts(LinInd).Y, EntPts(LinInd).Z)
+              PntStr &= String.Format(CultureInfo.InvariantCulture, "{0} {1} {2}", EntPts(LinInd).X, EntPts(LinInd).Y, EntPts(LinInd).Z)
             Next
             OutStr.AppendLine(StrDup(2, vbTab) & "<gml:curveProperty>")
             OutStr.AppendLine(StrDup(3, vbTab) & "<gml:LineString gml:id='" & CStr(CurEnt.ObjectId.Handle.Value) & "' srsName='EPSG:" & EpsCod & "' srsDimension='3'>")
@@ -226,14 +227,14 @@ Partial Public Class MapFile
                 ' A single point becomes a waypoint with no elevation, time or extensions. Longer
                 ' lists become one track, named by the entity handle.
                 If LatLon.Count = 1 Then
-                  OutFil.WriteLine("  <wpt lat='" & LatLon(0).Y.ToString & "' lon='" & LatLon(0).X.ToString & "'></wpt>")
+                  OutFil.WriteLine("  <wpt lat='" & LatLon(0).Y.ToString(CultureInfo.InvariantCulture) & "' lon='" & LatLon(0).X.ToString(CultureInfo.InvariantCulture) & "'></wpt>")
                 Else
                   OutFil.WriteLine("  <trk>")
                   OutFil.WriteLine("    <name>" & CurEnt.ObjectId.Handle.ToString() & "</name>")
                   OutFil.WriteLine("    <trkseg>")
                   For Each LatPnt As Point3d In LatLon
-                    OutFil.Write("      <trkpt lat='" & LatPnt.Y.ToString & "' lon='" & LatPnt.X.ToString & "'>")
-                    OutFil.Write("<ele>" & LatPnt.Z.ToString & "</ele>")
+                    OutFil.Write("      <trkpt lat='" & LatPnt.Y.ToString(CultureInfo.InvariantCulture) & "' lon='" & LatPnt.X.ToString(CultureInfo.InvariantCulture) & "'>")
+                    OutFil.Write("<ele>" & LatPnt.Z.ToString(CultureInfo.InvariantCulture) & "</ele>")
                     OutFil.Write("<time>" & TimStr & "</time>")
                     OutFil.WriteLine("</trkpt>")
                   Next
@@ -272,7 +273,7 @@ Partial Public Class MapFile
             ' rounded to two decimals.
             OutFil.WriteLine(CurEnt.ObjectId.Handle.Value.ToString)
             For Each CurPnt As Autodesk.AutoCAD.Geometry.Point3d In TemPts
-              OutFil.WriteLine(String.Format("  {0}  {1}  {2}", Format(CurPnt.X, "0.00"), Format(CurPnt.Y, "0.00"), Format(CurPnt.Z, "0.00")))
+              OutFil.WriteLine(String.Format("  {0}  {1}  {2}", CurPnt.X.ToString("0.00", CultureInfo.InvariantCulture), CurPnt.Y.ToString("0.00", CultureInfo.InvariantCulture), CurPnt.Z.ToString("0.00", CultureInfo.InvariantCulture)))
             Next
             OutFil.WriteLine("END")
             ProgressBump(ActEdt)
@@ -293,7 +294,7 @@ Partial Public Class MapFile
           OutFil.WriteLine("DELIMITER " & DotNetSupp.GenStrings.InQuotes(",", """"))
           OutFil.WriteLine("CoordSys Nonearth")
           OutFil.WriteLine("Units " & DotNetSupp.GenStrings.InQuotes("Feet", """"))
-          OutFil.WriteLine(String.Format("Bounds ({0},{1}) ({2},{3})", EntExt.MinPoint.X, EntExt.MinPoint.Y, EntExt.MaxPoint.X, EntExt.MaxPoint.Y))
+          OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "Bounds ({0},{1}) ({2},{3})", EntExt.MinPoint.X, EntExt.MinPoint.Y, EntExt.MaxPoint.X, EntExt.MaxPoint.Y))
           ' The column count and the .mid lines both follow AttDic.
           OutFil.WriteLine("Columns " & CType(AttDic.Count, String))
           For Each CurAtt As KeyValuePair(Of String, Integer) In AttDic
@@ -305,9 +306,9 @@ Partial Public Class MapFile
           For Each CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity In _EntLst
             Dim TemPts As List(Of Autodesk.AutoCAD.Geometry.Point3d) = SupExtEntity.Points(CurEnt, 0)
             If TemPts.Count = 1 Then
-              OutFil.WriteLine(String.Format("POINT {0} {1}", TemPts(0).X, TemPts(0).Y))
+              OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "POINT {0} {1}", TemPts(0).X, TemPts(0).Y))
             ElseIf TemPts.Count = 2 Then
-              OutFil.WriteLine(String.Format("LINE {0} {1} {2} {3}", TemPts(0).X, TemPts(0).Y, TemPts(1).X, TemPts(1).Y))
+              OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "LINE {0} {1} {2} {3}", TemPts(0).X, TemPts(0).Y, TemPts(1).X, TemPts(1).Y))
             Else
               ' An object counts as closed when its first and last points match within 1e-8. It is
               ' then written as a one-polygon REGION followed by its point count.
@@ -318,7 +319,7 @@ Partial Public Class MapFile
                 OutFil.WriteLine("PLINE " & CType(TemPts.Count, String))
               End If
               For Each CurPnt As Autodesk.AutoCAD.Geometry.Point3d In TemPts
-                OutFil.WriteLine(String.Format("{0} {1}", CurPnt.X, CurPnt.Y))
+                OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "{0} {1}", CurPnt.X, CurPnt.Y))
               Next
             End If
             ProgressBump(ActEdt)
@@ -361,15 +362,15 @@ Partial Public Class MapFile
                 ' E16 plus the E to D swap gives a fixed-width field for a non-negative value. For
                 ' example, 1234.5 becomes "1.2345000000000000D+003", which is 23 characters. The
                 ' three fields are joined with no separator.
-                YYYStr = CurPnt.Y.ToString("E16").Replace("E", "D")
-                XXXStr = CurPnt.X.ToString("E16").Replace("E", "D")
-                ZZZStr = CurPnt.Z.ToString("E16").Replace("E", "D")
+                YYYStr = CurPnt.Y.ToString("E16", CultureInfo.InvariantCulture).Replace("E", "D")
+                XXXStr = CurPnt.X.ToString("E16", CultureInfo.InvariantCulture).Replace("E", "D")
+                ZZZStr = CurPnt.Z.ToString("E16", CultureInfo.InvariantCulture).Replace("E", "D")
                 OutFil.WriteLine(XXXStr & YYYStr & ZZZStr)
               Next
               ' The closing row of each string has X and Y of zero. ZZZStr is not reset, so its Z
               ' repeats the last point's Z.
-              YYYStr = (0).ToString("E16").Replace("E", "D")
-              XXXStr = (0).ToString("E16").Replace("E", "D")
+              YYYStr = (0).ToString("E16", CultureInfo.InvariantCulture).Replace("E", "D")
+              XXXStr = (0).ToString("E16", CultureInfo.InvariantCulture).Replace("E", "D")
               OutFil.WriteLine(XXXStr & YYYStr & ZZZStr)
             End If
             ProgressBump(ActEdt)
@@ -445,15 +446,15 @@ Partial Public Class MapFile
           ' The bound placeholders are filled only once every object's extents have been added.
           ' Replace changes every occurrence, so these tokens must appear nowhere else in the
           ' text.
-          OutTxt = OutTxt.Replace("LONMIN", CStr(DwgExt.MinPoint.X))
-          OutTxt = OutTxt.Replace("LATMIN", CStr(DwgExt.MinPoint.Y))
-          OutTxt = OutTxt.Replace("LONMAX", CStr(DwgExt.MaxPoint.X))
-          OutTxt = OutTxt.Replace("LATMAX", CStr(DwgExt.MaxPoint.Y))
+          OutTxt = OutTxt.Replace("LONMIN", DwgExt.MinPoint.X.ToString(CultureInfo.InvariantCulture))
+          OutTxt = OutTxt.Replace("LATMIN", DwgExt.MinPoint.Y.ToString(CultureInfo.InvariantCulture))
+          OutTxt = OutTxt.Replace("LONMAX", DwgExt.MaxPoint.X.ToString(CultureInfo.InvariantCulture))
+          OutTxt = OutTxt.Replace("LATMAX", DwgExt.MaxPoint.Y.ToString(CultureInfo.InvariantCulture))
           '-----
           Dim NodStr As String = ""
           DwgLev = Now.ToString("yyyy-MM-ddTHH:mm:ssZ")
           For Each CurNod As KeyValuePair(Of Integer, Point3d) In NodLst
-            NodStr &= " <node id='" & CType(CurNod.Key, String) & "' visible='true' version='2' changeset='-1' timestamp='" & DwgLev & "' user='" & CurUsr & "' uid='-1' lat='" & CurNod.Value.Y.ToString & "' lon='" & CurNod.Value.X.ToString & "'/>" & vbCrLf
+            NodStr &= " <node id='" & CType(CurNod.Key, String) & "' visible='true' version='2' changeset='-1' timestamp='" & DwgLev & "' user='" & CurUsr & "' uid='-1' lat='" & CurNod.Value.Y.ToString(CultureInfo.InvariantCulture) & "' lon='" & CurNod.Value.X.ToString(CultureInfo.InvariantCulture) & "'/>" & vbCrLf
           Next
           ' Drops the trailing vbCrLf of the last node line, because the AppendLine that wrote the
           ' NODELIST placeholder already ends that line.
@@ -480,7 +481,7 @@ Partial Public Class MapFile
             ' The header carries the entity's color index.
             OutFil.WriteLine("POLYLINE," & CType(CurEnt.ColorIndex, String))
             For Each CurPnt As Autodesk.AutoCAD.Geometry.Point3d In TemPts
-              OutFil.WriteLine(String.Format("{0},{1},{2}", CurPnt.X, CurPnt.Y, CurPnt.Z))
+              OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", CurPnt.X, CurPnt.Y, CurPnt.Z))
             Next
             ProgressBump(ActEdt)
           Next
@@ -565,7 +566,7 @@ Partial Public Class MapFile
             ' Add throws if the entity's table data already carries one of these keys.
             ProPar.Add("_NAME_", NamDes.Item1)
             ProPar.Add("_DESC_", NamDes.Item2)
-            ProPar.Add("_ELEV_", CType(SupExtEntity.GetElevation(CurEnt), String))
+            ProPar.Add("_ELEV_", SupExtEntity.GetElevation(CurEnt).ToString(CultureInfo.InvariantCulture))
             RecPro.Add(RecId, ProPar)
             For Each CurPar As KeyValuePair(Of String, String) In ProPar
               ' Keys are upper-cased and compared without case. Each field gathers one value per
@@ -619,11 +620,11 @@ Partial Public Class MapFile
             If TemPts.Count = 1 Then
               ' Points and lines use a WKT-style layout with Z. Line points are separated by
               ' commas with no space.
-              OutFil.WriteLine("POINT ({0} {1} {2})", TemPts(0).X, TemPts(0).Y, TemPts(0).Z)
+              OutFil.WriteLine(String.Format(CultureInfo.InvariantCulture, "POINT ({0} {1} {2})", TemPts(0).X, TemPts(0).Y, TemPts(0).Z))
             Else
               Dim TxtStr As String = "LINESTRING ("
               For PntInd As Integer = 0 To TemPts.Count - 1
-                TxtStr &= String.Format("{0} {1} {2}", TemPts(PntInd).X, TemPts(PntInd).Y, TemPts(PntInd).Z)
+                TxtStr &= String.Format(CultureInfo.InvariantCulture, "{0} {1} {2}", TemPts(PntInd).X, TemPts(PntInd).Y, TemPts(PntInd).Z)
                 TxtStr &= IIf(PntInd < TemPts.Count - 1, ",", "")
               Next
               TxtStr &= ")"

@@ -248,6 +248,37 @@ Public Class MapJobsTests
     End Sub
 
     <Fact>
+    Public Sub MapFilExpWritesDecimalPointsOnASystemWithDecimalCommas()
+        PrjKit.Drawing("UTM84-15N")
+        Dim Pln As Polyline = PrjKit.Pline(False, 500000.5, 4982950.25, 510000, 4990000)
+        Pln.Elevation = 2.5
+        PrjKit.Add(Pln)
+        ' Every format takes a decimal point, in projected or lat/lon values alike.
+        Dim Want As New Dictionary(Of String, String) From {
+            {"bln", "500000\.5,4982950\.25\s"}, {"pln", "500000\.5,4982950\.25,2\.5"}, {"flt", "S500000\.5 4982950\.25 2\.5"},
+            {"txt", "\(500000\.5 4982950\.25 2\.5,510000 4990000 2\.5\)"}, {"lf", "500000\.50  4982950\.25  2\.50"},
+            {"mif", "LINE 500000\.5 4982950\.25 510000 4990000"}, {"mos", "5\.0000050000000000D\+0054\.9829502500000000D\+0062\.5"},
+            {"gml", "<gml:lowerCorner>500000\.5 4982950\.25 2\.5<"}, {"gpx", "lat='4\d\.\d+' lon='-9\d\.\d+'><ele>2\.5<"},
+            {"osm", "minlat='4\d\.\d+' minlon='-9\d\.\d+'[\s\S]*lat='4\d\.\d+' lon='-9\d\.\d+'"}, {"geojson", "\[-9\d\.\d+, 4\d\.\d+\]"}}
+        Dim Cul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            For Each Fmt As KeyValuePair(Of String, String) In Want
+                Dim OutFil As String = PrjKit.TempPath("dec." & Fmt.Key)
+                ExportOther(OutFil)
+                Assert.Matches(Fmt.Value, File.ReadAllText(OutFil))
+            Next
+            ExportOther(PrjKit.TempPath("dec.shp"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Cul
+        End Try
+        Using Shp As New ShapeFile()
+            Shp.Open(Path.Combine(Path.GetDirectoryName(PrjKit.TempPath("x")), "dec_L2.shp"))
+            Assert.Equal("2.5", Shp.ReadData(0)("_ELEV_"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MapFilImpDrawsAFileReprojectedIntoTheDrawingSystem()
         PrjKit.Drawing("UTM84-15N")
         Dim BlnFil As String = PrjKit.TempPath("trail.bln")
