@@ -962,8 +962,8 @@ Module ParCmdUtils
 
                                             Dim pntCol As New Point3dCollection
                                             ' Split points are passed in increasing parameter
-                                            ' order. Only then does one split piece run exactly
-                                            ' from the first corner to the second.
+                                            ' order. Only then does one split piece run from the
+                                            ' first corner to the second.
                                             If (parEnd > parBgn) Then
                                                 pntCol.Add(pntPrs.Item1)
                                                 pntCol.Add(pntPrs.Item2)
@@ -974,11 +974,11 @@ Module ParCmdUtils
 
                                             Using crvCol As DBObjectCollection = pltLis(crvCnt).GetSplitCurves(pntCol)
                                                 For Each trmCrv As Curve In crvCol
-                                                    ' Only the piece whose ends match both corners is
-                                                    ' kept and added to model space. The others are
-                                                    ' dropped with the collection.
-                                                    If trmCrv.StartPoint.Equals(pntCol(0)) Then
-                                                        If trmCrv.EndPoint.Equals(pntCol(1)) Then
+                                                    ' Only the piece whose ends match both corners,
+                                                    ' within the tolerance, is kept and added to model
+                                                    ' space. The others are dropped with the collection.
+                                                    If trmCrv.StartPoint.IsEqualTo(pntCol(0)) Then
+                                                        If trmCrv.EndPoint.IsEqualTo(pntCol(1)) Then
                                                             objLis.Add(modSpc.AppendEntity(trmCrv))
                                                             newTra.AddNewlyCreatedDBObject(trmCrv, True)
                                                         End If

@@ -6,17 +6,18 @@ Imports TorneTix
 ''' <summary>The parcel jobs (Par*), each run as its command runs it behind the licence check.</summary>
 Public Class ParcelJobsTests
 
-    ' A 100 x 60 lot with its name "LOT1" in MText inside; the handles of outline and text.
-    Private Function Lot(Optional name As String = "LOT1") As String()
+    ' A 100 x 60 lot (or the outline given) with its name "LOT1" in MText inside; the handles of
+    ' outline and text.
+    Private Function Lot(Optional name As String = "LOT1", Optional xy As Double() = Nothing) As String()
         NewDrawing()
-        Dim Outline As String = CivPline(True, 0, 0, 100, 0, 100, 60, 0, 60)
+        Dim Outline As String = CivPline(True, If(xy, {0, 0, 100, 0, 100, 60, 0, 60}))
         Dim Label As String = CivAdd(New MText() With {.Location = New Point3d(50, 30, 0), .Contents = name, .TextHeight = 2})
         Return {Outline, Label}
     End Function
 
     ' The lot converted into a parcel as ParCnvObj converts it.
-    Private Function Parcel() As String()
-        Dim Hnd As String() = Lot()
+    Private Function Parcel(Optional xy As Double() = Nothing) As String()
+        Dim Hnd As String() = Lot(xy:=xy)
         Behind(Sub() CivJob("ParCmdUtils", "Convert"), Hnd(0) & " " & Hnd(1))
         Return Hnd
     End Function
@@ -52,6 +53,12 @@ Public Class ParcelJobsTests
         Dim Added As List(Of Curve) = CivEntities().Skip(Before).OfType(Of Curve)().ToList()
         ' The envelope is 90 wide and 20 deep.
         CivNear(220, Added.Sum(Function(c) c.GetDistanceAtParameter(c.EndParam)))
+        ' The right side bent out at y = 25, between the front and rear lines: the corners lie on
+        ' its offset only to rounding, and its piece, bend and all, is still kept.
+        Hnd = Parcel({0, 0, 100, 0, 104, 25, 100, 60, 0, 60})
+        Before = CivEntities().Count
+        Behind(Sub() CivJob("ParCmdUtils", "SetbackOffsets"), Hnd(1), "100,0", "0,0", "0,60", "100,60", "*cancel*")
+        Assert.Equal(5, CivEntities().Skip(Before).OfType(Of Polyline)().Single().NumberOfVertices)
     End Sub
 
     <Fact>
