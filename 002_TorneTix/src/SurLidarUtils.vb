@@ -1154,12 +1154,13 @@ SkipMod:
                             tIPL.SetTypeData(tLRR.AllPointClass)
 
                             tIPL.Audit()
+                            ' The cache is written after the index is built, so the next run on this
+                            ' file takes the cached branch above. A file that could not be opened
+                            ' leaves no cache and is read again on the next run.
+                            tIPL.BinaryWrite(tBinFlnPth)
                         End If
                         tLRR.Close()
                     End Using
-                    ' The cache is written after the index is built, so the next run on this file
-                    ' takes the cached branch above.
-                    tIPL.BinaryWrite(tBinFlnPth)
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Building Data Index ... " & _
                         Now.Subtract(CmdTim).TotalSeconds.ToString("0.0000 Seconds"), True)
                 End If

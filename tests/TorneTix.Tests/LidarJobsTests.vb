@@ -239,10 +239,17 @@ Public Class LidarJobsTests
     <Fact>
     Public Sub SurLidExt_DrapesObjectOnPointsAround()
         NewDrawing()
-        Dim Src As String = Las("ext.las")
+        ' A name of its own (removed at the end), as the reader reads a copy of that name in the temp folder.
+        Dim Src As String = Las("ext" & Guid.NewGuid().ToString("N") & ".las")
+        ' Run once while it cannot be read (here emptied), it leaves no empty index for later runs.
+        Dim Byt As Byte() = File.ReadAllBytes(Src)
+        File.WriteAllBytes(Src, {})
+        SdShown(Sub() SurLidarUtils.ExtractOpts(), SdFiles(Src), {""})
+        File.WriteAllBytes(Src, Byt)
         Dim Lin As New Line(New Point3d(1, 1, 0), New Point3d(39, 29, 0))
         Dim Hnd As String = SdAdd(Lin)
         SdShown(Sub() SurLidarUtils.ExtractOpts(), SdFiles(Src), {"Drape", Hnd, "15"})
+        File.Delete(Path.Combine(Path.GetTempPath(), Path.GetFileName(Src)))
         Dim Got As Line = SdOfType(Of Line)().Single()
         Assert.Equal(0, Got.StartPoint.DistanceTo(New Point3d(1, 1, SdPlane(1, 1))), 6)
         Assert.Equal(0, Got.EndPoint.DistanceTo(New Point3d(39, 29, SdPlane(39, 29))), 6)
