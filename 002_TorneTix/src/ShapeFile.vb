@@ -629,11 +629,9 @@ Public Class ShapeFile
                     16 + DatPnt.Count * 8) / 2
             Case ShapeType.Polygon
                 DatCon = (44 + DatObs.Count * 4 + DatPnt.Count * 16) / 2
-            Case ShapeType.PolygonZ
-                ' PolygonZ records carry only the Z range and Z values, with no measure block,
-                ' matching what is written below.
-                DatCon = (44 + DatObs.Count * 4 + DatPnt.Count * 16 + 16 + DatPnt.Count * 8) / 2
-            Case ShapeType.PolylineM, ShapeType.PolygonM
+            Case ShapeType.PolygonZ, ShapeType.PolylineM, ShapeType.PolygonM
+                ' PolygonZ records carry only the Z range and Z values, with no measure block, and
+                ' M records only the measure range and measures, matching what is written below.
                 DatCon = (44 + DatObs.Count * 4 + DatPnt.Count * 16 + 16 + DatPnt.Count * 8) / 2
         End Select
         WriteInt32(_ShpWrt, DatCon, -1)
